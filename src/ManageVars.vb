@@ -26,7 +26,7 @@ Module ManageVars
 
             ' MRXSS000 with tier reads the _CUSTOM table. Its rows carry fieldname_display and are
             ' keyed by it below.
-            If (public_de_screensetname = "MRXSS000" And tier) Then
+            If (de_public.public_de_screensetname = "MRXSS000" And de_public.tier) Then
                 recordset = GetRecordSetsWithWhere("SCREENVARS_CUSTOM", " screenname='" & Replace(screen_name, "'", "''") & "'")
             Else
                 recordset = GetRecordSetsWithWhere("SCREENVARS", " screenname='" & Replace(screen_name, "'", "''") & "'")
@@ -121,9 +121,9 @@ Module ManageVars
                 ElseIf recdMaster("edittype") = 39 Then
                     ' Type 39 reads its list through the plans connection and type 40 through the
                     ' data connection. Both filter by the current squish id.
-                    supervar.lookup = Build_External_Lookup(recdMaster("fielddata") & "", public_de_squishid, basPBPShare.PBPPlansConn)
+                    supervar.lookup = Build_External_Lookup(recdMaster("fielddata") & "", de_public.public_de_squishid, basPBPShare.PBPPlansConn)
                 ElseIf recdMaster("edittype") = 40 Then
-                    supervar.lookup = Build_External_Lookup(recdMaster("fielddata") & "", public_de_squishid, basPBPShare.PBPDataConn)
+                    supervar.lookup = Build_External_Lookup(recdMaster("fielddata") & "", de_public.public_de_squishid, basPBPShare.PBPDataConn)
                 ElseIf recdMaster("edittype") = 3 Then
                     supervar.lookup = Build_Picklist_Lookup(recdMaster("fielddata") & "", supervar.fieldname)
                 ElseIf recdMaster("edittype") = 51 Then
@@ -148,7 +148,7 @@ Module ManageVars
 
                 supervar.list_display_option = recdMaster("list_display_option") & ""
 
-                If (public_de_screensetname = "MRXSS000" And tier) Then
+                If (de_public.public_de_screensetname = "MRXSS000" And de_public.tier) Then
 
                     supervar.fieldname_display = recdMaster("fieldname_display")
                     If supervar.fieldname <> supervar.fieldname_display Then
@@ -175,14 +175,14 @@ Module ManageVars
                     ' Keyed by display name, so lookups of tier fields on this screen set must use
                     ' the display name. All other screens use fieldname.
                     Varcollection.Add(supervar, UCase(Trim(supervar.fieldname_display)))
-                ElseIf public_de_screensetname = "WKSHTB19" And tier Then
+                ElseIf de_public.public_de_screensetname = "WKSHTB19" And de_public.tier Then
                     supervar.fieldname_display = Trim(supervar.fieldname)
                     supervar.custom_tier_where_id_fieldname = "PBP_VBID_GROUP_ID" 'get tier id field name
                     ' The group id is the part of the screen title after its last "(", with
                     ' brackets removed. Example: for "Group (12)", LastIndexOf gives 0-based 6, so
                     ' Mid starts at 1-based 8 and gives "12)", which becomes "'12'". A title with
                     ' no "(" yields the whole title.
-                    supervar.custom_tier_where = "'" & Mid(public_screentitle, public_screentitle.LastIndexOf("(") + 2).Replace("(", "").Replace(")", "") & "'"
+                    supervar.custom_tier_where = "'" & Mid(de_public.public_screentitle, de_public.public_screentitle.LastIndexOf("(") + 2).Replace("(", "").Replace(")", "") & "'"
 
                     Varcollection.Add(supervar, UCase(Trim(supervar.fieldname)))
                 Else
@@ -394,7 +394,7 @@ Module ManageVars
             ScreensetVarsCollection = New Collection
             ' The table and key follow the global public_de_screensetname and tier, not the
             ' screensetname argument, which is only passed on to GetRecordSetsWithWhere.
-            If public_de_screensetname = "MRXSS000" And tier Then
+            If de_public.public_de_screensetname = "MRXSS000" And de_public.tier Then
                 recordset = GetRecordSetsWithWhere("SCREENSETVARIABLES_CUSTOM", screensetname)
             Else
                 recordset = GetRecordSetsWithWhere("SCREENSETVARIABLES", screensetname)
@@ -422,7 +422,7 @@ Module ManageVars
                 End If
                 ScreensetVars.isoptional = recdMaster("optional")
                 ScreensetVars.notes = recdMaster("notes")
-                If public_de_screensetname = "MRXSS000" And tier Then
+                If de_public.public_de_screensetname = "MRXSS000" And de_public.tier Then
                     ScreensetVars.fieldname_display = recdMaster("fieldname_display")
                     ScreensetVarsCollection.Add(ScreensetVars, UCase(Trim(ScreensetVars.fieldname_display)))
                 Else
@@ -622,11 +622,11 @@ Cleanup:
 
         Dim mmp As String = "False"
 
-        If public_de_qid <> vbNullString Then
-            rs = OpenRecordset("SELECT MRX_BENEFIT_TYPE, MRX_FORMULARY_TIERS_NUM FROM PBPMRX WHERE QID = '" & Replace(public_de_qid, "'", "''") & "'", public_de_dataconn)
+        If de_public.public_de_qid <> vbNullString Then
+            rs = OpenRecordset("SELECT MRX_BENEFIT_TYPE, MRX_FORMULARY_TIERS_NUM FROM PBPMRX WHERE QID = '" & Replace(de_public.public_de_qid, "'", "''") & "'", de_public.public_de_dataconn)
         End If
 
-        If isMMP(plan_type) Then
+        If isMMP(de_public.plan_type) Then
             ' MMP and PREPOPPED are stored as the text "True" or "False", and PREPOPPED is always
             ' "False" here.
             mmp = "True"
@@ -749,10 +749,10 @@ Cleanup:
             ' Any screen set whose name contains "MRX" reads the _RX rule table. That table takes
             ' AESAVEMODEL instead of LIMITZERO, EDITOPTOON and EDITSTEPUP. The LIKE patterns match
             ' those words anywhere in eventtype, except '%ENABLE', which must end the value.
-            If InStr(public_de_screensetname, "MRX") > 0 Then
-                recordset = GetRecordSetsWithWhere("SCREENRULESMEDQUEST_RX", " (eventtype like '%AEWARN%' or eventtype like '%ENABLE' or eventtype like '%EDITGROUP%' or eventtype = 'AESAVEMODEL' or eventtype = 'CUSTOMRULE') and (screenname='allall' or screenname='" & Replace(public_de_screenname, "'", "''") & "') AND (e1.fieldname IN (" & fieldnames & ") OR e2.actionfieldname IN (" & fieldnames & "))")
+            If InStr(de_public.public_de_screensetname, "MRX") > 0 Then
+                recordset = GetRecordSetsWithWhere("SCREENRULESMEDQUEST_RX", " (eventtype like '%AEWARN%' or eventtype like '%ENABLE' or eventtype like '%EDITGROUP%' or eventtype = 'AESAVEMODEL' or eventtype = 'CUSTOMRULE') and (screenname='allall' or screenname='" & Replace(de_public.public_de_screenname, "'", "''") & "') AND (e1.fieldname IN (" & fieldnames & ") OR e2.actionfieldname IN (" & fieldnames & "))")
             Else
-                recordset = GetRecordSetsWithWhere("SCREENRULESMEDQUEST", " (eventtype like '%AEWARN%' or eventtype like '%ENABLE' or eventtype like '%EDITGROUP%' or eventtype = 'LIMITZERO' or eventtype = 'EDITOPTOON' or eventtype = 'EDITSTEPUP' or eventtype = 'CUSTOMRULE') and (screenname='allall' or screenname='" & Replace(public_de_screenname, "'", "''") & "') AND (e1.fieldname IN (" & fieldnames & ") OR e2.actionfieldname IN (" & fieldnames & "))")
+                recordset = GetRecordSetsWithWhere("SCREENRULESMEDQUEST", " (eventtype like '%AEWARN%' or eventtype like '%ENABLE' or eventtype like '%EDITGROUP%' or eventtype = 'LIMITZERO' or eventtype = 'EDITOPTOON' or eventtype = 'EDITSTEPUP' or eventtype = 'CUSTOMRULE') and (screenname='allall' or screenname='" & Replace(de_public.public_de_screenname, "'", "''") & "') AND (e1.fieldname IN (" & fieldnames & ") OR e2.actionfieldname IN (" & fieldnames & "))")
             End If
             If recordset.Tables("BASE").Rows.Count > 0 Then
                 Load_Skip_Medquest(Rulecollection, recordset)
@@ -801,7 +801,7 @@ Cleanup:
                 On Error Resume Next
                 ' On MRXSS000 a control is listed under its display name when that differs from
                 ' the field name.
-                If public_de_screensetname = "MRXSS000" Then
+                If de_public.public_de_screensetname = "MRXSS000" Then
                     If Varcollection(UCase(ctrl.Tag)).fieldname_display <> Varcollection(UCase(ctrl.Tag)).fieldname And Varcollection(UCase(ctrl.Tag)).fieldname_display <> Nothing Then
                         varName = Varcollection(UCase(ctrl.Tag)).fieldname_display
                     Else
@@ -905,8 +905,8 @@ Cleanup:
         ' Only one screen group is handled per call, chosen from screens_id: ICL screens here,
         ' then GAP, then OOP. With tier False nothing is changed. Each group reads the plan's
         ' single PBPMRX row and locks tier fields by tier number.
-        If tier And (InStr(screens_id, "_ACT_ICL") > 0 Or (InStr(screens_id, "_ALT_ICL") > 0)) Then
-            sqlStr = "select MRX_BENEFIT_TYPE,MRX_FORMULARY_TIERS_NUM,MRX_AE_CSTSHR_APPLY,MRX_ALT_PRE_ICL_COST_SHARE,mrx_alt_pre_icl_cost_share_MMP,MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN, MRX_ALT_COV_LMT_YN,MRX_ALT_GAP_COVG_YN ,MRX_ALT_GAP_COVG_TIER from pbpmrx where qid = '" & Replace(public_de_squishid, "'", "''") & "' "
+        If de_public.tier And (InStr(screens_id, "_ACT_ICL") > 0 Or (InStr(screens_id, "_ALT_ICL") > 0)) Then
+            sqlStr = "select MRX_BENEFIT_TYPE,MRX_FORMULARY_TIERS_NUM,MRX_AE_CSTSHR_APPLY,MRX_ALT_PRE_ICL_COST_SHARE,mrx_alt_pre_icl_cost_share_MMP,MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN, MRX_ALT_COV_LMT_YN,MRX_ALT_GAP_COVG_YN ,MRX_ALT_GAP_COVG_TIER from pbpmrx where qid = '" & Replace(de_public.public_de_squishid, "'", "''") & "' "
             recordset = OpenRecordset(sqlStr, PBPDataConn)
             ' In this branch the field loop runs only when the plan has a PBPMRX row.
             If recordset.Tables("BASE").Rows.Count > 0 Then
@@ -919,9 +919,9 @@ Cleanup:
                 ' tier number from 1 up matches.
                 If Trim(rowMRXTiers("MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN") & "") = "2" Then
                     amtrxtier = rowMRXTiers("MRX_FORMULARY_TIERS_NUM") & ""
-                    ReadOnly_Excluded_PreICL_Tier = True
+                    de_public.ReadOnly_Excluded_PreICL_Tier = True
                 Else
-                    ReadOnly_Excluded_PreICL_Tier = False
+                    de_public.ReadOnly_Excluded_PreICL_Tier = False
                     amtrxtier = "0"
                 End If
                 ' Tests of the form InStr(";1;2;", ";" & v & ";") match whole values only. "1" and
@@ -931,9 +931,9 @@ Cleanup:
             Trim(rowMRXTiers("MRX_AE_CSTSHR_APPLY") & "") = "1" Or Trim(rowMRXTiers("mrx_alt_pre_icl_cost_share_MMP") & "") = "1" Or
              InStr(screens_id, "rxbas9a") > 0 Or
              InStr(screens_id, "rxbas9a2") > 0 Then
-                    ReadOnly_PreICL_Tier = True
+                    de_public.ReadOnly_PreICL_Tier = True
                 Else
-                    ReadOnly_PreICL_Tier = False
+                    de_public.ReadOnly_PreICL_Tier = False
                 End If
                 For vcount = 1 To Varcollection.Count
                     If Varcollection(vcount).fieldname <> Varcollection(vcount).fieldname_display And Varcollection(vcount).fieldname_display <> Nothing Then
@@ -947,7 +947,7 @@ Cleanup:
 
                     costsharevartocheck = GetPreICL_CostShare_FieldNames(tierNum)
 
-                    If ReadOnly_PreICL_Tier Then
+                    If de_public.ReadOnly_PreICL_Tier Then
                         ' A cost-share field is locked only when all four hold: it is in this
                         ' tier's list, its tier is within the formulary count, it is not a label,
                         ' and its tier is not amtrxtier. Example: 5 tiers with the exclusion flag
@@ -1001,8 +1001,8 @@ Cleanup:
                 Next
             End If
         Else
-            If tier And InStr(screens_id, "_GAP") > 0 Then
-                sqlStr = "select MRX_BENEFIT_TYPE,MRX_FORMULARY_TIERS_NUM,MRX_ALT_PRE_ICL_COST_SHARE,MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN, MRX_ALT_COV_LMT_YN,MRX_ALT_GAP_COVG_YN ,MRX_ALT_GAP_COVG_TIER from pbpmrx where qid = '" & Replace(public_de_squishid, "'", "''") & "' "
+            If de_public.tier And InStr(screens_id, "_GAP") > 0 Then
+                sqlStr = "select MRX_BENEFIT_TYPE,MRX_FORMULARY_TIERS_NUM,MRX_ALT_PRE_ICL_COST_SHARE,MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN, MRX_ALT_COV_LMT_YN,MRX_ALT_GAP_COVG_YN ,MRX_ALT_GAP_COVG_TIER from pbpmrx where qid = '" & Replace(de_public.public_de_squishid, "'", "''") & "' "
                 recordset = OpenRecordset(sqlStr, PBPDataConn)
                 If recordset.Tables("BASE").Rows.Count > 0 Then
                     rowMRXTiers = recordset.Tables("base").Rows(0)
@@ -1012,25 +1012,25 @@ Cleanup:
                         ' Only True is ever assigned to ReadOnly_Gap_Tier in this method. When the
                         ' condition fails it keeps its value from an earlier call, and
                         ' CustomEnableRules reads it later.
-                        ReadOnly_Gap_Tier = True
+                        de_public.ReadOnly_Gap_Tier = True
                     Else 'If the plan has a non-gap pre-ICL tier selected (asks which tier covers most affordable druf for you) AND that tier was selected as a Catostrophic Cost Shared Gap Coverage, then: 
-                        ReadOnly_Cost_GAP_Tier = "False"
+                        de_public.ReadOnly_Cost_GAP_Tier = "False"
                         'If Cost Share Type is PM Total Rx Costs or Days Supply and is not greater than the # of Formulary Tiers, make all Catostrophic variables read only
                         If ((Trim(rowMRXTiers("mrx_alt_pre_icl_cost_share") & "") = "1" Or Trim(rowMRXTiers("mrx_alt_pre_icl_cost_share") & "") = "2") And Trim(rowMRXTiers("MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN") & "") = "2" And (Trim(rowMRXTiers("MRX_ALT_COV_LMT_YN") & "") = "1" Or Trim(rowMRXTiers("MRX_ALT_COV_LMT_YN") & "") = "2")) And rowMRXTiers("mrx_alt_gap_covg_yn") & "" = "1" Then
                             ' The highest type '3' tier id must equal MRX_FORMULARY_TIERS_NUM
                             ' after Trim, compared as text. Only then does maxrxtier keep the
                             ' number ("1" to "7") tested by the per-tier branches below; otherwise
                             ' it is cleared.
-                            sqlStr = "select max(mrx_tier_id) as maxid from pbpmrx_t where qid = '" & Replace(public_de_squishid, "'", "''") & "' and MRX_TIER_TYPE_ID = '3' "
+                            sqlStr = "select max(mrx_tier_id) as maxid from pbpmrx_t where qid = '" & Replace(de_public.public_de_squishid, "'", "''") & "' and MRX_TIER_TYPE_ID = '3' "
                             recordset2 = OpenRecordset(sqlStr, PBPDataConn)
                             If recordset2.Tables("BASE").Rows.Count > 0 Then
                                 rowMRXPost = recordset2.Tables("base").Rows(0)
                                 maxrxtier = Trim(rowMRXPost("maxid") & "")
                                 If maxrxtier = Trim(rowMRXTiers("MRX_FORMULARY_TIERS_NUM") & "") Then
-                                    ReadOnly_Cost_GAP_Tier = True
+                                    de_public.ReadOnly_Cost_GAP_Tier = True
                                 Else
                                     maxrxtier = Nothing
-                                    ReadOnly_Cost_GAP_Tier = False
+                                    de_public.ReadOnly_Cost_GAP_Tier = False
                                 End If
                             End If
                             recordset2.Dispose() : recordset2 = Nothing
@@ -1062,10 +1062,10 @@ Cleanup:
                         ' positions 3, 5, 6, 7 and 1. Example: "0100000" has "1" at position 2, so
                         ' tier 1 fields are checked here.
                         If Mid(preicl_cost_share, 2, 1) = "1" Or maxrxtier = "1" Then ''' OTHER PHASE OR CATASTROPHIC TIER
-                            If ReadOnly_Gap_Tier = True Then
+                            If de_public.ReadOnly_Gap_Tier = True Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
-                            ElseIf ReadOnly_Cost_GAP_Tier And maxrxtier = "1" Then
+                            ElseIf de_public.ReadOnly_Cost_GAP_Tier And maxrxtier = "1" Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
                             End If
@@ -1102,10 +1102,10 @@ Cleanup:
                 allvariablestocheck = "MRX_TIER_MOSTD_1M_NUM_7" Or allvariablestocheck = "MRX_TIER_MOSTD_2M_NUM_7" Or allvariablestocheck = "MRX_TIER_MOSTD_3M_NUM_7" Or allvariablestocheck = "MRX_TIER_MOSPLT_1M_NUM_7" Or allvariablestocheck = "MRX_TIER_MOSPLT_2M_NUM_7" Or allvariablestocheck = "MRX_TIER_MOSPLT_3M_NUM_7" Or allvariablestocheck = "MRX_TIER_OONP_1M_NUM_7" Or allvariablestocheck = "MRX_TIER_OONP_OTHNUMN_7" Or allvariablestocheck = "MRX_TIER_LTCP_1M_7" Then
                         'If Cost Share Type is PM Total Rx Costs and (Mid(preicl_cost_share, 3, 1) = "1" Or maxrxtier = "2"), make all pre-ICL Tier variables from '4' to Amount & Range Tiers read only
                         If Mid(preicl_cost_share, 3, 1) = "1" Or maxrxtier = "2" Then ''' OTHER PHASE OR CATASTROPHIC TIER 
-                            If ReadOnly_Gap_Tier = True Then
+                            If de_public.ReadOnly_Gap_Tier = True Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
-                            ElseIf ReadOnly_Cost_GAP_Tier And maxrxtier = "2" Then
+                            ElseIf de_public.ReadOnly_Cost_GAP_Tier And maxrxtier = "2" Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
                             End If
@@ -1128,10 +1128,10 @@ Cleanup:
                     Then
                         'If Cost Share Type is PM Total Rx Costs and (Mid(preicl_cost_share, 5, 1) = "1" Or maxrxtier = "4"), make all pre-ICL Tier variables from '4' to Amount & Range Tiers read only
                         If Mid(preicl_cost_share, 5, 1) = "1" Or maxrxtier = "4" Then ''' OTHER PHASE OR CATASTROPHIC TIER 
-                            If ReadOnly_Gap_Tier = True Then
+                            If de_public.ReadOnly_Gap_Tier = True Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
-                            ElseIf ReadOnly_Cost_GAP_Tier And maxrxtier = "4" Then
+                            ElseIf de_public.ReadOnly_Cost_GAP_Tier And maxrxtier = "4" Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
                             End If
@@ -1149,10 +1149,10 @@ Cleanup:
                     Then
                         'If Cost Share Type is PM Total Rx Costs and (Mid(preicl_cost_share, 6, 1) = "1" Or maxrxtier = "5"), make all pre-ICL Tier variables from '5' to Amount & Range Tiers read only
                         If Mid(preicl_cost_share, 6, 1) = "1" Or maxrxtier = "5" Then ''' OTHER PHASE OR CATASTROPHIC TIER 
-                            If ReadOnly_Gap_Tier = True Then
+                            If de_public.ReadOnly_Gap_Tier = True Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
-                            ElseIf ReadOnly_Cost_GAP_Tier And maxrxtier = "5" Then
+                            ElseIf de_public.ReadOnly_Cost_GAP_Tier And maxrxtier = "5" Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
                             End If
@@ -1165,10 +1165,10 @@ Cleanup:
                     Then
                         'If Cost Share Type is PM Total Rx Costs and (Mid(preicl_cost_share, 6, 1) = "1" Or maxrxtier = "5"), make all pre-ICL Tier variables from '5' to Amount & Range Tiers read only
                         If Mid(preicl_cost_share, 7, 1) = "1" Or maxrxtier = "6" Then ''' OTHER PHASE OR CATASTROPHIC TIER 
-                            If ReadOnly_Gap_Tier = True Then
+                            If de_public.ReadOnly_Gap_Tier = True Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
-                            ElseIf ReadOnly_Cost_GAP_Tier And maxrxtier = "6" Then
+                            ElseIf de_public.ReadOnly_Cost_GAP_Tier And maxrxtier = "6" Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
                             End If
@@ -1185,10 +1185,10 @@ Cleanup:
                         If Mid(preicl_cost_share, 1, 1) = "1" Or maxrxtier = "7" Then
                             'If Cost Share Type is PM Total Rx Costs and (Mid(preicl_cost_share, 1, 1) = "1" Or maxrxtier = "7"), make all pre-ICL Tier variables from the 7th to the Amount & Range Tiers read only. 
                             'We no longer permit 7 cost share tiers for single enrollee PDPs, so the 7th tier should never be a catastrophic tier, but the catastrophic tier could be the 7th tier on a star cost share for a MMP Plan. 
-                            If ReadOnly_Gap_Tier = True And (Trim(MasterVarcollection(allvariablestocheck).rx_tier_id & "") <> preicl_cost_share) Then
+                            If de_public.ReadOnly_Gap_Tier = True And (Trim(MasterVarcollection(allvariablestocheck).rx_tier_id & "") <> preicl_cost_share) Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
-                            ElseIf ReadOnly_Cost_GAP_Tier And Trim(MasterVarcollection(allvariablestocheck).rx_tier_id & "") = preicl_cost_share Then
+                            ElseIf de_public.ReadOnly_Cost_GAP_Tier And Trim(MasterVarcollection(allvariablestocheck).rx_tier_id & "") = preicl_cost_share Then
                                 Varcollection(vcount).svreadonly = True
                                 Varcollection(vcount).disabled = True
                             End If
@@ -1210,13 +1210,13 @@ Cleanup:
                     End If
                 Next
             Else
-                If tier And (InStr(screens_id, "_ALT_OOP") > 0 Or InStr(screens_id, "_ACT_OOP") > 0) Then
-                    sqlStr = "select MRX_BENEFIT_TYPE,MRX_FORMULARY_TIERS_NUM,MRX_AE_OOPTCS_APPLY,MRX_AE_CSTSHR_APPLY,MRX_ALT_PRE_ICL_COST_SHARE,MRX_ALT_PRE_ICL_COST_SHARE_MMP,MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN,MRX_POST_EXCLUD_ONLY_YN,MRX_ALT_COV_LMT_YN,MRX_ALT_GAP_COVG_YN,MRX_ALT_GAP_COVG_TIER,MRX_ALT_CSTSHR_POST_OOPT , MRX_ALT_CSTSHR_POST_OOPT_MMP from pbpmrx where qid = '" & Replace(public_de_squishid, "'", "''") & "' "
+                If de_public.tier And (InStr(screens_id, "_ALT_OOP") > 0 Or InStr(screens_id, "_ACT_OOP") > 0) Then
+                    sqlStr = "select MRX_BENEFIT_TYPE,MRX_FORMULARY_TIERS_NUM,MRX_AE_OOPTCS_APPLY,MRX_AE_CSTSHR_APPLY,MRX_ALT_PRE_ICL_COST_SHARE,MRX_ALT_PRE_ICL_COST_SHARE_MMP,MRX_ALT_PRE_ICL_EXCLUD_ONLY_YN,MRX_POST_EXCLUD_ONLY_YN,MRX_ALT_COV_LMT_YN,MRX_ALT_GAP_COVG_YN,MRX_ALT_GAP_COVG_TIER,MRX_ALT_CSTSHR_POST_OOPT , MRX_ALT_CSTSHR_POST_OOPT_MMP from pbpmrx where qid = '" & Replace(de_public.public_de_squishid, "'", "''") & "' "
                     recordset = OpenRecordset(sqlStr, PBPDataConn)
                     If recordset.Tables("BASE").Rows.Count > 0 Then
                         rowMRXTiers = recordset.Tables("base").Rows(0)
-                        ReadOnly_OOPT_Tier = False
-                        ReadOnly_Cost_OOPT_Tier = "False"
+                        de_public.ReadOnly_OOPT_Tier = False
+                        de_public.ReadOnly_Cost_OOPT_Tier = "False"
                         costsharetype = rowMRXTiers("MRX_BENEFIT_TYPE") & ""
                         incrxtier = rowMRXTiers("MRX_FORMULARY_TIERS_NUM") & ""
                         ' A value of 1 or 2 in any of these settings (or 3 for the first one)
@@ -1226,9 +1226,9 @@ Cleanup:
                     InStr(";1;2;", ";" & Trim(rowMRXTiers("MRX_AE_CSTSHR_APPLY") & "") & ";") > 0 Or
                      InStr(";1;2;", ";" & Trim(rowMRXTiers("mrx_alt_pre_icl_cost_share_MMP") & "") & ";") > 0 Then
 
-                            ReadOnly_OOPT_Tier = True
+                            de_public.ReadOnly_OOPT_Tier = True
                         Else
-                            ReadOnly_OOPT_Tier = False
+                            de_public.ReadOnly_OOPT_Tier = False
                         End If
 
                         ' Which cost share type applies decides the flag. Type 2 needs
@@ -1239,19 +1239,19 @@ Cleanup:
                             (InStr(";4;", costsharetype) > 0 And InStr(";1;", ";" & Trim(rowMRXTiers("MRX_ALT_CSTSHR_POST_OOPT_MMP") & "") & ";") > 0)
                             ) Then
 
-                            ReadOnly_Cost_OOPT_Tier = True
+                            de_public.ReadOnly_Cost_OOPT_Tier = True
                         Else
-                            ReadOnly_Cost_OOPT_Tier = False
+                            de_public.ReadOnly_Cost_OOPT_Tier = False
                         End If
 
-                        ReadOnly_Excluded_OOPT_Tier = False
+                        de_public.ReadOnly_Excluded_OOPT_Tier = False
                         'If Cost Share Type is PM Total Rx Costs in Greater Than or Less than, make all pre-ICL Tier variables from '4' to Amount & Range Tiers read only
 
 
                         If (Trim(rowMRXTiers("MRX_ALT_CSTSHR_POST_OOPT") & "") = "1" Or Trim(rowMRXTiers("MRX_ALT_CSTSHR_POST_OOPT") & "") = "2") _
                             And
                                 Trim(rowMRXTiers("MRX_POST_EXCLUD_ONLY_YN") & "") = "2" Then
-                            sqlStr = "select max(MRX_TIER_POST_ID) as maxid from pbpmrx_p where qid = '" & Replace(public_de_squishid, "'", "''") & "' and MRX_TIER_POST_TYPE_ID = '2' "
+                            sqlStr = "select max(MRX_TIER_POST_ID) as maxid from pbpmrx_p where qid = '" & Replace(de_public.public_de_squishid, "'", "''") & "' and MRX_TIER_POST_TYPE_ID = '2' "
                             recordset1 = OpenRecordset(sqlStr, PBPDataConn)
                             If recordset1.Tables("BASE").Rows.Count > 0 Then
                                 ' rowMRXTiers now holds the max-id row from recordset1, so the
@@ -1267,7 +1267,7 @@ Cleanup:
                                 If Trim(rowMRXTiers("maxid") & "") = Trim(recordset.Tables("base").Rows(0)("MRX_FORMULARY_TIERS_NUM")) And
                                 (InStr(screens_id, "rxbaseo2__ALT_OOP") > 0 Or InStr(screens_id, "rxbaseo1__ALT_OOP") > 0) Then
                                     amtrxtier = Trim(recordset.Tables("base").Rows(0)("MRX_FORMULARY_TIERS_NUM"))
-                                    ReadOnly_Excluded_OOPT_Tier = True
+                                    de_public.ReadOnly_Excluded_OOPT_Tier = True
                                 End If
                             End If
                             recordset1.Dispose() : recordset1 = Nothing
@@ -1286,17 +1286,17 @@ Cleanup:
                         End If
                         tierNum = Replace(Varcollection(vcount).custom_tier_where & "", "'", "")
                         ' A row with no tier gives Val 0, so it always passes the tier-count test.
-                        If (InStr(allvariablestocheck, "MRX_TIER_POST_INCLUDES") > 0 Or InStr(allvariablestocheck, "MRX_TIER_POST_INCLUDES_MMP") > 0 Or InStr(allvariablestocheck, "MRX_TIER_POST_DRUG_TYPE") > 0) And Val(incrxtier) >= Val(tierNum) And ReadOnly_OOPT_Tier And InStr(allvariablestocheck, "_LBL") = 0 Then
+                        If (InStr(allvariablestocheck, "MRX_TIER_POST_INCLUDES") > 0 Or InStr(allvariablestocheck, "MRX_TIER_POST_INCLUDES_MMP") > 0 Or InStr(allvariablestocheck, "MRX_TIER_POST_DRUG_TYPE") > 0) And Val(incrxtier) >= Val(tierNum) And de_public.ReadOnly_OOPT_Tier And InStr(allvariablestocheck, "_LBL") = 0 Then
                             Varcollection(vcount).svreadonly = True
                             Varcollection(vcount).disabled = True
                         End If
 
-                        If (costsharetype = "3" Or costsharetype = "4") And ReadOnly_Cost_OOPT_Tier And InStr(allvariablestocheck, "MRX_TIER_POST_COST_STRUCT") > 0 And Val(incrxtier) >= Val(tierNum) And InStr(allvariablestocheck, "_LBL") = 0 Then
+                        If (costsharetype = "3" Or costsharetype = "4") And de_public.ReadOnly_Cost_OOPT_Tier And InStr(allvariablestocheck, "MRX_TIER_POST_COST_STRUCT") > 0 And Val(incrxtier) >= Val(tierNum) And InStr(allvariablestocheck, "_LBL") = 0 Then
                             ' The explicit False can unlock a field that the dictionary loaded as
                             ' read-only, because it overwrites svreadonly and disabled. Only the
                             ' tier equal to amtrxtier stays editable; every other tier up to the
                             ' formulary count is locked.
-                            If ReadOnly_Excluded_OOPT_Tier And Val(tierNum) = Val(amtrxtier) Then
+                            If de_public.ReadOnly_Excluded_OOPT_Tier And Val(tierNum) = Val(amtrxtier) Then
 
                                 Varcollection(vcount).svreadonly = False
                                 Varcollection(vcount).disabled = False
@@ -1316,8 +1316,8 @@ Cleanup:
                         ' "3" turns "MRX_TIER_POST_COINS_PCT;" into ";MRX_TIER_POST_COINS_PCT_3;",
                         ' which does not match inside "MRX_TIER_POST_COINS_PCT_31".
                         preicl_doesnot_cover = ";" & Replace(preicl_doesnot_cover, ";", "_" & tierNum & ";") 'add the tier # to get the variable name
-                        If InStr(preicl_doesnot_cover, ";" & allvariablestocheck & ";") > 0 And Val(incrxtier) >= Val(tierNum) And ReadOnly_Cost_OOPT_Tier Then
-                            If ReadOnly_Excluded_OOPT_Tier And Val(tierNum) = Val(amtrxtier) Then
+                        If InStr(preicl_doesnot_cover, ";" & allvariablestocheck & ";") > 0 And Val(incrxtier) >= Val(tierNum) And de_public.ReadOnly_Cost_OOPT_Tier Then
+                            If de_public.ReadOnly_Excluded_OOPT_Tier And Val(tierNum) = Val(amtrxtier) Then
                                 Varcollection(vcount).svreadonly = False
                                 Varcollection(vcount).disabled = False
                             Else
@@ -1488,19 +1488,19 @@ Cleanup:
 
         Dim mydt As New DataTable
         Try
-            If Not tier And InStr(screens_id, "ptd9") > 0 Then
+            If Not de_public.tier And InStr(screens_id, "ptd9") > 0 Then
                 ' The attest field is enabled only for special-need plan type "3" that has a
                 ' zero-cost tier.
                 If spnf = "3" Then enable_field_rule = HasRXZeroCostTier()
                 ' The item is saved only when its disabled state is about to change, and before
                 ' the new state is applied.
-                If Varcollection.Item("MRX_SNP_ZEROCOST_ATTEST").disabled <> Not enable_field_rule Then SaveData.Save_Item_To_Database(Nothing, PBPDataConn, "MRX_SNP_ZEROCOST_ATTEST", Varcollection, "PBPMRX", public_de_squishid)
+                If Varcollection.Item("MRX_SNP_ZEROCOST_ATTEST").disabled <> Not enable_field_rule Then SaveData.Save_Item_To_Database(Nothing, PBPDataConn, "MRX_SNP_ZEROCOST_ATTEST", Varcollection, "PBPMRX", de_public.public_de_squishid)
                 Varcollection("MRX_SNP_ZEROCOST_ATTEST").disabled = Not enable_field_rule
             ElseIf fieldname <> Nothing Then
                 Select Case fieldname
                     Case "MRX_CALCULATE_DAILY_COPAY_LBL_RO_1", "MRX_CLEAR_DAILY_COPAY_LBL_RO_1"
                         ' VBID screens and titles containing "GAP" always enable both buttons.
-                        If public_de_screenname.Contains("vbid") Or UCase(public_screentitle).Contains("GAP") Then
+                        If de_public.public_de_screenname.Contains("vbid") Or UCase(de_public.public_screentitle).Contains("GAP") Then
                             enable_field_rule = True
                         Else
                             'validate 105 prevents ScreensetRecordSets from containing PBPMRX
@@ -1522,7 +1522,7 @@ Cleanup:
                             End If
                         End If
                     Case "MRX_AVG_EXP_COST_SHARE_ATTEST"
-                        Dim strsql = String.Format("select qid, mrx_tier_type_id, MRX_TIER_CSTSHR_STRUCT_TYPE,MRX_TIER_LABEL_LIST from PBPMRX_T where  qid='{0}'", Replace(public_de_qid, "'", "''"))
+                        Dim strsql = String.Format("select qid, mrx_tier_type_id, MRX_TIER_CSTSHR_STRUCT_TYPE,MRX_TIER_LABEL_LIST from PBPMRX_T where  qid='{0}'", Replace(de_public.public_de_qid, "'", "''"))
 
                         rs = OpenRecordset(strsql, PBPDataConn)
                         mydt = rs.Tables(0)
@@ -1542,7 +1542,7 @@ Cleanup:
                         ' When the state will change, the item is saved and a clsSuperVar value is
                         ' cleared before the assignment after the Select applies the new state.
                         If Varcollection(fieldname).disabled <> Not CBool(enable_field_rule) Then
-                            SaveData.Save_Item_To_Database(Nothing, PBPDataConn, fieldname, Varcollection, MasterVarcollection(fieldname).pcfile, public_de_squishid)
+                            SaveData.Save_Item_To_Database(Nothing, PBPDataConn, fieldname, Varcollection, MasterVarcollection(fieldname).pcfile, de_public.public_de_squishid)
                             If ctrl_IsClsSupervar Then Varcollection(fieldname).value = Nothing
                         End If
 
@@ -1568,14 +1568,14 @@ Cleanup:
                             ' A description containing "supplemental", in any case, writes
                             ' MRX_TIER_INCLUDES = "2" straight to the plan's top type '1' tier
                             ' row, whichever field triggered the rule.
-                            basSilverPlatter.SaveSQLToDatabaseRaw("PBPMRX_T", String.Format(" WHERE mrx_tier_type_id = '1' AND mrx_tier_id = '{0}' AND qid = '{1}' ", Replace(numTiers, "'", "''"), Replace(public_de_qid, "'", "''")), basAllVars.eVar(basAllVars.v.MRX_TIER_INCLUDES), "2")
+                            basSilverPlatter.SaveSQLToDatabaseRaw("PBPMRX_T", String.Format(" WHERE mrx_tier_type_id = '1' AND mrx_tier_id = '{0}' AND qid = '{1}' ", Replace(numTiers, "'", "''"), Replace(de_public.public_de_qid, "'", "''")), basAllVars.eVar(basAllVars.v.MRX_TIER_INCLUDES), "2")
                             ' Only a field whose name contains the tier count is locked, such as
                             ' MRX_TIER_INCLUDES_6 with 6 tiers.
                             If fieldname.Contains(numTiers) Then
-                                Dim maxTier As String = Transaction.GetScalar(String.Format("select max(mrx_tier_id) from pbpmrx_t where mrx_tier_type_id = '3' and qid = '{0}'", Replace(public_de_qid, "'", "''")), basPBPShare.PBPDataConn)
+                                Dim maxTier As String = Transaction.GetScalar(String.Format("select max(mrx_tier_id) from pbpmrx_t where mrx_tier_type_id = '3' and qid = '{0}'", Replace(de_public.public_de_qid, "'", "''")), basPBPShare.PBPDataConn)
                                 ' ReadOnly_Gap_Tier holds whatever SwitchToReadOnlyVars last left
                                 ' in it.
-                                If ReadOnly_Gap_Tier = False OrElse maxTier = numTiers Then
+                                If de_public.ReadOnly_Gap_Tier = False OrElse maxTier = numTiers Then
                                     With Varcollection(fieldname)
                                         .disabled = True
                                         .svreadonly = True
@@ -1804,21 +1804,21 @@ Cleanup:
                     If nec_sup And nec_uf Then
                         sql_cnts = "select * from " &
                         "(select '19a' as [section], pbp_vbid_group_id,pbp_b19a_package_type as package_type from pbpb19_vbid " &
-                        "where qid = '" & Replace(public_de_qid, "'", "''") & "' and pbp_b19a_package_type <> '" & enableValue & "'" &
+                        "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' and pbp_b19a_package_type <> '" & enableValue & "'" &
                         "union select '19b' as [section], pbp_vbid_group_id,pbp_b19b_package_type as package_type from pbpb19_4_vbid " &
-                        "where qid = '" & Replace(public_de_qid, "'", "''") & "' and pbp_b19b_package_type <> '" & enableValue & "' ) " &
+                        "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' and pbp_b19b_package_type <> '" & enableValue & "' ) " &
                         "order by [section], val(pbp_vbid_group_id)"
 
                     ElseIf nec_sup Then
                         sql_cnts = "select * from " &
                         "(select '19a' as [section], pbp_vbid_group_id,pbp_b19a_package_type as package_type from pbpb19_vbid " &
-                        "where qid = '" & Replace(public_de_qid, "'", "''") & "' and pbp_b19a_package_type <> '" & enableValue & "'" &
+                        "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' and pbp_b19a_package_type <> '" & enableValue & "'" &
                         " ) " &
                         "order by [section], val(pbp_vbid_group_id)"
                     ElseIf nec_uf Then
                         sql_cnts = "select * from " & "(" &
                          " select '19b' as [section], pbp_vbid_group_id,pbp_b19b_package_type as package_type from pbpb19_4_vbid " &
-                         "where qid = '" & Replace(public_de_qid, "'", "''") & "' and pbp_b19b_package_type <> '" & enableValue & "' ) " &
+                         "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' and pbp_b19b_package_type <> '" & enableValue & "' ) " &
                          "order by [section], val(pbp_vbid_group_id)"
                     End If
 
@@ -1873,22 +1873,22 @@ Cleanup:
                     If nec_sup And nec_uf Then
                         sql_cnts = "select * from " &
                         "(select '19a' as [section], pbp_vbid_group_id,pbp_b19a_package_type as package_type from pbpb19_vbid " &
-                        "where qid = '" & Replace(public_de_qid, "'", "''") & "' " &
+                        "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' " &
                         "union select '19b' as [section], pbp_vbid_group_id,pbp_b19b_package_type as package_type from pbpb19_4_vbid " &
-                        "where qid = '" & Replace(public_de_qid, "'", "''") & "' ) " &
+                        "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' ) " &
                         "order by [section], val(pbp_vbid_group_id)"
                         newmsg = "If you change this selection, all B19 packages will be deleted."
                     ElseIf nec_sup Then
                         sql_cnts = "select * from " &
                         "(select '19a' as [section], pbp_vbid_group_id,pbp_b19a_package_type as package_type from pbpb19_vbid " &
-                        "where qid = '" & Replace(public_de_qid, "'", "''") & "' " &
+                        "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' " &
                         " ) " &
                         "order by [section], val(pbp_vbid_group_id)"
                         newmsg = "If you change this selection, all B19a packages will be deleted."
                     ElseIf nec_uf Then
                         sql_cnts = "select * from " & "( " &
                          " select '19b' as [section], pbp_vbid_group_id,pbp_b19b_package_type as package_type from pbpb19_4_vbid " &
-                         "where qid = '" & Replace(public_de_qid, "'", "''") & "' ) " &
+                         "where qid = '" & Replace(de_public.public_de_qid, "'", "''") & "' ) " &
                          "order by [section], val(pbp_vbid_group_id)"
                         newmsg = "If you change this selection, all B19b packages will be deleted."
                     End If

@@ -39,7 +39,7 @@ Public Class Picklist
             If (IsNothing(_valueList)) Then
                 ' The order of this list fixes the bit positions used by BitString, Compare
                 ' and CompareSame.
-                _valueList = New List(Of KeyValuePair(Of String, String))(basPBPValidate.Load_Services_SubCat(fieldname, False))
+                _valueList = New List(Of KeyValuePair(Of String, String))(CType(basPBPValidate.Load_Services_SubCat(fieldname, False), IEnumerable(Of KeyValuePair(Of String, String))))
             End If
             Return _valueList
         End Get

@@ -7,6 +7,7 @@ Imports System.Data.OleDb
 Imports System.Runtime.InteropServices
 
 Partial Module basBPT
+    Private Const CurrentYear As String = basPBPShare.Contract_Year
 
     Private Function GetBPTHPMSData(ByVal inQID As String, ByVal inBPT_Type As String) As Boolean
         Dim iRow As DataRow

@@ -1418,7 +1418,7 @@ Exit0:
     ''' <summary>
     ''' An unknown code makes the function return Nothing, and the status cell shows blank.
     ''' </summary>
-    Private Function Get_Status_A(status_code As String) As String
+    Friend Function Get_Status_A(status_code As String) As String
 
         On Error Resume Next
         If status_code = "1" Then
@@ -1790,7 +1790,7 @@ updateerror:
         Dim stripList = ";" & oldVal
         Dim keepList() = locField.fieldname_old_value.TrimEnd(";").Split(";")
         Dim isNew = ";" & locField.fieldvalue
-        For Each val In keepList
+        For Each val As String In keepList
             If Not isNew.Contains(";" & val & ";") AndAlso stripList.Contains(";" & val & ";") Then
                 stripList = stripList.Replace(";" & val & ";", ";")
             End If

@@ -3,7 +3,7 @@ Option Explicit On
 Module basInferenceOld
 
 
-    Public Declare Function mathparser Lib "math32.dll" (ByVal codeline As String, ByRef res As Double) As Short
+
 
     ''' <summary>
     ''' Evaluates one rule string. Before ':' come ';'-terminated conditions such as

@@ -4,7 +4,6 @@ Imports System.ComponentModel
 
 Partial Module basPBPDataReport
     Const MAXRPTLEN As Integer = 110
-    Const MAXTITLELEN As Integer = 300
     Const MAXNOTELEN As Integer = 110
 
     Private pubWhichReportStr As String    'which report does the user want (longer desc)

@@ -424,7 +424,7 @@ ErrHandler:
 
         Dim reportHistoryEntry As String = "<tr><td><p>@question</p></td><td><p>@answer</p></td></tr> "
 
-        For Each data In datacollection
+        For Each data As clsHistory In datacollection
 
             If firstrun = False Then
                 report.Append(reportHead)
@@ -480,7 +480,7 @@ ErrHandler:
             outputFile.WriteLine("PLAN BENEFIT PACKAGE (PBP) DATA ENTRY SYSTEM HISTORY REPORT")
             ' Each entry writes its section label on one line and the event, user and time on the
             ' next.
-            For Each data In reportcollection
+            For Each data As clsHistory In reportcollection
                 If firstRun = False Then
                     outputFile.WriteLine("HISTORY REPORT FOR CONTRACT " & Mid(data.sQID, 1, 5) & ", PLAN " & Mid(data.sQID, 6, 3) & ", SEGMENT " & Mid(data.sQID, 9, 3))
                     firstRun = True

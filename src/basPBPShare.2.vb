@@ -59,8 +59,8 @@ Partial Module basPBPShare
         bMcareLimitAmts = False
         bLowerMoopAmts = False
 
-        ' Chr$(34) puts double quotes around the word Incomplete in the message.
-        sMsg = "This category will be set to a status of " & Chr$(34) & "Incomplete." & Chr$(34)
+        ' Chr(34) puts double quotes around the word Incomplete in the message.
+        sMsg = "This category will be set to a status of " & Chr(34) & "Incomplete." & Chr(34)
 
         ' For every section except "D" the two flags come from GetMoopType. For "D" they come from
         ' the plan's own out-of-pocket type fields and inPlanType.

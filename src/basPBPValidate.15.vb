@@ -287,7 +287,7 @@ err_handler:
 
 
         'part B
-        Dim clsB14b As New clsB14(category.B14b)
+        Dim clsB14b As New clsB14(c.B14b)
         ' Subsections b and d share clsB14 and are told apart by category. Subsections c and e
         ' have their own classes.
         clsB14b.ValidateCostSharing(locvars, ErrorCollection, section)
@@ -298,7 +298,7 @@ err_handler:
         clsB14c.ValidateCostSharing(locvars, ErrorCollection, section)
 
         'part d
-        Dim clsB14d As New clsB14(category.B14d)
+        Dim clsB14d As New clsB14(c.B14d)
         clsB14d.ValidateCostSharing(locvars, ErrorCollection, section)
 
         'part E
@@ -426,12 +426,12 @@ err_handler:
 
         If plansNotApplicableForVbidB15 Then
             'Only edit for Non-VBID plan
-            clsB15.ValidateLimitCoins(20, locvars, ErrorCollection, ID(category.B15_1))
-            clsB15.ValidateLimitCopay(cMOOPCostLimit_B15_DrugsChemo_Amt_ManVol, locvars, ErrorCollection, ID(category.B15_1))
+            clsB15.ValidateLimitCoins(20, locvars, ErrorCollection, ID(c.B15_1))
+            clsB15.ValidateLimitCopay(cMOOPCostLimit_B15_DrugsChemo_Amt_ManVol, locvars, ErrorCollection, ID(c.B15_1))
 
 
-            clsB15.ValidateLimitCoins(20, locvars, ErrorCollection, ID(category.B15_2))
-            clsB15.ValidateLimitCopay(50, locvars, ErrorCollection, ID(category.B15_2))
+            clsB15.ValidateLimitCoins(20, locvars, ErrorCollection, ID(c.B15_2))
+            clsB15.ValidateLimitCopay(50, locvars, ErrorCollection, ID(c.B15_2))
         End If
 
         If isMMP(locCplan) Then

@@ -247,7 +247,7 @@ error_description:
         Return Nothing
     End Function
 
-    Private Function Validate_Interval_BegEnd_Fields(ByVal locvars As Collection, ByRef validate_interval_collection As Collection, ByRef ErrorCollection As Collection, ByRef InMinBegValue As String, ByRef InMaxEndValue As String, ByRef inBenefitTypeStr As String, ByRef inIntervalTypeStr As String) As Boolean
+    Private Function Validate_Interval_BegEnd_Fields(ByVal locvars As Collection, ByRef validate_interval_collection As Collection, ByRef ErrorCollection As Collection, ByRef InMinBegValue As String, Optional ByRef InMaxEndValue As String = Nothing, Optional ByRef inBenefitTypeStr As String = Nothing, Optional ByRef inIntervalTypeStr As String = Nothing) As Boolean
         'Created 02-01-2004
         'Purpose is to loop through all the fields sent in collection to validate that begin and end intervals
         'follow one another.

@@ -5,6 +5,7 @@ Imports System.Reflection
 Imports System.Data.SqlClient
 
 Partial Module basPBPValidate
+    Private Const nz As String = ""
 
     ''' <summary>
     ''' Copies each Medicare cost-sharing field into its matching non-Medicare field, but only after

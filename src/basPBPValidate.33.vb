@@ -423,13 +423,13 @@ Partial Module basPBPValidate
             Dim hip_hi As String = Nothing
             ' The pbpB15 value is cached under this key after the first read. When pbpB15 has no
             ' row, nothing is cached and hip_hi stays Nothing, so the query runs again next time.
-            If publicData.Contains(CacheLookup.VARVALUE, {3268}) Then
+            If publicData.Contains(CacheLookup.VARVALUE, "3268") Then
                 hip_hi = publicData(CacheLookup.VARVALUE)(3268)
             Else
                 Using ds As DataSet = OpenRecordset($"select MRX_B_HI_YN  from pbpB15 where QID = '{GetValidateValue("QID")}'", de_public.public_de_dataconn)
                     If ds.Tables("BASE").Rows.Count > 0 Then
                         hip_hi = Trim(ds.Tables("BASE").Rows(0)("MRX_B_HI_YN") & "")
-                        publicData.Add(hip_hi, CacheLookup.VARVALUE, {3268})
+                        publicData.Add(hip_hi, CacheLookup.VARVALUE, "3268")
                     End If
                 End Using
             End If

@@ -36,7 +36,7 @@ Partial Module basPBPValidate
         Dim CostVal3 As String = Nothing
 
         Try
-            db = Transaction.OpenRecordset(sql, PublicDeclares.public_de_vbidconn, Nothing)
+            db = Transaction.OpenRecordset(sql, PublicDeclares.de_public.public_de_vbidconn, Nothing)
             If db.Tables("BASE").Rows.Count > 0 Then
                 If bChkCostShare = True Then
                     ValidateB19a_GetCostSharingFields("COINS", lCostCat, lCostNCat)
@@ -55,7 +55,7 @@ Partial Module basPBPValidate
                 If bChkDeduct = True Then
                     scKey = Nothing
                     'to differentiate PPO OOP max from Section B19 deductible
-                    If InStr(";04;31;44;47;", ";" & PublicDeclares.plan_type & ";") > 0 Then
+                    If InStr(";04;31;44;47;", ";" & PublicDeclares.de_public.plan_type & ";") > 0 Then
                         ValidateB19a_GetCostSharingFields("DEDUCT_PPO", lDeductCat, lDeductNCat)
                         scKey = "PPO_DEDUCT"
                     Else
@@ -111,8 +111,8 @@ Partial Module basPBPValidate
                                 If lCostNCat(iCol).PartCCatID.Contains(inSection) Or inSection.Contains("B19") Then
                                     If lCostNCat(iCol).PartCCatID.Contains("16a") AndAlso lCostNCat(iCol).fieldString.ToString.Contains(",") Then
                                         strParts = Split(lCostNCat(iCol).fieldString, ",")
-                                        CostVal1 = Trim(Transaction.GetScalar(strParts(0), PBPDataConn, PublicDeclares.GenericWhere))
-                                        CostVal2 = Trim(Transaction.GetScalar(strParts(1), PBPDataConn, PublicDeclares.GenericWhere))
+                                        CostVal1 = Trim(Transaction.GetScalar(strParts(0), PBPDataConn, PublicDeclares.de_public.GenericWhere))
+                                        CostVal2 = Trim(Transaction.GetScalar(strParts(1), PBPDataConn, PublicDeclares.de_public.GenericWhere))
                                         CostVal3 = Trim(lCostNCat(iCol).PartCVal)
 
                                         'CHECK VALUES
@@ -203,7 +203,7 @@ Partial Module basPBPValidate
                                     '----------------------------'
                                     'Copay Part C vs. Section B 19a copay for Emergency/Post-stabilization & Urgency Care
                                     If inSection.Contains("B19") Then
-                                        If isCostPlan(PublicDeclares.plan_type) = False Then
+                                        If isCostPlan(PublicDeclares.de_public.plan_type) = False Then
                                             If lCopayCat(iCol).B19aField = "PBP_B19A_COPAY_EMERG_MAX" Then
                                                 'Existing code in error checking has issue with setValue and if statement. If called by Cost or MSA, throws null error.
                                                 If Val(rsBen.Tables("BASE").Rows(0).Item(lCopayCat(iCol).B19aField) & vbNullString) <> vbNullString Then
@@ -225,7 +225,7 @@ Partial Module basPBPValidate
                                                 End If
 
                                             ElseIf lCopayCat(iCol).B19aField = "PBP_B19A_COPAY_URGENT_MAX" Then 'Check values in Section B19a only since we have separate fields for Section B and Part C.
-                                                If isCostPlan(PublicDeclares.plan_type) = False Then
+                                                If isCostPlan(PublicDeclares.de_public.plan_type) = False Then
                                                     If Val(rsBen.Tables("BASE").Rows(0).Item(lCopayCat(iCol).B19aField) & vbNullString) > 65 Then
                                                         Fill_Warn_Array(locvars, lCopayCat(iCol).B19aField, sErr.Replace("[XXX_PackageNum_XXX]", "19a - Package " & strPkgNum) & " - The copay for B4b: Urgently Needed Services cannot be greater than $" & cMOOPCostLimit_B4b_Urgent_Amt_ManVol, errormsgtype, ErrorCollection, "19a - Package " & strPkgNum)
                                                         strDesc = "YES" 'Make sure the status is updated when errors are found.
@@ -246,8 +246,8 @@ Partial Module basPBPValidate
                                 If lCopayNCat(iCol).PartCCatID.Contains(inSection) Or inSection.Contains("B19") Then
                                     If lCopayNCat(iCol).PartCCatID.Contains("16a") AndAlso lCopayNCat(iCol).fieldString.Contains(",") Then
                                         strParts = Split(lCopayNCat(iCol).fieldString, ",")
-                                        CostVal1 = Trim(Transaction.GetScalar(strParts(0), PBPDataConn, PublicDeclares.GenericWhere))
-                                        CostVal2 = Trim(Transaction.GetScalar(strParts(1), PBPDataConn, PublicDeclares.GenericWhere))
+                                        CostVal1 = Trim(Transaction.GetScalar(strParts(0), PBPDataConn, PublicDeclares.de_public.GenericWhere))
+                                        CostVal2 = Trim(Transaction.GetScalar(strParts(1), PBPDataConn, PublicDeclares.de_public.GenericWhere))
                                         CostVal3 = Trim(lCopayNCat(iCol).PartCVal)
 
                                         'CHECK VALUES
@@ -331,7 +331,7 @@ Partial Module basPBPValidate
                             End If
                         Next
 
-                        If InStr(";04;31;44;47;", ";" & PublicDeclares.plan_type & ";") > 0 Then
+                        If InStr(";04;31;44;47;", ";" & PublicDeclares.de_public.plan_type & ";") > 0 Then
                             For iCol = 0 To lDeductNCat.Count - 1
                                 If Trim(lDeductNCat(iCol).PartCField) = "Not Applicable" Then Continue For
 
@@ -358,8 +358,8 @@ Partial Module basPBPValidate
 
             If strDesc = "YES" Then
                 If Not inSection.Contains("B19") Then
-                    Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", " qid = '" + Replace(PublicDeclares.public_de_squishid, "'", "''") + "' and status_B19 = '3' ", "STATUS_B19", "2")
-                    Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", " qid = '" + Replace(PublicDeclares.public_de_squishid, "'", "''") + "' and status_a = '4' ", "STATUS_A", "3")
+                    Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", " qid = '" + Replace(PublicDeclares.de_public.public_de_squishid, "'", "''") + "' and status_B19 = '3' ", "STATUS_B19", "2")
+                    Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", " qid = '" + Replace(PublicDeclares.de_public.public_de_squishid, "'", "''") + "' and status_a = '4' ", "STATUS_A", "3")
                 End If
             End If
         Catch

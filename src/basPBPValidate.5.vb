@@ -117,7 +117,7 @@ Partial Module basPBPValidate
                     Fill_Warn_Array(locvars, "PBP_A_TIER_NMC_BENDESC_CATS", "Category 18b1: Hearing Aids (All Types) is selected in the Non-Medicare-covered Tiering picklist with one or more of the other benefits in category 18: Hearing Aids though they cannot be offered in conjunction. Please de-select the benefit or benefits that are not offered.", errormsgtype, ErrorCollection, Nothing)
                 End If
 
-                If Trim(.Item("PBP_A_SPECIAL_NEED_PLAN_TYPE").ToString) = "4" And InStr(sectionAtier, basCategoryLookup.ID(basCategoryLookup.cats.B14c5)) > 0 Then
+                If Trim(.Item("PBP_A_SPECIAL_NEED_PLAN_TYPE").ToString) = "4" And InStr(sectionAtier, basCategoryLookup.ID(basCategoryLookup.c.B14c5)) > 0 Then
                     Fill_Warn_Array(locvars, "PBP_A_TIER_NMC_BENDESC_CATS", "C-SNP plans cannot offer 14c5: Enhanced Disease Management. Please de-select it from the Non-Medicare-covered Tiering picklist.", errormsgtype, ErrorCollection, Nothing)
                 End If
             End With

@@ -4,7 +4,7 @@ Partial Module basPBPValidate
     ''' Builds one error entry from a warning and appends it to ErrorCollection. locwarnstring is
     ''' ByRef, so the caller's string comes back trimmed.
     ''' </summary>
-    Public Sub Fill_Warn_Array(ByVal ValidatevarCollection As Collection, ByVal item_name As Object, ByRef locwarnstring As String, ByRef locwarntype As String, ByRef ErrorCollection As Collection, ByRef locquestion As String)
+    Public Sub Fill_Warn_Array(ByVal ValidatevarCollection As Collection, Optional ByVal item_name As Object = Nothing, Optional ByRef locwarnstring As String = Nothing, Optional ByRef locwarntype As String = Nothing, Optional ByRef ErrorCollection As Collection = Nothing, Optional ByRef locquestion As String = Nothing)
         On Error GoTo Err_Handler
         Dim mydatasetq As DataSet
         Dim myerrorobject As New clserror

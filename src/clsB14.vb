@@ -1,3 +1,4 @@
+Imports PBP2022.basAllVars.v
 Public Class clsB14
     Inherits clsBaseCategory
 

@@ -1,3 +1,4 @@
+Imports PBP2022.basAllVars.v
 ''' <summary>
 ''' Part B drug category using the MRX_B fields, with chemotherapy and all-other-drug subcategories.
 ''' No enhanced-benefit order is set.

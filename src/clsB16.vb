@@ -1,3 +1,4 @@
+Imports PBP2022.basAllVars.v
 ''' <summary>
 ''' Dental category. B16a and B16b build different subcategory sets; other section values add
 ''' nothing.

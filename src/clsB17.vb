@@ -1,3 +1,4 @@
+Imports PBP2022.basAllVars.v
 ''' <summary>
 ''' Vision category. Section B17a or B17b selects the subcategory set; other values add nothing.
 ''' </summary>

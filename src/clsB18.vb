@@ -1,3 +1,4 @@
+Imports PBP2022.basAllVars.v
 ''' <summary>
 ''' Hearing category. The section argument picks B18a or B18b; any other value leaves no
 ''' subcategories and no notes field.

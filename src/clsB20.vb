@@ -1,3 +1,4 @@
+Imports PBP2022.basAllVars.v
 ''' <summary>
 ''' Two Part B drug subcategories identified by title only; neither sets a category enum or an
 ''' enhanced-benefit order.

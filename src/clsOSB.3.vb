@@ -278,10 +278,10 @@ PROC_ERR:
                                 locbasecategory = Replace(SectD_InputFieldInfo.CategoryID(Loci), ";", "")
                                 Dim FirstNum As String = ""
                                 SectD_StepUpTable = GetStepUp_TableName(locbasecategory, FirstNum)
-                                Dim TxType As Integer = TransactionExecute(de_public.public_de_dataconn, "DELETE FROM " & SectD_StepUpTable & SectD_Condition & " AND PBP_D_OPT_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'")
+                                TransactionExecute(de_public.public_de_dataconn, "DELETE FROM " & SectD_StepUpTable & SectD_Condition & " AND PBP_D_OPT_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'")
 
                                 SectDOON_Condition = " and PBP_D_OPT_OON_CAT_ID = '" & Replace(SectD_InputFieldInfo.CategoryID(Loci), ";", "") & "'"
-                                TxType = TransactionExecute(de_public.public_de_dataconn, "DELETE FROM " & PBPOONTable & SectD_Condition & SectDOON_Condition & " AND PBP_D_OPT_OON_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'")
+                                TransactionExecute(de_public.public_de_dataconn, "DELETE FROM " & PBPOONTable & SectD_Condition & SectDOON_Condition & " AND PBP_D_OPT_OON_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'")
                             End If
                         End If
                     Next Loci
@@ -293,7 +293,7 @@ PROC_ERR:
                         ' DisplayWarn.
                         If ((SectD_OSB = Nothing) Or (SectD_OSB = ";")) And (.Item("PBP_D_OPT_OTHER_BENEFITS") & Nothing = Nothing) Then
                             OSBRecCnt2 = OSBRecCnt2 + 1
-                            Dim TxType As Integer = TransactionExecute(de_public.public_de_dataconn, "DELETE FROM " & pbpAMOTable & SectD_Condition & " AND PBP_D_OPT_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'")
+                            TransactionExecute(de_public.public_de_dataconn, "DELETE FROM " & pbpAMOTable & SectD_Condition & " AND PBP_D_OPT_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'")
                         Else
                             'Strip off first character if it is a ';'
                             SectD_OSB = Mid(SectD_OSB, 2, Len(SectD_OSB))

@@ -1,13 +1,13 @@
 Partial Public Class frmPBPManagement
     Inherits System.Windows.Forms.Form
 
-    Private Sub frmPBPManagement_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmPBPManagement_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ExitPBP()
     End Sub
-    Private Sub frmPBPManagement_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs)
+    Private Sub frmPBPManagement_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
         GetGeneralHelpNew(Me.ParentForm, "Documents/planbenefitpackagepbp.htm")
     End Sub
-    Private Sub frmPBPManagement_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmPBPManagement_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Any failing step here is skipped and the rest still runs, so the notices appear even if
         ' the refresh fails.
         On Error Resume Next

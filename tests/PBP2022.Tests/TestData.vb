@@ -1,0 +1,37 @@
+Imports System.Diagnostics
+
+''' <summary>
+''' Builds the program's databases from src/Data/*.sql into a new temporary folder and points
+''' the program's connections (dictionary and DataPath) there.
+''' </summary>
+Public Module TestData
+
+    Public Function NewDataFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "pbptest_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim scripts As String = Path.Combine(SourceFolder(), "Data")
+        For Each script As String In Directory.GetFiles(scripts, "*.sql")
+            Dim database As String = Path.Combine(folder, Path.GetFileNameWithoutExtension(script))
+            Dim info As New ProcessStartInfo("sqlite3", "-bail """ & database & """") With {
+                .UseShellExecute = False, .RedirectStandardInput = True}
+            Using p As Process = Process.Start(info)
+                p.StandardInput.Write(File.ReadAllText(script))
+                p.StandardInput.Close()
+                p.WaitForExit()
+            End Using
+        Next
+        PBP2022.My.Settings.DataPath = folder & "\"
+        PBP2022.basPBPShare.PBPDictConn = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & folder & "\pbpdict2022.mdb"
+        PBP2022.basMain.SetDataConnVars()
+        Return folder
+    End Function
+
+    Public Function SourceFolder() As String
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(dir, "src", "Data"))
+            dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+        Loop
+        Return Path.Combine(dir, "src")
+    End Function
+
+End Module
