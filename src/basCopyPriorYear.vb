@@ -1507,12 +1507,12 @@ Exit0:
                     Transaction.TransactionExecute(PBPDataConn, locupdatestr)
                 End If
 
-                locsql = "select * from " & tablename & " where qid='" & SqlText(qidto) & "' " & " " & locsql
+                locupdatestr = "select * from " & tablename & " where qid='" & SqlText(qidto) & "' " & " " & locsql
 
                 If tablename.Contains("VBID") Then
-                    rs_current = Transaction.OpenRecordsetNew(locsql, VBIDDataConn)
+                    rs_current = Transaction.OpenRecordsetNew(locupdatestr, VBIDDataConn)
                 Else
-                    rs_current = Transaction.OpenRecordsetNew(locsql, PBPDataConn)
+                    rs_current = Transaction.OpenRecordsetNew(locupdatestr, PBPDataConn)
                 End If
 
 

@@ -160,7 +160,7 @@ Module basMain
                     ' Only the first PBP2022IE_ ZIP found in the startup folder is imported.
                     ' tmpfiles was read at the start of Main.
                     If InStr(UCase(tmpFile), "PBP2022IE_") > 0 And InStr(UCase(tmpFile), ".ZIP") > 0 Then
-                        UnzipFile(tmpFile, False, QualifyPath(Application.StartupPath))
+                        ImportPlans(tmpFile, QualifyPath(Path.GetTempPath() & "PBP2022IE"))
                         ' The package is kept as .OLD and then removed, so it is not imported
                         ' again.
                         My.Computer.FileSystem.CopyFile(tmpFile, Mid$(tmpFile, 1, Len(tmpFile) - 4) & ".OLD", True)
@@ -799,7 +799,7 @@ ERROR_HANDLER:
             End If
             ' The new plans file starts as a copy of Empty.MDB and overwrites any NEWPLANS2022.MDB
             ' left from an earlier run.
-            My.Computer.FileSystem.CopyFile(idata & "Empty.MDB", idata & "newPLANS2022.MDB", True)
+            My.Computer.FileSystem.CopyFile(idata & "Empty.MDB", idata & "NEWPLANS2022.MDB", True)
             ' From here on, errors report the stage being processed. Before this point,
             ' ERROR_HANDLER3 shows only the general message.
             On Error GoTo ERROR_HANDLER
@@ -1006,7 +1006,7 @@ ERROR_HANDLER3:
     End Sub
 
     Private Function GetAllUpdateFiles(fullPath As String) As List(Of String)
-        Return Directory.GetFiles(fullPath).ToList()
+        Return Directory.GetFiles(fullPath).Select(Function(f) fullPath & Path.GetFileName(f)).ToList()
     End Function
 
     Private Function GetUpdateFiles(currentDbVersion As String) As List(Of String)

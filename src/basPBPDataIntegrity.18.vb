@@ -22,7 +22,7 @@ Partial Module basPBPDataIntegrity
             For m = 0 To mds.Tables("BASE").Rows.Count - 1
                 fname = mds.Tables("BASE").Rows(m).Item("fieldname") & ""
                 If (InStr(fname, "_AUTH") > 0 Or InStr(fname, "_REFER") > 0 Or InStr(fname & "_", "_REF_") > 0) And InStr(fname, "_LBL") = 0 Then
-                    Transaction.TransactionExecute(PBPDataConn, "UPDATE " & mds.Tables("BASE").Rows(m).Item("pcfile") & " SET " & fname & "=null where qid='" & locQID & "'")
+                    Transaction.TransactionExecute(If(InStr(mds.Tables("BASE").Rows(m).Item("pcfile") & "", "VBID") > 0, VBIDDataConn, PBPDataConn), "UPDATE " & mds.Tables("BASE").Rows(m).Item("pcfile") & " SET " & fname & "=null where qid='" & locQID & "'")
                 End If
             Next
             mds.Dispose()

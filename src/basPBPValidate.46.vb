@@ -109,7 +109,10 @@ Partial Module basPBPValidate
             If checkcat = "" Then Continue For
             Dim fields() As String = Nothing
             ' A single 14c benefit has its own field; a whole category has the list GetOSBFields gives.
-            If B14cAmoDict.ContainsKey("B" & UCase(checkcat)) Then
+            If checkcat = "3" Then
+                ' GetOSBFields lists only the parts of category 3; its four benefits, as the Mandatory check has them.
+                fields = New String() {"PBP_B3_BENDESC_AMO_CRS", "PBP_B3_BENDESC_AMO_ICRS", "PBP_B3_BENDESC_AMO_PRS", "PBP_B3_BENDESC_AMO_SETPAD"}
+            ElseIf B14cAmoDict.ContainsKey("B" & UCase(checkcat)) Then
                 fields = New String() {B14cAmoDict("B" & UCase(checkcat))}
             Else
                 DataEntryOSBObject.GetOSBFields(checkcat, fields, bencov)

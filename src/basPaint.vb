@@ -40,12 +40,14 @@ Module basPaint
         Dim group As Object
         Dim maxright As Integer, maxbottom As Integer
         Dim fontsize As Single = de_public.newfontsize
+        ' Tops count from below the form's button panel.
+        Dim headertop As Integer = If(TypeOf DEform Is frmdataentry, CType(DEform, frmdataentry).Panel1.Bottom, 0)
 
         VarControlArray = New ControlArray(DEform)
         For i = 1 To Varcollection.Count
             sv = Varcollection(i)
             key = Trim(If(custom, sv.fieldname_display, sv.fieldname))
-            ctltop = sv.top
+            ctltop = sv.top + headertop
             ctlheight = If(sv.height > 0, sv.height, -1)
 
             If Val(sv.edittype) = 4 Or Val(sv.edittype) = 21 Then

@@ -225,7 +225,7 @@ ErrorHandler:
         Dim dblProgress As Integer = Nothing
         Dim locTable As String = Nothing
         Dim locFile As String = Nothing
-        Dim inArray() As String = System.IO.Directory.GetFiles(My.Settings.ImpExpPath, "*.zip", System.IO.SearchOption.TopDirectoryOnly)
+        Dim inArray() As String = System.IO.Directory.GetFiles(My.Settings.ImpExpPath, "*", System.IO.SearchOption.TopDirectoryOnly)
         Dim objDS As DataSet = Nothing
         Dim objConn As System.Data.OleDb.OleDbConnection
         Dim columnRestrictions(3) As String
@@ -406,7 +406,7 @@ ErrorHandler:
         Dim strHistoryConn As String = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & Share.QualifyPath(path) & "pbp2022.mdb"
         Dim locTable As String = Nothing
         Dim locFile As String = Nothing
-        Dim inArray() As String = System.IO.Directory.GetFiles(System.Windows.Forms.Application.StartupPath, "*.zip", System.IO.SearchOption.TopDirectoryOnly)
+        Dim inArray() As String = System.IO.Directory.GetFiles(System.Windows.Forms.Application.StartupPath, "*", System.IO.SearchOption.TopDirectoryOnly)
         Dim objDS As DataSet = Nothing
         Dim objConn As System.Data.OleDb.OleDbConnection
         Dim columnRestrictions(3) As String

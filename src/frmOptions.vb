@@ -1,7 +1,7 @@
 Public Class frmOptions
 
     Private Sub frmOptions_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested
-
+        GetGeneralHelpNew(Me.ParentForm, "Documents/userpreferences.htm")
     End Sub
 
     Private Sub frmOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -16,7 +16,7 @@ Partial Public Class frmPBPManagement
         HideButtons()
     End Sub
 
-    Private Function Get_Status_BCD(ByVal status_code As String) As String
+    Friend Shared Function Get_Status_BCD(ByVal status_code As String) As String
         Select Case Trim(status_code)
             Case "1"
                 Return "New"
@@ -72,12 +72,12 @@ Partial Public Class frmPBPManagement
         Me.Close()
     End Sub
 
-    Private Sub ToolStripButton_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseEnter
-        CType(sender, ToolStripItem).ForeColor = Color.White
+    Private Sub ExitButton_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseEnter
+        ExitButton.ForeColor = Color.White
     End Sub
 
-    Private Sub ToolStripButton_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave
-        CType(sender, ToolStripItem).ForeColor = Color.Black
+    Private Sub ExitButton_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave
+        ExitButton.ForeColor = Color.Black
     End Sub
 
     ''' <summary>
@@ -97,6 +97,8 @@ Partial Public Class frmPBPManagement
         Dim worker As System.ComponentModel.BackgroundWorker = CType(sender, System.ComponentModel.BackgroundWorker)
         If TypeOf e.Argument Is clsPlanSynchArgs Then
             e.Result = SynchWithPBPPlans(CType(e.Argument, clsPlanSynchArgs), worker)
+        ElseIf TypeOf e.Argument Is clsXMLReportArgs Then
+            e.Result = GenerateXMLDataReport(CType(e.Argument, clsXMLReportArgs), worker, e)
         End If
     End Sub
 
@@ -107,8 +109,10 @@ Partial Public Class frmPBPManagement
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         ToolStripProgressBar1.Visible = False
-        ToolStripStatusLabel1.Text = ""
+        ToolStripStatusLabel1.Text = "Ready"
         RefreshScreen()
+        ' The PBP XML report hands back its message and the file's path.
+        If e.Error Is Nothing AndAlso Not e.Cancelled AndAlso TypeOf e.Result Is Collection AndAlso e.Result.Count = 2 AndAlso TypeOf e.Result(1) Is String Then FuOKMsgBox(e.Result(1) & e.Result(2))
     End Sub
 
     ''' <summary>

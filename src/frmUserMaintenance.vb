@@ -8,14 +8,18 @@ Public Class frmUserMaintenance
             ' Not binds looser than Is, so the close is cancelled whenever When_You_Cannot_Cancel
             ' holds a value. The form is then only hidden and the instance is kept. When it is
             ' Nothing the close goes ahead.
+#If SQLDB Then
             e.Cancel = Not When_You_Cannot_Cancel Is Nothing
+#End If
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub frmUserMaintenance_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
+#If SQLDB Then
             pnlBlockShapeColor(pnlbottom)
+#End If
 
             cPrevEditValueUsers = Nothing
 
@@ -82,6 +86,7 @@ Public Class frmUserMaintenance
                 Dim connStr As String = ""
                 Dim oleDBConnectString As String = ""
 
+#If SQLDB Then
                 makeOleDbConnectionString(oleDBConnectString)
                 Dim dbSoft As New dbaccesshelper.cZalroRoDBFunctionsClass(bIsUsingDrarara, oleDBConnectString)
 
@@ -94,6 +99,18 @@ Public Class frmUserMaintenance
                                      "where id = " & sqlNumber(iUserID)
 
                 dbSoft.runNoQuerySQL(sSQL, connStr)
+#Else
+                ' A row with no saved name is a new user; a renamed Super User is renamed everywhere.
+                If sActionName = "" Then
+                    If UserExists(sUID) Then
+                        MyErrorBox("User " & sUID & " already exists.")
+                    Else
+                        AddNewUser(sUID, "U")
+                    End If
+                ElseIf sActionName <> sUID And bIsAdmin Then
+                    UpdateSuperUser(sActionName, sUID)
+                End If
+#End If
             Next
 
         Catch ex As Exception
@@ -101,7 +118,9 @@ Public Class frmUserMaintenance
             ShowErrorMsgBox(ex, st)
         End Try
 
+#If SQLDB Then
         pnlblockColorProperty(pnlbottom)
+#End If
 
         Me.Cursor = Cursors.Default
         ' The form hides even if an update threw.
@@ -123,6 +142,12 @@ Public Class frmUserMaintenance
 
                 gdbsoft.runNoQuerySQL(sQuery, ostrConnect)
             Next
+#Else
+            For Each row As DataGridViewRow In dgvUsers.SelectedRows
+                Dim sMsg As String = Nothing
+                If Not DeleteUser(row.Cells("ActionName").Value & "", sMsg) Then MyErrorBox(sMsg)
+            Next
+            FillUsersListView()
 #End If
 
             ' Without the SQLDB symbol, nothing is deleted. The button only enables Save and marks
@@ -135,7 +160,9 @@ Public Class frmUserMaintenance
             ShowErrorMsgBox(ex, st)
         End Try
 
+#If SQLDB Then
         pnlblockColorProperty(pnlbottom)
+#End If
 
     End Sub
 
@@ -161,18 +188,25 @@ Public Class frmUserMaintenance
             ShowErrorMsgBox(ex, st)
         End Try
 
+#If SQLDB Then
         pnlblockColorProperty(pnlbottom)
+#End If
 
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         cancelUser = True
+#If SQLDB Then
         pnlblockColorProperty(pnlbottom)
+#End If
         Me.Hide()
 
     End Sub
 
     Private cPrevEditValueUsers As String
+    Private cancelUser As Boolean
+    Private _bWasChangeMade As Boolean
+    Private _iChangeCount As Integer
     Private Sub dgvUsers_CellBeginEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvUsers.CellBeginEdit
         Try
             With dgvUsers
@@ -182,7 +216,9 @@ Public Class frmUserMaintenance
                 cPrevEditValueUsers = .Rows(rowIndex).Cells(columnIndex).Value
             End With
 
+#If SQLDB Then
             pnlUncheckShapeColor(pnlbottom)
+#End If
 
         Catch ex As Exception
             Dim st As New StackTrace(New StackFrame(True))
@@ -214,7 +250,7 @@ Public Class frmUserMaintenance
                 ' counted as a change.
                 If cPrevEditValueUsers <> sCurrEditValueUsers Then
 
-                    If Not AuditTblUsers(row, e.RowIndex) Then
+                    If UserExists(sCurrEditValueUsers) Then
                         'validation failed
                     Else
                         _bWasChangeMade = True
@@ -230,7 +266,9 @@ Public Class frmUserMaintenance
             ShowErrorMsgBox(ex, st)
         End Try
 
+#If SQLDB Then
         pnlblockColorProperty(pnlbottom)
+#End If
     End Sub
 
     Private Sub dgvUsers_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvUsers.DataError
@@ -244,6 +282,7 @@ Public Class frmUserMaintenance
             ' cancel are ignored.
             If cancelUser Then Exit Sub
 
+#If SQLDB Then
             With dgvUsers
                 Dim rowIndex As Integer = e.RowIndex
                 Dim columnIndex As Integer = e.ColumnIndex
@@ -300,6 +339,7 @@ Public Class frmUserMaintenance
             btnSave.Enabled = True
 
             bSaved = bTrue
+#End If
 
 
         Catch
@@ -315,9 +355,9 @@ Public Class frmUserMaintenance
             dgvUsers.Rows.Clear()
 
             'fill listview
-            Dim sSQL As String = "SELECT * from tblUsers ORDER BY UID"
+            Dim sSQL As String = "SELECT * FROM [user] ORDER BY username"
 
-            ds = getMdbDataset(sSQL)
+            ds = OpenRecordset(sSQL, PBPDataConn)
 
             With dgvUsers
                 Dim bAdmin As Boolean
@@ -328,7 +368,7 @@ Public Class frmUserMaintenance
                 ' Unlike the save path, a flag that can't be read loads as True.
                 For Each row As DataRow In ds.Tables(0).Rows
                     Try
-                        bReader = row.Item("isReader")
+                        bReader = row.Item("isinuse") & "" = "*"
                     Catch
                         bReader = True
                     End Try
@@ -340,7 +380,7 @@ Public Class frmUserMaintenance
                     End Try
 
                     Try
-                        bAdmin = row.Item("isAdministrator")
+                        bAdmin = row.Item("access") & "" = "S"
 
                     Catch
                         bAdmin = True
@@ -349,8 +389,8 @@ Public Class frmUserMaintenance
                     ' Five slots, 0 to 4, in column order: activename, UID, administrator, reader,
                     ' writer. The flags are stored as the strings "True" or "False".
                     Dim sRow(4) As String
-                    sRow(0) = row.Item("activename")
-                    sRow(1) = row.Item("UID")
+                    sRow(0) = row.Item("username")
+                    sRow(1) = row.Item("username")
                     sRow(2) = bAdmin
                     sRow(3) = bReader
                     sRow(4) = bWriter
@@ -363,6 +403,24 @@ Public Class frmUserMaintenance
             Dim st As New StackTrace(New StackFrame(True))
             ShowErrorMsgBox(ex, st)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Clears the selected user's logged-in flag and the open flags of the user's plans.
+    ''' </summary>
+    Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
+        For Each row As DataGridViewRow In dgvUsers.SelectedRows
+            ResetLogInStatus(row.Cells("ActionName").Value & "")
+        Next
+        FillUsersListView()
+    End Sub
+
+    Private Sub ShowErrorMsgBox(ByVal ex As Exception, ByVal st As StackTrace)
+        Share.MsgBox(ex.Message)
+    End Sub
+
+    Private Sub MyErrorBox(ByVal msg As String)
+        Share.MsgBox(msg)
     End Sub
 
 End Class

@@ -870,7 +870,7 @@ EXIT_SUB:
             DialogResult = MyPrintDialog.ShowDialog ' Display the printer dialog window
 
             ' If we press "OK", Then print the selected document
-            If DialogResult Then
+            If DialogResult = System.Windows.Forms.DialogResult.OK Then
                 PrintForm1.PrinterSettings = MyPrintDialog.PrinterSettings
                 ' Pause keeps processing messages for 3 seconds, so the form can repaint where the
                 ' dialog covered it before the client area is printed. Errors while printing are

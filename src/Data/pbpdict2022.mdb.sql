@@ -4097,26 +4097,26 @@ CREATE TABLE screenlevel_xwalktest(screensetname TEXT COLLATE NOCASE NOT NULL, s
  fieldtitle TEXT, section TEXT, Help TEXT);
 INSERT INTO screensets(screensetname,listtitle,statusvar,"order") VALUES
 ('WKSHTA','Section A','status_a',0),
-('WKSHTB1','Inpatient Hospital','status_b1',1),
-('WKSHTB2','Skilled Nursing Facility (SNF)','status_b2',2),
-('WKSHTB3','Cardiac and Pulmonary Rehabilitation Services','status_b3',3),
-('WKSHTB4','Emergency/Urgently Needed Services','status_b4',4),
-('WKSHTB5','Partial Hospitalization','status_b5',5),
-('WKSHTB6','Home Health Services','status_b6',6),
-('WKSHTB7','Health Care Professional Services','status_b7',7),
-('WKSHTB8','Diagnostic Procedures/Tests/Lab and Radiological Services','status_b8',8),
-('WKSHTB9','Outpatient Services','status_b9',9),
-('WKSHTB10','Ambulance/Transportation Services','status_b10',10),
-('WKSHTB11','DME, Prosthetics and Diabetic Supplies','status_b11',11),
-('WKSHTB12','Dialysis Services','status_b12',12),
-('WKSHTB13','Other Supplemental Services','status_b13',13),
-('WKSHTB14','Preventive and Other Defined Supplemental Services','status_b14',14),
-('WKSHTB15','Medicare Part B Rx Drugs','status_b15',15),
-('WKSHTB16','Dental Services','status_b16',16),
-('WKSHTB17','Eye Exams/Eyewear','status_b17',17),
-('WKSHTB18','Hearing Exams/Hearing Aids','status_b18',18),
-('WKSHTB19','VBID/UF/SSBCI','status_b19',19),
-('WKSHTB20','Prescription Drugs (Cost Plans Only)','status_b20',20),
+('WKSHTB1','01 Inpatient Hospital','status_b1',1),
+('WKSHTB2','02 Skilled Nursing Facility (SNF)','status_b2',2),
+('WKSHTB3','03 Cardiac and Pulmonary Rehabilitation Services','status_b3',3),
+('WKSHTB4','04 Emergency/Urgently Needed Services','status_b4',4),
+('WKSHTB5','05 Partial Hospitalization','status_b5',5),
+('WKSHTB6','06 Home Health Services','status_b6',6),
+('WKSHTB7','07 Health Care Professional Services','status_b7',7),
+('WKSHTB8','08 Diagnostic Procedures/Tests/Lab and Radiological Services','status_b8',8),
+('WKSHTB9','09 Outpatient Services','status_b9',9),
+('WKSHTB10','10 Ambulance/Transportation Services','status_b10',10),
+('WKSHTB11','11 DME, Prosthetics and Diabetic Supplies','status_b11',11),
+('WKSHTB12','12 Dialysis Services','status_b12',12),
+('WKSHTB13','13 Other Supplemental Services','status_b13',13),
+('WKSHTB14','14 Preventive and Other Defined Supplemental Services','status_b14',14),
+('WKSHTB15','15 Medicare Part B Rx Drugs','status_b15',15),
+('WKSHTB16','16 Dental Services','status_b16',16),
+('WKSHTB17','17 Eye Exams/Eyewear','status_b17',17),
+('WKSHTB18','18 Hearing Exams/Hearing Aids','status_b18',18),
+('WKSHTB19','19 VBID/UF/SSBCI','status_b19',19),
+('WKSHTB20','20 Prescription Drugs (Cost Plans Only)','status_b20',20),
 ('WKSHTC','Section C','status_c',21),
 ('SCNSETD','Section D','status_d',22),
 ('MRXSS000','Section Rx','status_rx',23);
@@ -4147,55 +4147,55 @@ INSERT INTO screenlevel_xwalktest(screensetname,screenname,title) VALUES
 ('MRXSS000','rx1','Section Rx');
 INSERT INTO views(screenname,fieldname,"order",top,view_fieldtitle) VALUES
 ('a1','PBP_A_CONTINUE_COSTSHARE_YN',1,10,'Continue cost sharing?'),
-('a1','PBP_A_CONTINUE_COSTSHARE_DESC',2,70,'Description'),
+('a1','PBP_A_CONTINUE_COSTSHARE_DESC',2,110,'Description'),
 ('b1','PBP_B1A_AUTH_YN',1,10,'Authorization required?'),
-('b1','PBP_B1A_NOTES',2,70,'Notes'),
+('b1','PBP_B1A_NOTES',2,110,'Notes'),
 ('b2','PBP_B2_AUTH_YN',1,10,'Authorization required?'),
-('b2','PBP_B2_NOTES',2,70,'Notes'),
+('b2','PBP_B2_NOTES',2,110,'Notes'),
 ('b3','PBP_B3_AUTH_YN',1,10,'Authorization required?'),
-('b3','PBP_B3_NOTES',2,70,'Notes'),
+('b3','PBP_B3_NOTES',2,110,'Notes'),
 ('b4','PBP_B4A_COPAY_YN',1,10,'Copayment?'),
-('b4','PBP_B4A_NOTES',2,70,'Notes'),
+('b4','PBP_B4A_NOTES',2,110,'Notes'),
 ('b5','PBP_B5_DED_YN',1,10,'Deductible?'),
-('b5','PBP_B5_DED_AMT',2,70,'Deductible amount'),
-('b5','PBP_B5_COPAY_YN',3,130,'Copayment?'),
-('b5','PBP_B5_COPAY_MCIA_AMT_MIN',4,190,'Minimum copayment amount'),
-('b5','PBP_B5_COPAY_MCIA_AMT_MAX',5,250,'Maximum copayment amount'),
-('b5','PBP_B5_NOTES',6,310,'Notes'),
+('b5','PBP_B5_DED_AMT',2,110,'Deductible amount'),
+('b5','PBP_B5_COPAY_YN',3,210,'Copayment?'),
+('b5','PBP_B5_COPAY_MCIA_AMT_MIN',4,310,'Minimum copayment amount'),
+('b5','PBP_B5_COPAY_MCIA_AMT_MAX',5,410,'Maximum copayment amount'),
+('b5','PBP_B5_NOTES',6,510,'Notes'),
 ('b6','PBP_B6_AUTH_YN',1,10,'Authorization required?'),
-('b6','PBP_B6_NOTES',2,70,'Notes'),
+('b6','PBP_B6_NOTES',2,110,'Notes'),
 ('b7','PBP_B7A_DED_YN',1,10,'Deductible?'),
-('b7','PBP_B7A_NOTES',2,70,'Notes'),
+('b7','PBP_B7A_NOTES',2,110,'Notes'),
 ('b8','PBP_B8A_AUTH_YN',1,10,'Authorization required?'),
-('b8','PBP_B8A_LAB_NOTES',2,70,'Notes'),
+('b8','PBP_B8A_LAB_NOTES',2,110,'Notes'),
 ('b9','PBP_B9A_DED_YN',1,10,'Deductible?'),
-('b9','PBP_B9A_NOTES',2,70,'Notes'),
+('b9','PBP_B9A_NOTES',2,110,'Notes'),
 ('b10','PBP_B10A_AUTH_YN',1,10,'Authorization required?'),
-('b10','PBP_B10A_NOTES',2,70,'Notes'),
+('b10','PBP_B10A_NOTES',2,110,'Notes'),
 ('b11','PBP_B11A_AUTH_YN',1,10,'Authorization required?'),
-('b11','PBP_B11A_NOTES',2,70,'Notes'),
+('b11','PBP_B11A_NOTES',2,110,'Notes'),
 ('b12','PBP_B12_AUTH_YN',1,10,'Authorization required?'),
-('b12','PBP_B12_NOTES',2,70,'Notes'),
+('b12','PBP_B12_NOTES',2,110,'Notes'),
 ('b13','PBP_B13A_BENDESC_YN',1,10,'Benefit offered?'),
-('b13','PBP_B13A_NOTES',2,70,'Notes'),
+('b13','PBP_B13A_NOTES',2,110,'Notes'),
 ('b14','PBP_B14B_BENDESC_YN',1,10,'Benefit offered?'),
-('b14','PBP_B14B_NOTES',2,70,'Notes'),
+('b14','PBP_B14B_NOTES',2,110,'Notes'),
 ('b15','MRX_B_AUTH_YN',1,10,'Authorization required?'),
-('b15','MRX_B_NOTES',2,70,'Notes'),
+('b15','MRX_B_NOTES',2,110,'Notes'),
 ('b16','PBP_B16A_BENDESC_YN',1,10,'Benefit offered?'),
-('b16','PBP_B16A_NOTES',2,70,'Notes'),
+('b16','PBP_B16A_NOTES',2,110,'Notes'),
 ('b17','PBP_B17A_AUTH_YN',1,10,'Authorization required?'),
-('b17','PBP_B17A_NOTES',2,70,'Notes'),
+('b17','PBP_B17A_NOTES',2,110,'Notes'),
 ('b18','PBP_B18A_AUTH_YN',1,10,'Authorization required?'),
-('b18','PBP_B18A_NOTES',2,70,'Notes'),
+('b18','PBP_B18A_NOTES',2,110,'Notes'),
 ('b19','PBP_B19A_VBD_YN',1,10,'VBD offered?'),
-('b19','PBP_B19A_UF_YN',2,70,'UF offered?'),
+('b19','PBP_B19A_UF_YN',2,110,'UF offered?'),
 ('b20','PBP_B20_AUTH_YN',1,10,'Authorization required?'),
-('b20','PBP_B20_NOTES',2,70,'Notes'),
+('b20','PBP_B20_NOTES',2,110,'Notes'),
 ('c1','PBP_C_POS_AUTH_YN',1,10,'Authorization required?'),
-('c1','PBP_C_POS_NOTES',2,70,'Notes'),
+('c1','PBP_C_POS_NOTES',2,110,'Notes'),
 ('d1','PBP_D_ANN_DEDUCT_YN',1,10,'Annual deductible?'),
-('d1','PBP_D_ANN_DEDUCT_AMT',2,70,'Annual deductible amount'),
+('d1','PBP_D_ANN_DEDUCT_AMT',2,110,'Annual deductible amount'),
 ('rx1','MRX_NOTES',1,10,'Notes');
 UPDATE master SET fieldtitle=(SELECT view_fieldtitle FROM views v WHERE v.fieldname=master.fieldname) WHERE fieldname IN (SELECT fieldname FROM views);
 UPDATE master SET title=fieldtitle WHERE fieldname IN (SELECT fieldname FROM views);
@@ -4256,13 +4256,13 @@ CREATE TABLE plan_submission_lookup(HPMS_PLAN_TYPE TEXT COLLATE NOCASE NOT NULL 
  rx_enh_alt INTEGER NOT NULL DEFAULT 1,
  PARTD_OPTION INTEGER NOT NULL DEFAULT 1,
  d_screens TEXT NOT NULL DEFAULT '1');
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label) VALUES('01','Plan type 01');
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,section_c_pos) VALUES('02','Plan type 02',1);
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label) VALUES('04','Plan type 04');
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,section_c_oon) VALUES('09','Plan type 09',1);
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,section_b20) VALUES('18','Plan type 18',1);
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label) VALUES('19','Plan type 19');
-INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label) VALUES('31','Plan type 31');
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,require_bpt,require_ma_bpt,require_pd_bpt) VALUES('01','Plan type 01',1,1,1);
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,section_c_pos,require_bpt,require_ma_bpt,require_pd_bpt) VALUES('02','Plan type 02',1,1,1,1);
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,require_bpt,require_ma_bpt,require_pd_bpt) VALUES('04','Plan type 04',1,1,1);
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,section_c_oon,require_bpt,require_ma_bpt,require_pd_bpt) VALUES('09','Plan type 09',1,1,1,1);
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,section_b20,require_bpt,require_pd_bpt) VALUES('18','Plan type 18',1,3,1);
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,require_bpt,require_pd_bpt) VALUES('19','Plan type 19',3,1);
+INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label,require_bpt,require_ma_bpt,require_pd_bpt) VALUES('31','Plan type 31',1,1,1);
 INSERT INTO plan_submission_lookup(HPMS_PLAN_TYPE,hpms_plan_type_label) VALUES('48','Plan type 48');
 -- read by the code, no rows needed
 CREATE TABLE master_picklist(category_id TEXT COLLATE NOCASE, category_title TEXT, nmc_category_title TEXT, sort_order INTEGER);
@@ -4274,3 +4274,149 @@ CREATE TABLE prior_year_copy_lookup(id INTEGER PRIMARY KEY, section TEXT COLLATE
  fieldlen INTEGER, fieldlen_old INTEGER, fielddata TEXT, fielddata_old TEXT);
 CREATE TABLE d_opt_sup_help(fieldname TEXT COLLATE NOCASE, Help TEXT);
 CREATE TABLE helplookup(fieldname TEXT COLLATE NOCASE, help TEXT);
+-- Exit (Validate): the Mandatory/Optional answers that clsOSB loads (isamovar); its query lists the
+-- PBPB20 and PBPC tables last, so their fields sort last by id. Fields read only in validators' SQL.
+UPDATE master SET isamovar=-1 WHERE fieldname IN ('PBP_B10B_BENDESC_AMO_AL','PBP_B10B_BENDESC_AMO_PAL','PBP_B13A_BENDESC_AMO','PBP_B13B_BENDESC_AMO','PBP_B13C_BENDESC_AMO','PBP_B13D_BENDESC_AMO','PBP_B13E_BENDESC_AMO','PBP_B13F_BENDESC_AMO','PBP_B13G_BENDESC_AMO','PBP_B14B_BENDESC_RPE_AMO','PBP_B14C_BENDESC_ADCS','PBP_B14C_BENDESC_AMO_AT','PBP_B14C_BENDESC_AMO_BSD','PBP_B14C_BENDESC_AMO_CS','PBP_B14C_BENDESC_AMO_EDM','PBP_B14C_BENDESC_AMO_HEC','PBP_B14C_BENDESC_AMO_IMR','PBP_B14C_BENDESC_AMO_ISA','PBP_B14C_BENDESC_AMO_MHC','PBP_B14C_BENDESC_AMO_MNT','PBP_B14C_BENDESC_AMO_NTB','PBP_B14C_BENDESC_AMO_PRS','PBP_B14C_BENDESC_AMO_RAT','PBP_B14C_BENDESC_AMO_RP','PBP_B14C_BENDESC_AMO_SC','PBP_B14C_BENDESC_AMO_TM','PBP_B14C_BENDESC_AMO_WIG','PBP_B14C_BENDESC_AMO_WM','PBP_B14C_BENDESC_HBPC','PBP_B14C_BENDESC_IHSS','PBP_B14C_BENDESC_SCE','PBP_B14C_BENDESC_THP_MSG','PBP_B16A_BENDESC_AMO_DX','PBP_B16A_BENDESC_AMO_FT','PBP_B16A_BENDESC_AMO_OE','PBP_B16A_BENDESC_AMO_PC','PBP_B16B_BENDESC_AMO_DS','PBP_B16B_BENDESC_AMO_END','PBP_B16B_BENDESC_AMO_ES','PBP_B16B_BENDESC_AMO_EXT','PBP_B16B_BENDESC_AMO_PERI','PBP_B16B_BENDESC_AMO_POO','PBP_B16B_BENDESC_AMO_RS','PBP_B17A_BENDESC_AMO_OTHER','PBP_B17A_BENDESC_AMO_REX','PBP_B17B_BENDESC_AMO_CL','PBP_B17B_BENDESC_AMO_EGF','PBP_B17B_BENDESC_AMO_EGI','PBP_B17B_BENDESC_AMO_EGS','PBP_B17B_BENDESC_AMO_UPG','PBP_B18A_BENDESC_AMO_FHA','PBP_B18A_BENDESC_AMO_RHT','PBP_B18B_BENDESC_AMO_AT','PBP_B18B_BENDESC_AMO_IE','PBP_B18B_BENDESC_AMO_OE','PBP_B18B_BENDESC_AMO_OTE','PBP_B1A_BENDESC_AMO_AD','PBP_B1A_BENDESC_AMO_IACT_BONLY','PBP_B1A_BENDESC_AMO_NMCS','PBP_B1A_BENDESC_AMO_UP','PBP_B1B_BENDESC_AMO_AD','PBP_B1B_BENDESC_AMO_BONLY','PBP_B1B_BENDESC_AMO_NMCS','PBP_B20_BENDESC_AMO','PBP_B2_BENDESC_AMO_AD','PBP_B2_BENDESC_AMO_BONLY','PBP_B2_BENDESC_AMO_NMCS','PBP_B3_BENDESC_AMO_CRS','PBP_B3_BENDESC_AMO_ICRS','PBP_B3_BENDESC_AMO_PRS','PBP_B3_BENDESC_AMO_SETPAD','PBP_B4C_BENDESC_AMO_WEC','PBP_B4C_BENDESC_AMO_WET','PBP_B4C_BENDESC_AMO_WUC','PBP_B7B_BENDESC_AMO_OTHER','PBP_B7B_BENDESC_AMO_RC','PBP_B7F_BENDESC_AMO_RF','PBP_B9D_BENDESC_AMO','PBP_C_POS_BENDESC_AMO','PBP_C_VT_US_MO');
+UPDATE master SET id=id+100000 WHERE isamovar=-1 AND pcfile IN ('PBPB20','PBPC');
+INSERT INTO master(fieldname,pcfile) VALUES ('PBP_B17B_COMB_MAXPLAN_YN','PBPB17'),('PBP_B17B_COMB_MAXPLAN_AMT','PBPB17'),
+('PBP_B17B_INDV_MAXPLAN_AMT_CL','PBPB17'),('PBP_B17B_INDV_MAXPLAN_AMT_EGS','PBPB17'),('PBP_B17B_INDV_MAXPLAN_AMT_EGL','PBPB17'),
+('PBP_B17B_INDV_MAXPLAN_AMT_EGF','PBPB17'),('PBP_B17B_INDV_MAXPLAN_AMT_UPG','PBPB17'),('PBP_B19A_MMP_YN','PBPB19_VBID'),('PBP_B19A_MMP_EHC','PBPB19_VBID'),
+('PBP_B19A_RED_EXEMPT_BENS','PBPB19_VBID'),('PBP_B19B_MMP_YN','PBPB19_4_VBID'),('PBP_B19B_MMP_EHC','PBPB19_4_VBID'),
+('PBP_B19A_STATES_EHC_SSBCI','PBPB19_2_VBID'),('PBP_B19A_STATES_SSBCI_OTHER1','PBPB19_2_VBID'),('PBP_B19A_STATES_SSBCI_OTHER2','PBPB19_2_VBID'),('PBP_B19A_STATES_SSBCI_OTHER3','PBPB19_2_VBID'),('PBP_B19A_STATES_SSBCI_OTHER4','PBPB19_2_VBID'),('PBP_B19A_STATES_SSBCI_OTHER5','PBPB19_2_VBID'),
+('PBP_B19B_STATES_EHC_SSBCI','PBPB19_4_VBID'),('PBP_B19B_STATES_SSBCI_OTHER1','PBPB19_4_VBID'),('PBP_B19B_STATES_SSBCI_OTHER2','PBPB19_4_VBID'),('PBP_B19B_STATES_SSBCI_OTHER3','PBPB19_4_VBID'),('PBP_B19B_STATES_SSBCI_OTHER4','PBPB19_4_VBID'),('PBP_B19B_STATES_SSBCI_OTHER5','PBPB19_4_VBID');
+-- Section B-14: the 14c periodicity fields its validator reads from the screen set's variables (B13_14.vb).
+INSERT INTO screenlevel_xwalktest(screensetname,screenname,"order",title) VALUES('WKSHTB14','b14c',2,'B-14c Eligible Supplemental Benefits');
+INSERT INTO views(screenname,fieldname,"order",top,optional) VALUES
+('b14c','PBP_B14C_MAXPLAN_PER_HEC',1,10,-1),
+('b14c','PBP_B14C_MAXENR_PER_HEC',2,50,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_NTB',3,90,-1),
+('b14c','PBP_B14C_MAXENR_PER_NTB',4,130,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_SC',5,170,-1),
+('b14c','PBP_B14C_MAXENR_PER_SC',6,210,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_MHC',7,250,-1),
+('b14c','PBP_B14C_MAXENR_PER_MHC',8,290,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_EDM',9,330,-1),
+('b14c','PBP_B14C_MAXENR_PER_EDM',10,370,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_TM',11,410,-1),
+('b14c','PBP_B14C_MAXENR_PER_TM',12,450,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_RAT',13,490,-1),
+('b14c','PBP_B14C_MAXENR_PER_RAT',14,530,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_BSD',15,570,-1),
+('b14c','PBP_B14C_MAXENR_PER_BSD',16,610,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_CS',17,650,-1),
+('b14c','PBP_B14C_MAXENR_PER_CS',18,690,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_ISA',19,730,-1),
+('b14c','PBP_B14C_MAXENR_PER_ISA',20,770,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_PRS',21,810,-1),
+('b14c','PBP_B14C_MAXENR_PER_PRS',22,850,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_MNT',23,890,-1),
+('b14c','PBP_B14C_MAXENR_PER_MNT',24,930,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_IMR',25,970,-1),
+('b14c','PBP_B14C_MAXENR_PER_IMR',26,1010,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_RP',27,1050,-1),
+('b14c','PBP_B14C_MAXENR_PER_RP',28,1090,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_WIG',29,1130,-1),
+('b14c','PBP_B14C_MAXENR_PER_WIG',30,1170,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_WM',31,1210,-1),
+('b14c','PBP_B14C_MAXENR_PER_WM',32,1250,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_AT',33,1290,-1),
+('b14c','PBP_B14C_MAXENR_PER_AT',34,1330,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_THMS',35,1370,-1),
+('b14c','PBP_B14C_MAXENR_PER_THMG',36,1410,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_ADCS',37,1450,-1),
+('b14c','PBP_B14C_MAXENR_PER_ADCS',38,1490,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_HBPC',39,1530,-1),
+('b14c','PBP_B14C_MAXENR_PER_HBPC',40,1570,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_IHSS',41,1610,-1),
+('b14c','PBP_B14C_MAXENR_PER_IHSS',42,1650,-1),
+('b14c','PBP_B14C_MAXPLAN_PER_SCE',43,1690,-1),
+('b14c','PBP_B14C_MAXENR_PER_SCE',44,1730,-1),
+('b14c','PBP_B14C_RP_BENDESC_EHC',45,1770,-1);
+-- Copy Plan: the hidden plan fields that the copy's field list (basPlanCopy LoadFieldsCollection) reads from the screens;
+-- PBPVER (always copied) comes first so that ABSTRAID, UPLOADED, ACR_VALIDATE and ACTIONRS join an UPDATE of PBP.
+INSERT INTO views(screenname,fieldname,"order",top,invisible) VALUES
+('a1','PBPVER',0,0,-1),('a1','STATUS_A',90,0,-1),('a1','ABSTRAID',91,0,-1),('a1','UPLOADED',92,0,-1),('a1','ACR_VALIDATE',93,0,-1),('a1','ACTIONRS',94,0,-1),
+('b1','STATUS_B1',90,0,-1),('b2','STATUS_B2',90,0,-1),('b3','STATUS_B3',90,0,-1),('b4','STATUS_B4',90,0,-1),('b5','STATUS_B5',90,0,-1),
+('b6','STATUS_B6',90,0,-1),('b7','STATUS_B7',90,0,-1),('b8','STATUS_B8',90,0,-1),('b9','STATUS_B9',90,0,-1),('b10','STATUS_B10',90,0,-1),
+('b11','STATUS_B11',90,0,-1),('b12','STATUS_B12',90,0,-1),('b13','STATUS_B13',90,0,-1),('b14','STATUS_B14',90,0,-1),('b15','STATUS_B15',90,0,-1),
+('b16','STATUS_B16',90,0,-1),('b17','STATUS_B17',90,0,-1),('b18','STATUS_B18',90,0,-1),('b19','STATUS_B19',90,0,-1),('b20','STATUS_B20',90,0,-1),
+('c1','STATUS_C',90,0,-1),('d1','STATUS_D',90,0,-1),('rx1','STATUS_RX',90,0,-1);
+UPDATE master SET preventprint=-1 WHERE fieldname LIKE 'STATUS%' OR fieldname IN ('PBPVER','ABSTRAID','UPLOADED','ACTIONRS');
+INSERT INTO master(fieldname,pcfile) VALUES('PBP_B19A_ENR_ENG_VBID','PBPB19_3_VBID');
+-- Data entry: a second Section A screen (tiering pick lists), the B-19 VBID package screens, the
+-- Section D optional supplemental packages, the Rx gap tier screen, field help and more rules.
+INSERT INTO screenlevel_xwalktest(screensetname,screenname,"order",group_screenname,multiple,skipme,title) VALUES
+('WKSHTA','a2',2,NULL,0,0,'Section A - Tiering'),
+('WKSHTB19','vbidb19a',2,'vbidb19a',-1,-1,'B-19A VBID Reduced Cost Sharing'),
+('WKSHTB19','b19_a_b1',3,'vbidb19a',-1,0,'B-19A VBID Package'),
+('SCNSETD','setd5.0',2,'setd5.0',-1,-1,'Optional Supplemental Benefits'),
+('SCNSETD','setd5a',3,'setd5.0',-1,0,'Optional Supplemental Package'),
+('MRXSS000','bscgap',2,'bscgap',-1,-1,'Gap Coverage'),
+('MRXSS000','rxgap',3,'bscgap',-1,0,'Gap Coverage Cost Sharing');
+INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle) VALUES
+('a2','PBP_A_TIER_MC_BENDESC_CATS',1,10,150,'Medicare-covered categories with tiered cost sharing'),
+('a2','PBP_A_TIER_NMC_BENDESC_CATS',2,190,150,'Non-Medicare-covered categories with tiered cost sharing'),
+('b19','PBP_B19A_REDUCT_PACKAGE_NUM',3,210,0,'Number of reduced cost sharing packages'),
+('vbidb19a','PBP_VBID_GROUP_ID',1,10,0,'Package'),
+('b19_a_b1','PBP_B19A_PACKAGE_TYPE',1,10,0,'Package type'),
+('b19_a_b1','PBP_B19A_REDUCT_PREREQ',2,110,60,'Prerequisites'),
+('d1','PBP_D_OPT_SUP_LIST_LBL',3,210,80,'Optional supplemental packages'),
+('d1','PBP_D_OPT_SUP_ADD_LBL',95,310,30,'Add Package'),
+('d1','PBP_D_OPT_SUP_DELETE_LBL',96,350,30,'Delete Package'),
+('setd5.0','PBP_D_OPT_IDENTIFIER',1,10,0,'Package'),
+('setd5a','PBP_D_OPT_DESCRIPTION',1,10,60,'Package description'),
+('setd5a','PBP_D_AMT_OPT_PREMIUM',2,110,0,'Premium amount'),
+('bscgap','MRX_TIER_ID',1,10,0,'Tier'),
+('rxgap','MRX_TIER_EXTD_DAYS_YN',1,10,0,'Extended days supply?'),
+('rxgap','MRX_TIER_RSTD_COPAY_1M',2,110,0,'Copayment amount (one month)');
+UPDATE master SET edittype=3, fielddata=';;;category_title;category_id', title='Medicare-covered categories with tiered cost sharing' WHERE fieldname='PBP_A_TIER_MC_BENDESC_CATS';
+UPDATE master SET edittype=3, fielddata=';;;category_title;category_id', title='Non-Medicare-covered categories with tiered cost sharing' WHERE fieldname='PBP_A_TIER_NMC_BENDESC_CATS';
+UPDATE master SET edittype=7, fieldformat='##', title='Number of reduced cost sharing packages' WHERE fieldname='PBP_B19A_REDUCT_PACKAGE_NUM';
+UPDATE master SET edittype=1, fielddata='Reduced cost sharing;Additional benefits;', fieldvalue='1;2;', title='Package type' WHERE fieldname='PBP_B19A_PACKAGE_TYPE';
+UPDATE master SET edittype=30, fieldlen=4000, title='Prerequisites' WHERE fieldname='PBP_B19A_REDUCT_PREREQ';
+UPDATE master SET mreadonly=-1, title='Package' WHERE fieldname IN ('PBP_VBID_GROUP_ID','PBP_D_OPT_IDENTIFIER','MRX_TIER_ID');
+UPDATE master SET edittype=40, fielddata='PBP2022.MDB;pbpd_opt;PBP_D_OPT_IDENTIFIER;PBP_D_OPT_IDENTIFIER;;QID', title='Optional supplemental packages' WHERE fieldname='PBP_D_OPT_SUP_LIST_LBL';
+UPDATE master SET edittype=5, title='Add Package' WHERE fieldname='PBP_D_OPT_SUP_ADD_LBL';
+UPDATE master SET edittype=5, title='Delete Package' WHERE fieldname='PBP_D_OPT_SUP_DELETE_LBL';
+UPDATE master SET edittype=30, fieldlen=4000, title='Package description' WHERE fieldname='PBP_D_OPT_DESCRIPTION';
+UPDATE master SET edittype=7, fieldformat='####.##', title='Premium amount' WHERE fieldname IN ('PBP_D_AMT_OPT_PREMIUM','MRX_TIER_RSTD_COPAY_1M');
+UPDATE master SET edittype=1, fielddata='Yes;No;', fieldvalue='1;2;', title='Extended days supply?' WHERE fieldname='MRX_TIER_EXTD_DAYS_YN';
+UPDATE master SET title='Copayment amount (one month)' WHERE fieldname='MRX_TIER_RSTD_COPAY_1M';
+INSERT INTO master_picklist(category_id,category_title,nmc_category_title,sort_order) VALUES
+('1','Inpatient Hospital','Inpatient Hospital',1),('2','Skilled Nursing Facility','Skilled Nursing Facility',2),
+('3','Cardiac and Pulmonary Rehabilitation','Cardiac and Pulmonary Rehabilitation',3),('4','Emergency/Urgently Needed Services','Emergency/Urgently Needed Services',4),
+('5','Partial Hospitalization','Partial Hospitalization',5),('6','Home Health Services','Home Health Services',6),
+('7','Health Care Professional Services','Health Care Professional Services',7),('8','Diagnostic Procedures/Tests/Lab','Diagnostic Procedures/Tests/Lab',8),
+('9','Outpatient Services','Outpatient Services',9),('10','Ambulance/Transportation','Ambulance/Transportation',10),
+('11','DME, Prosthetics and Diabetic Supplies','DME, Prosthetics and Diabetic Supplies',11),('12','Dialysis Services','Dialysis Services',12),
+('13','Other Supplemental Services','Other Supplemental Services',13),('14','Preventive Services','Preventive Services',14),
+('15','Medicare Part B Rx Drugs','Medicare Part B Rx Drugs',15),('16','Dental Services','Dental Services',16),
+('17','Eye Exams/Eyewear','Eye Exams/Eyewear',17),('18','Hearing Exams/Hearing Aids','Hearing Exams/Hearing Aids',18);
+INSERT INTO picklist_lookup(fieldname,category_id,nmc_display,custom_display) VALUES
+('PBP_A_TIER_MC_BENDESC_CATS','1',0,''),('PBP_A_TIER_MC_BENDESC_CATS','2',0,''),('PBP_A_TIER_MC_BENDESC_CATS','5',0,''),
+('PBP_A_TIER_MC_BENDESC_CATS','7',0,''),('PBP_A_TIER_MC_BENDESC_CATS','9',0,''),('PBP_A_TIER_MC_BENDESC_CATS','15',0,''),
+('PBP_A_TIER_NMC_BENDESC_CATS','13',-1,''),('PBP_A_TIER_NMC_BENDESC_CATS','16',-1,' (comprehensive)'),
+('PBP_A_TIER_NMC_BENDESC_CATS','17',-1,''),('PBP_A_TIER_NMC_BENDESC_CATS','18',-1,'');
+INSERT INTO helplookup(fieldname,help) VALUES
+('PBP_A_CONTINUE_COSTSHARE_YN','Answer Yes if the plan continues the cost sharing of the prior contract year.'),
+('PBP_B5_DED_YN','Answer Yes if a deductible applies to partial hospitalization.'),
+('PBP_B5_DED_AMT','Enter the deductible amount in dollars.'),
+('PBP_B19A_REDUCT_PACKAGE_NUM','Enter how many VBID reduced cost sharing packages the plan offers (up to 15).'),
+('PBP_D_OPT_SUP_LIST_LBL','Select a package, then use Delete Package to remove it, or Add Package to define a new one.'),
+('MRX_NOTES','Enter any notes on the Part D benefit.');
+-- field help (frmVarHelp) reads master.help
+UPDATE master SET help=(SELECT h.help FROM helplookup h WHERE h.fieldname=master.fieldname) WHERE fieldname IN (SELECT fieldname FROM helplookup);
+INSERT INTO equations(equationid,"order",equation,eventtype,editmode,message,savevalue,screenname) VALUES
+('D01',7,'E01(PBP_D_ANN_DEDUCT_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
+('D02',8,'E07(PBP_D_ANN_DEDUCT_AMT,);:|T01|>|480|','AEWARN','R','must not be more than $480.',NULL,'allall'),
+('D03',9,'E07(PBP_D_OPT_SUP_ADD_LBL,);:|T01|=|NULL|','EDITGROUP',NULL,NULL,NULL,'allall'),
+('D04',10,'E07(PBP_D_OPT_SUP_DELETE_LBL,);:|T01|=|NULL|','EDITGROUP',NULL,NULL,NULL,'allall'),
+('B1901',11,'E07(PBP_B19A_REDUCT_PACKAGE_NUM,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall');
+INSERT INTO equation_fieldnames VALUES ('D01','PBP_D_ANN_DEDUCT_YN'),('D02','PBP_D_ANN_DEDUCT_AMT'),('D03','PBP_D_OPT_SUP_ADD_LBL'),('D04','PBP_D_OPT_SUP_DELETE_LBL'),('B1901','PBP_B19A_REDUCT_PACKAGE_NUM');
+INSERT INTO equation_actionfieldnames VALUES ('D01','PBP_D_ANN_DEDUCT_AMT'),('D02','PBP_D_ANN_DEDUCT_AMT'),('D03','PBP_D_OPT_SUP_ADD_LBL'),('D04','PBP_D_OPT_SUP_DELETE_LBL'),('B1901','PBP_B19A_REDUCT_PACKAGE_NUM');
+-- Exit (Validate) asks an answer of every field that is not optional; the package list and its
+-- buttons hold none.
+UPDATE views SET optional=-1 WHERE fieldname IN ('PBP_D_OPT_SUP_LIST_LBL','PBP_D_OPT_SUP_ADD_LBL','PBP_D_OPT_SUP_DELETE_LBL');
+-- Exit (Validate) looks every screen field up in the master fields with a table (PBPValidate), so
+-- the Section D package list and its buttons sit in PBPD, as columns that stay empty.
+UPDATE master SET pcfile='PBPD' WHERE fieldname IN ('PBP_D_OPT_SUP_LIST_LBL','PBP_D_OPT_SUP_ADD_LBL','PBP_D_OPT_SUP_DELETE_LBL');

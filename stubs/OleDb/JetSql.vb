@@ -256,13 +256,16 @@ Namespace Global.System.Data.OleDb
 
         ''' <summary>
         ''' The file an Access path names: backslashes become slashes, a relative name is taken from
-        ''' the program folder, and the file name is matched without regard to case.
+        ''' the program folder, and each part of the path is matched without regard to case (the code
+        ''' upper-cases whole connection strings, folders included).
         ''' </summary>
         Friend Shared Function FindFile(name As String) As String
             Dim p As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name.Replace("\"c, "/"c)))
             Dim folder As String = Path.GetDirectoryName(p)
-            If Not File.Exists(p) AndAlso Directory.Exists(folder) Then
-                p = If(Directory.GetFiles(folder).FirstOrDefault(Function(x) String.Equals(Path.GetFileName(x), Path.GetFileName(p), StringComparison.OrdinalIgnoreCase)), p)
+            If Not File.Exists(p) AndAlso Not Directory.Exists(p) AndAlso folder IsNot Nothing Then
+                folder = FindFile(folder)
+                p = Path.Combine(folder, Path.GetFileName(p))
+                If Directory.Exists(folder) Then p = If(Directory.GetFileSystemEntries(folder).FirstOrDefault(Function(x) String.Equals(Path.GetFileName(x), Path.GetFileName(p), StringComparison.OrdinalIgnoreCase)), p)
             End If
             Return p
         End Function

@@ -1,5 +1,8 @@
 Imports System.Diagnostics
 
+' The tests share the program's global connections and settings, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Builds the program's databases from src/Data/*.sql into a new temporary folder and points
 ''' the program's connections (dictionary and DataPath) there.

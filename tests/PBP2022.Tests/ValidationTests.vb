@@ -1,0 +1,174 @@
+Imports PBP2022
+Imports System.Reflection
+Imports System.Windows.Forms
+
+''' <summary>
+''' Exit (Validate) as data entry runs it: the section is loaded the way BeginScreenSetDataEntry
+''' loads it, validated (PBPValidate / Validate_All_Items), its status saved (PBPValidate_CaseSaves)
+''' and the plan status recomputed (SetPBPPlanCompletionStatus). A message box is closed and
+''' recorded, so a test fails instead of hanging.
+''' </summary>
+Public Class ValidationTests
+    Implements IDisposable
+
+    Private Const QID As String = "H1234001000"
+    Private Shared ReadOnly Sections As String() = {"WKSHTA", "WKSHTB1", "WKSHTB2", "WKSHTB3", "WKSHTB4", "WKSHTB5", "WKSHTB6", "WKSHTB7", "WKSHTB8", "WKSHTB9", "WKSHTB10", "WKSHTB11", "WKSHTB12", "WKSHTB13", "WKSHTB14", "WKSHTB15", "WKSHTB16", "WKSHTB17", "WKSHTB18", "WKSHTB19", "WKSHTB20", "WKSHTC", "SCNSETD", "MRXSS000"}
+    Private ReadOnly Dialogs As New List(Of String)
+    Private WithEvents Closer As New Timer With {.Interval = 200}
+
+    ''' <summary>Stops the closer: a Windows Forms timer keeps ticking after the test, closing a later test's dialogs.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Closer.Dispose()
+    End Sub
+
+    Private Sub Closer_Tick(sender As Object, e As EventArgs) Handles Closer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+            Dialogs.Add(f.Text & ": " & String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
+            f.Close()
+        Next
+    End Sub
+
+    ''' <summary>A fresh data folder with one PPO plan (type 04), with the rows a plan update gives a new plan.</summary>
+    Private Sub NewPlan()
+        Closer.Start()
+        basMain.ShowErrors = True
+        publicData = New clsDataCache
+        TestData.NewDataFolder()
+        LoadMasterPCFile()
+        basMain.PlanOptions = New clsPublicRecordsets
+        With basMain.PlanOptions
+            OpenAdapter(basPBPShare.PBPDictConn, "SELECT * from plan_submission_lookup", .zobjConn, .zobjAdapter, .zSQLCommand, .zDataTable)
+            .zDataTable.PrimaryKey = {.zDataTable.Columns("HPMS_PLAN_TYPE")}
+        End With
+        Exec("INSERT INTO PBP(QID,PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_PLAN_TYPE,PBP_A_CONTRACT_PERIOD,STATUS_A) VALUES('" & QID & "','H1234','001','000','04','2022','1')")
+        For Each r As DataRow In GetTableSchemaDataSet(basPBPShare.PBPDataConn).Rows
+            Dim t As String = r("TABLE_NAME")
+            If t Like "PBPB*" Or t = "PBPC" Or t = "PBPD" Or t = "PBPD_1" Or t = "PBPMRX" Or t = "PBPMRXSSM" Then Exec("INSERT INTO " & t & "(QID) VALUES('" & QID & "')")
+        Next
+    End Sub
+
+    Private Sub Exec(sql As String)
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, sql)
+    End Sub
+
+    Private Sub SetField(field As String, value As String)
+        Exec("UPDATE " & MasterVarcollection(field).pcfile & " SET " & field & "='" & value & "' WHERE QID='" & QID & "'")
+    End Sub
+
+    Private Function PlanStatus(column As String) As String
+        Return OpenRecordset("SELECT " & column & " FROM PBP WHERE QID='" & QID & "'", basPBPShare.PBPDataConn).Tables("BASE").Rows(0)(0) & ""
+    End Function
+
+    ''' <summary>Opens the section as BeginScreenSetDataEntry does (without its forms).</summary>
+    Private Sub Open(screenset As String)
+        publicData = New clsDataCache
+        DataEntryOSBObject.Build_OSB_Collections()
+        DataEntryOSBObject.Update_OSB_Collection(QID)
+        de_public = New clsPublicDeclares With {.accessoptions = New clsAccessibility, .contract_id = "H1234", .plan_id = "001", .segment_id = "000",
+            .public_de_screensetname = screenset, .public_de_qid = QID, .public_de_dataconn = basPBPShare.PBPDataConn, .public_de_vbidconn = basPBPShare.VBIDDataConn}
+        ScreensetRecordSets = Nothing
+        ScreenVars = New Collection
+        Load_Screenset_Variables(ScreensetVars, screenset)
+        If screenset = "SCNSETD" Or screenset = "WKSHTC" Or screenset = "WKSHTB19" Then Load_Screenset_Multiple_Variables(ScreensetVarsMultiple, screenset)
+        If screenset = "MRXSS000" Then Load_Screenset_Multiple_Custom_Variables(ScreensetVarsMultiple, screenset)
+        Load_One_To_One_PublicRecordsets(False, screenset)
+        Dim prompt As String = Nothing, prev As String = Nothing
+        SilverLoadAllScreens(Nothing, prompt, prev, False, screenset, Screens)
+        If prev <> Nothing Then Load_One_To_Many_PublicRecordsets(prompt, prev)
+    End Sub
+
+    ''' <summary>The errors and warnings Exit (Validate) lists for the section (heading first).</summary>
+    Private Function Validate(screenset As String) As List(Of String)
+        Open(screenset)
+        Dim errors As New Collection
+        PBPValidate(QID, screenset, errors)
+        Return errors.Cast(Of clserror).Select(Function(x) x.errorstring).ToList()
+    End Function
+
+    ''' <summary>Answers every required field with "2" (A: cost sharing continues; C: Medicare-covered out-of-network benefits, as a PPO must), then Exit (Validate): the status given.</summary>
+    Private Function CompleteSection(screenset As String) As String
+        Open(screenset)
+        For Each sv As clsscreensetvars In ScreensetVars
+            If Not sv.isoptional And MasterVarcollection.ContainsKey(sv.fieldname) Then SetField(sv.fieldname, "2")
+        Next
+        If screenset = "WKSHTA" Then SetField("PBP_A_CONTINUE_COSTSHARE_YN", "1")
+        If screenset = "WKSHTC" Then SetField("PBP_C_OON_BENDESC_BENS", "11")
+        Open(screenset)
+        Dim status As String = "I"
+        ValidateFire.Validate_All_Items(status, Nothing, Nothing)
+        PBPValidate_CaseSaves(status, False, GetSection(screenset), "", "", "3", QID)
+        Return status
+    End Function
+
+    <Theory>
+    <MemberData(NameOf(SectionData))>
+    Public Sub ExitValidateGivesIncompleteThenCompleted(screenset As String)
+        NewPlan()
+        Dim errors As List(Of String) = Validate(screenset)
+        Assert.Contains("ERROR:  Response required.", errors)
+        PBPValidate_CaseSaves(If(errors.Any(Function(x) x.StartsWith("ERROR")), "I", "C"), False, GetSection(screenset), "", "", "3", QID)
+        Dim column As String = "STATUS_" & Replace(GetSection(screenset), "-", "")
+        Assert.Equal("2", PlanStatus(column))
+
+        Assert.Equal("C", CompleteSection(screenset))
+        Assert.Equal("3", PlanStatus(column))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    Public Shared Function SectionData() As IEnumerable(Of Object())
+        Return Sections.Select(Function(x) New Object() {x})
+    End Function
+
+    <Fact>
+    Public Sub PlanIsReadyForUploadWhenEveryRequiredSectionIsComplete()
+        NewPlan()
+        CurrentPlanOptions = GetandLoad_PlanOptions(QID)
+        Dim required As String() = Sections.Where(Function(x) x.StartsWith("WKSHTB") AndAlso CurrentPlanOptions("section_b" & Mid(x, 7)) <> 2 OrElse x = "WKSHTA" OrElse x = "SCNSETD" AndAlso CurrentPlanOptions("section_d") <> 2 OrElse x = "MRXSS000" AndAlso CurrentPlanOptions("section_rx") <> 2).ToArray()
+        For Each ss As String In required
+            SetPBPPlanCompletionStatus(QID, False)
+            Assert.NotEqual("4", PlanStatus("STATUS_A"))
+            Assert.Equal("C", CompleteSection(ss))
+        Next
+        SetPBPPlanCompletionStatus(QID, False)
+        Assert.Equal("4", PlanStatus("STATUS_A"))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
+    Public Sub ValidateBD6FlagsASectionBDeductibleUnderThePlanDeductible()
+        NewPlan()
+        SetField("PBP_B16A_DED_YN", "1")
+        SetField("PBP_D_INN_DEDUCT_NM_YN", "2")
+        Assert.DoesNotContain(Validate("SCNSETD"), Function(x) x.Contains("category-level deductible"))
+        SetField("PBP_D_INN_DEDUCT_NM_YN", "1")
+        Assert.Contains(Validate("SCNSETD"), Function(x) x.Contains("In-Network deductible") And x.Contains("B16a"))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
+    Public Sub NonMedicareCategoryNeedsAMandatoryOrOptionalBenefitInSectionB()
+        NewPlan()
+        SetField("PBP_D_RICS_NMC_CATS_1", "13a;3;")
+        SetField("PBP_B13A_BENDESC_AMO", "1")
+        Dim errors As List(Of String) = Validate("SCNSETD")
+        Assert.Contains(errors, Function(x) x.Contains("unless at least one Mandatory or Optional Benefit is offered in B13A"))
+        Assert.Contains(errors, Function(x) x.Contains("unless at least one Mandatory or Optional Benefit is offered in B3"))
+        SetField("PBP_B13A_BENDESC_AMO", "3")
+        SetField("PBP_B3_BENDESC_AMO_PRS", "2")
+        Assert.DoesNotContain(Validate("SCNSETD"), Function(x) x.Contains("Mandatory or Optional Benefit"))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
+    Public Sub ValidateRxChecksTheVbidDSDeductible()
+        NewPlan()
+        SetField("PBP_A_VBID_INDICATOR", "1")
+        SetField("MRX_BENEFIT_TYPE", "1")
+        SetField("MRX_VBD_DS_TIER_MOD_DED_AMT", "400")
+        Assert.DoesNotContain(Validate("MRXSS000"), Function(x) x.Contains("DS VBID modified deductible"))
+        SetField("MRX_VBD_DS_TIER_MOD_DED_AMT", "500")
+        Assert.Contains(Validate("MRXSS000"), Function(x) x.Contains("DS VBID modified deductible"))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+End Class
