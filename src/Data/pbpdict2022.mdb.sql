@@ -4420,3 +4420,16 @@ UPDATE views SET optional=-1 WHERE fieldname IN ('PBP_D_OPT_SUP_LIST_LBL','PBP_D
 -- Exit (Validate) looks every screen field up in the master fields with a table (PBPValidate), so
 -- the Section D package list and its buttons sit in PBPD, as columns that stay empty.
 UPDATE master SET pcfile='PBPD' WHERE fieldname IN ('PBP_D_OPT_SUP_LIST_LBL','PBP_D_OPT_SUP_ADD_LBL','PBP_D_OPT_SUP_DELETE_LBL');
+-- Rx daily copayment: the gap tier screen offers the calculator and its clear button (the code
+-- runs them on screens whose title names Gap and Copayment and Coinsurance).
+UPDATE screenlevel_xwalktest SET title='Gap Coverage Copayment and Coinsurance' WHERE screenname='rxgap';
+INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,optional) VALUES
+('rxgap','MRX_TIER_RSTD_1M_NUM',3,210,0,'Days supply (one month)',0),
+('rxgap','MRX_TIER_RSTD_COPAY_DAILY',4,310,0,'Daily copayment amount',-1),
+('rxgap','MRX_CALCULATE_DAILY_COPAY_LBL_RO_1',95,410,30,'Calculate Daily Copay',-1),
+('rxgap','MRX_CLEAR_DAILY_COPAY_LBL_RO_1',96,450,30,'Clear Daily Copay',-1);
+UPDATE master SET edittype=5, title='Calculate Daily Copay' WHERE fieldname='MRX_CALCULATE_DAILY_COPAY_LBL_RO_1';
+UPDATE master SET edittype=5, title='Clear Daily Copay' WHERE fieldname='MRX_CLEAR_DAILY_COPAY_LBL_RO_1';
+UPDATE master SET title='Days supply (one month)' WHERE fieldname='MRX_TIER_RSTD_1M_NUM';
+UPDATE master SET title='Daily copayment amount' WHERE fieldname='MRX_TIER_RSTD_COPAY_DAILY';
+UPDATE master SET pcfile='PBPMRX_T' WHERE fieldname IN ('MRX_CALCULATE_DAILY_COPAY_LBL_RO_1','MRX_CLEAR_DAILY_COPAY_LBL_RO_1');
