@@ -10,23 +10,8 @@ Public Class frmCustomMsgBox
         Me.Dispose()
     End Sub
 
-    Private Sub btnYes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnYes.Click
-        answer = 1
-        Me.Close()
-    End Sub
-
-    Private Sub btnYesToAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnYesToAll.Click
-        answer = 2
-        Me.Close()
-    End Sub
-
-    Private Sub btnNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNo.Click
-        answer = 3
-        Me.Close()
-    End Sub
-
-    Private Sub btnNoToAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNoToAll.Click
-        answer = 4
+    Private Sub Answer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnYes.Click, btnYesToAll.Click, btnNo.Click, btnNoToAll.Click
+        answer = Array.IndexOf(New Button() {btnYes, btnYesToAll, btnNo, btnNoToAll}, sender) + 1
         Me.Close()
     End Sub
 End Class

@@ -37,11 +37,7 @@ Public Class ReportTests
         Dim folder As String = TestData.NewDataFolder()
         basMain.ShowErrors = True
         basPBPShare.CurrentUser = "ANNE"
-        basMain.PlanOptions = New clsPublicRecordsets
-        With basMain.PlanOptions
-            OpenAdapter(basPBPShare.PBPDictConn, "SELECT * from plan_submission_lookup", .zobjConn, .zobjAdapter, .zSQLCommand, .zDataTable)
-            .zDataTable.PrimaryKey = {.zDataTable.Columns("HPMS_PLAN_TYPE")}
-        End With
+        TestData.LoadPlanOptions()
         For Each sql As String In {
             "INSERT INTO PBP(QID,PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_PLAN_TYPE,PBP_A_CONTINUE_COSTSHARE_YN,PBP_A_CONTINUE_COSTSHARE_DESC) VALUES('H1234001000','H1234','001','000','01','1','Kept from last year')",
             "INSERT INTO PBPMRX(QID) VALUES('H1234001000')",

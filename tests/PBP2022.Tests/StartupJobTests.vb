@@ -117,11 +117,7 @@ Public Class StartupJobTests
         basPBPShare.CurrentUser = Nothing
         PublicDeclares.publicData = New clsDataCache
         LoadMasterPCFile()
-        basMain.PlanOptions = New clsPublicRecordsets
-        With basMain.PlanOptions
-            OpenAdapter(basPBPShare.PBPDictConn, "SELECT * from plan_submission_lookup", .zobjConn, .zobjAdapter, .zSQLCommand, .zDataTable)
-            .zDataTable.PrimaryKey = {.zDataTable.Columns("HPMS_PLAN_TYPE")}
-        End With
+        TestData.LoadPlanOptions()
         Return folder
     End Function
 

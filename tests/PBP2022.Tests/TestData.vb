@@ -29,6 +29,15 @@ Public Module TestData
         Return folder
     End Function
 
+    ''' <summary>Loads plan_submission_lookup into basMain.PlanOptions, keyed by plan type, as Main does.</summary>
+    Public Sub LoadPlanOptions()
+        PBP2022.basMain.PlanOptions = New PBP2022.clsPublicRecordsets
+        With PBP2022.basMain.PlanOptions
+            PBP2022.Transaction.OpenAdapter(PBP2022.basPBPShare.PBPDictConn, "SELECT * from plan_submission_lookup", .zobjConn, .zobjAdapter, .zSQLCommand, .zDataTable)
+            .zDataTable.PrimaryKey = {.zDataTable.Columns("HPMS_PLAN_TYPE")}
+        End With
+    End Sub
+
     Public Function SourceFolder() As String
         Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(dir, "src", "Data"))

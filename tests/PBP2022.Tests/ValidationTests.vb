@@ -35,11 +35,7 @@ Public Class ValidationTests
         publicData = New clsDataCache
         TestData.NewDataFolder()
         LoadMasterPCFile()
-        basMain.PlanOptions = New clsPublicRecordsets
-        With basMain.PlanOptions
-            OpenAdapter(basPBPShare.PBPDictConn, "SELECT * from plan_submission_lookup", .zobjConn, .zobjAdapter, .zSQLCommand, .zDataTable)
-            .zDataTable.PrimaryKey = {.zDataTable.Columns("HPMS_PLAN_TYPE")}
-        End With
+        TestData.LoadPlanOptions()
         Exec("INSERT INTO PBP(QID,PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_PLAN_TYPE,PBP_A_CONTRACT_PERIOD,STATUS_A) VALUES('" & QID & "','H1234','001','000','04','2022','1')")
         For Each r As DataRow In GetTableSchemaDataSet(basPBPShare.PBPDataConn).Rows
             Dim t As String = r("TABLE_NAME")
