@@ -4433,3 +4433,42 @@ UPDATE master SET edittype=5, title='Clear Daily Copay' WHERE fieldname='MRX_CLE
 UPDATE master SET title='Days supply (one month)' WHERE fieldname='MRX_TIER_RSTD_1M_NUM';
 UPDATE master SET title='Daily copayment amount' WHERE fieldname='MRX_TIER_RSTD_COPAY_DAILY';
 UPDATE master SET pcfile='PBPMRX_T' WHERE fieldname IN ('MRX_CALCULATE_DAILY_COPAY_LBL_RO_1','MRX_CLEAR_DAILY_COPAY_LBL_RO_1');
+-- Rx standard cost-sharing tiers (type 1): the benefit type, the cost-share answer and the tier
+-- count on rx1 create the tier rows (EDITGROUP); each tier has a location supply screen with the
+-- days-supply fill (frmCalcDailyCopay) and the daily copay calculator. A plain screen (rx2) ends
+-- the tier group before the gap group, since a group runs to the next screen that is not multiple.
+UPDATE screenlevel_xwalktest SET "order"="order"+3 WHERE screenname IN ('bscgap','rxgap');
+INSERT INTO screenlevel_xwalktest(screensetname,screenname,"order",group_screenname,multiple,skipme,title) VALUES
+('MRXSS000','acteq2',2,'acteq2',-1,-1,'Pre-ICL Cost Sharing'),
+('MRXSS000','rxae1',3,'acteq2',-1,0,'Pre-ICL Location Supply, Copayment and Coinsurance'),
+('MRXSS000','rx2',4,NULL,0,0,'Gap Coverage');
+INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,optional) VALUES
+('rx1','MRX_BENEFIT_TYPE',2,110,0,'Benefit type',0),
+('rx1','MRX_AE_CSTSHR_APPLY',3,230,0,'Cost sharing before the initial coverage limit',0),
+('rx1','MRX_FORMULARY_TIERS_NUM',4,310,0,'Number of formulary tiers',0),
+('acteq2','MRX_TIER_ID',1,10,0,'Tier',0),
+('rxae1','MRX_TIER_LOCAT_RSTD',1,10,0,'Standard retail supplies offered',0),
+('rxae1','MRX_TIER_LOCAT_OON',2,110,0,'Out-of-network supplies offered',-1),
+('rxae1','MRX_TIER_RSTD_1M_NUM',3,190,0,'Days supply (one month)',0),
+('rxae1','MRX_TIER_RSTD_COPAY_1M',4,250,0,'Copayment amount (one month)',0),
+('rxae1','MRX_TIER_RSTD_COPAY_DAILY',5,310,0,'Daily copayment amount',-1),
+('rxae1','MRX_AUTOPOP_LOC_SUP_LBL',94,370,30,'Fill Days Supply',-1),
+('rxae1','MRX_CALCULATE_DAILY_COPAY_LBL_RO_1',95,410,30,'Calculate Daily Copay',-1),
+('rxae1','MRX_CLEAR_DAILY_COPAY_LBL_RO_1',96,450,30,'Clear Daily Copay',-1),
+('rx2','MRX_ALT_GAP_COVG_YN',1,10,0,'Gap coverage offered?',-1);
+UPDATE master SET edittype=1, fielddata='Defined Standard;Actuarially Equivalent;Basic Alternative;Enhanced Alternative;', fieldvalue='1;2;3;4;', title='Benefit type' WHERE fieldname='MRX_BENEFIT_TYPE';
+UPDATE master SET edittype=1, fielddata='Standard cost sharing;Plan cost sharing;', fieldvalue='1;2;', title='Cost sharing before the initial coverage limit' WHERE fieldname='MRX_AE_CSTSHR_APPLY';
+UPDATE master SET edittype=7, fieldformat='#', title='Number of formulary tiers' WHERE fieldname='MRX_FORMULARY_TIERS_NUM';
+UPDATE master SET edittype=2, fielddata='One-month supply;Two-month supply;Three-month supply;', fieldvalue='1;2;3;', title='Standard retail supplies offered' WHERE fieldname='MRX_TIER_LOCAT_RSTD';
+UPDATE master SET edittype=2, fielddata='One-month supply;Other days supply;', fieldvalue='1;2;', title='Out-of-network supplies offered' WHERE fieldname='MRX_TIER_LOCAT_OON';
+UPDATE master SET edittype=7, fieldformat='###' WHERE fieldname='MRX_TIER_RSTD_1M_NUM';
+UPDATE master SET edittype=5, pcfile='PBPMRX_T', title='Fill Days Supply' WHERE fieldname='MRX_AUTOPOP_LOC_SUP_LBL';
+UPDATE master SET edittype=1, fielddata='Yes;No;', fieldvalue='1;2;', title='Gap coverage offered?' WHERE fieldname='MRX_ALT_GAP_COVG_YN';
+INSERT INTO helplookup(fieldname,help) VALUES
+('MRX_AUTOPOP_LOC_SUP_LBL','Choose the days supply of each location; they are written to every tier that offers that supply.');
+UPDATE master SET help=(SELECT h.help FROM helplookup h WHERE h.fieldname=master.fieldname) WHERE fieldname='MRX_AUTOPOP_LOC_SUP_LBL';
+INSERT INTO equations_rx(equationid,"order",equation,eventtype,editmode,message,savevalue,screenname) VALUES
+('RX01',1,'E07(MRX_AE_CSTSHR_APPLY,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall'),
+('RX02',2,'E07(MRX_FORMULARY_TIERS_NUM,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall');
+INSERT INTO equation_fieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),('RX02','MRX_FORMULARY_TIERS_NUM');
+INSERT INTO equation_actionfieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),('RX02','MRX_FORMULARY_TIERS_NUM');

@@ -83,6 +83,61 @@ Public Class DataEntryTests
         Assert.Equal(2, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPB19_VBID WHERE QID='" & QID & "'", basPBPShare.VBIDDataConn)))
     End Sub
 
+    ' Section Rx with an actuarially equivalent benefit, plan cost sharing and three tiers, answered
+    ' on rx1 as a user would; the tier count's group rule creates the standard (type 1) tiers.
+    Private Sub OpenRxWithThreeTiers()
+        OpenScreenSet("MRXSS000", "rx1")
+        For Each answer As String() In {New String() {"MRX_BENEFIT_TYPE", "", "2"}, New String() {"MRX_AE_CSTSHR_APPLY", "", "2"}, New String() {"MRX_FORMULARY_TIERS_NUM", "3", ""}}
+            SaveItemData.Save_Item_to_Collection(answer(1), answer(2), answer(0), PublicDeclares.ScreenVars)
+            SaveData.Save_Item_To_Database(PublicDeclares.ScreenVars(answer(0)).value, basPBPShare.PBPDataConn, answer(0), PublicDeclares.ScreenVars, Nothing, QID)
+        Next
+        basPBPgroups.Equation_Process_Group_Record(New System.Windows.Forms.ComboBox, "rx1", QID, "MRX_FORMULARY_TIERS_NUM", PublicDeclares.ScreenVars, "MRXSS000")
+    End Sub
+
+    <Fact>
+    Public Sub TheTierCountCreatesTheRxTierScreens()
+        OpenRxWithThreeTiers()
+        Assert.Equal(3, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_TYPE_ID='1'", basPBPShare.PBPDataConn)))
+        basSilverPlatter.SilverLoadAllScreens(Nothing, Nothing, Nothing, False, "MRXSS000", PublicDeclares.Screens)
+        Assert.Contains(PublicDeclares.Screens.Cast(Of clsScreens), Function(s) s.id = "rxae1_GROUP3_ACT_ICL")
+    End Sub
+
+    ' Fill Days Supply: the days chosen in frmCalcDailyCopay go to the tiers whose location flags
+    ' offer that supply ("010": one month only), and to no other tier.
+    <Fact>
+    Public Sub FillDaysSupplyWritesTheChosenDaysToTheTiersThatOfferThem()
+        OpenRxWithThreeTiers()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBPMRX_T SET MRX_TIER_LOCAT_RSTD='010' WHERE QID='" & QID & "' AND MRX_TIER_ID='1'")
+        Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each days As frmCalcDailyCopay In System.Windows.Forms.Application.OpenForms.OfType(Of frmCalcDailyCopay).ToList()
+                                        answer.Stop()
+                                        days.chkStdRetail.Checked = True
+                                        days.cmbStdRetail1M.SelectedItem = 31
+                                        days.btnOK.PerformClick()
+                                    Next
+                                End Sub
+        answer.Start()
+        PublicDeclares.startDataEntryflag = True
+        Using entry As New frmdataentry
+            FormEvents.ButtonClick(entry.cmbgoto, 0, "MRX_AUTOPOP_LOC_SUP_LBL", PublicDeclares.ScreenVars, entry, PublicDeclares.VarRules, Nothing)
+        End Using
+        answer.Dispose()
+        Assert.Equal("31", Transaction.GetScalar("SELECT MRX_TIER_RSTD_1M_NUM FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='1'", basPBPShare.PBPDataConn))
+        Assert.Equal("", Transaction.GetScalar("SELECT MRX_TIER_RSTD_1M_NUM FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='2'", basPBPShare.PBPDataConn) & "")
+    End Sub
+
+    ' Calculate Daily Copay on a tier screen: the one-month copayment over its days supply, to two
+    ' places, into the empty daily field of the tier loaded for the screen.
+    <Fact>
+    Public Sub CalculateDailyCopayDividesTheCopaymentByTheDaysSupply()
+        OpenRxWithThreeTiers()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBPMRX_T SET MRX_TIER_RSTD_COPAY_1M='10', MRX_TIER_RSTD_1M_NUM='3' WHERE QID='" & QID & "' AND MRX_TIER_ID='2'")
+        basSilverPlatter.Load_One_To_Many_PublicRecordsets("PBPMRX_T", "select * from PBPMRX_T where qid='" & QID & "' and MRX_TIER_TYPE_ID='1' and MRX_TIER_ID='2'")
+        basPBPgroups.CalculateDailyCopay("Pre-ICL Location Supply, Copayment and Coinsurance (2)", New System.Windows.Forms.Form)
+        Assert.Equal("3.33", Transaction.GetScalar("SELECT MRX_TIER_RSTD_COPAY_DAILY FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='2'", basPBPShare.PBPDataConn))
+    End Sub
+
     <Theory>
     <InlineData("(-1=-1)&(6>=3)", -1)>
     <InlineData("(-1=-1)&(2>=3)", 0)>
