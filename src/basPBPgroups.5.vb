@@ -240,7 +240,7 @@ Partial Module basPBPgroups
 		End If
 		
 		Dim Id, TempString As String
-		Id = Mid(inCurrentId, 1, 8)
+		Id = Mid(inCurrentId, 1, 11)
 		' Str puts a leading space before a non-negative number, so an option id of "3" gives "Opt
 		' Sup # 3". Non-numeric text gives 0.
 		TempString = "Copy from Section B-" & Mid(stepuptablename, 5) & " in Opt Sup #" & Str(Val(Trim(CurrentDOptID)))

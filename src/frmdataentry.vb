@@ -497,6 +497,8 @@ PROC_EXIT:
         ManageVars.Load_Controls_Into_Collection(PublicDeclares.ScreenVars, PublicDeclares.ScreenControls, Me)
 
         FormProperties.Load_Form_Properties(PublicDeclares.ScreenVars, Me, form_title, PublicDeclares.ScreenControls, view_only)
+        ' The Opt Sup Packages menu (Step Up copy) is offered on step-up screens only.
+        MenuItem5.Visible = PublicDeclares.de_public.stepup
 
         LoadData.LoadData_into_Form(PublicDeclares.ScreenVars, Me)
 

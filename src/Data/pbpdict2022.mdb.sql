@@ -4472,3 +4472,24 @@ INSERT INTO equations_rx(equationid,"order",equation,eventtype,editmode,message,
 ('RX02',2,'E07(MRX_FORMULARY_TIERS_NUM,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall');
 INSERT INTO equation_fieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),('RX02','MRX_FORMULARY_TIERS_NUM');
 INSERT INTO equation_actionfieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),('RX02','MRX_FORMULARY_TIERS_NUM');
+-- Section D step-ups: the categories chosen in a package's PBP_D_OPT_OTHER_BENEFITS (codes of
+-- STEPUP_position_array) each get a step-up row and screen (EDITSTEPUP); a step-up screen holds
+-- the Section B fields of its category, stored in its STEP table, and Opt Sup Packages > Step Up
+-- copies the plan's Section B answers into them.
+INSERT INTO master_picklist(category_id,category_title,nmc_category_title,sort_order) VALUES
+('16a','Preventive Dental','Preventive Dental',19),('17a','Eye Exams','Eye Exams',20);
+INSERT INTO picklist_lookup(fieldname,category_id,nmc_display,custom_display) VALUES
+('PBP_D_OPT_OTHER_BENEFITS','16a',-1,''),('PBP_D_OPT_OTHER_BENEFITS','17a',-1,'');
+UPDATE master SET edittype=3, fielddata=';;;category_title;category_id', title='Step-up benefits in the package' WHERE fieldname='PBP_D_OPT_OTHER_BENEFITS';
+INSERT INTO screenlevel_xwalktest(screensetname,screenname,title) VALUES
+('STEP16A','step16a','Step-Up: Preventive Dental'),('STEP17A','step17a','Step-Up: Eye Exams');
+INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,optional) VALUES
+('setd5a','PBP_D_OPT_OTHER_BENEFITS',3,210,60,'Step-up benefits in the package',-1),
+('step16a','PBP_B16A_BENDESC_YN',1,10,0,'Benefit offered?',0),
+('step16a','PBP_B16A_NOTES',2,110,0,'Notes',-1),
+('step17a','PBP_B17A_AUTH_YN',1,10,0,'Authorization required?',0),
+('step17a','PBP_B17A_NOTES',2,110,0,'Notes',-1);
+INSERT INTO equations(equationid,"order",equation,eventtype,editmode,message,savevalue,screenname) VALUES
+('D05',12,'E07(PBP_D_OPT_OTHER_BENEFITS,);:|T01|=|NULL|','EDITSTEPUP',NULL,NULL,NULL,'allall');
+INSERT INTO equation_fieldnames VALUES ('D05','PBP_D_OPT_OTHER_BENEFITS');
+INSERT INTO equation_actionfieldnames VALUES ('D05','PBP_D_OPT_OTHER_BENEFITS');

@@ -83,6 +83,26 @@ Public Class DataEntryTests
         Assert.Equal(2, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPB19_VBID WHERE QID='" & QID & "'", basPBPShare.VBIDDataConn)))
     End Sub
 
+    ' Step Up on a package's step-up screen: the plan's Section B-16a answers are copied into the
+    ' package's STEP16A row, and the copy is written to the plan's history.
+    <Fact>
+    Public Sub StepUpCopiesTheSectionBAnswersIntoTheStepUpScreen()
+        OpenScreenSet("SCNSETD", "d1")
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "INSERT INTO PBPB16(QID,PBP_B16A_BENDESC_YN,PBP_B16A_NOTES) VALUES('" & QID & "','1','Two cleanings')")
+        basPBPgroups.AddStepUp(QID & "001", "STEP16A", "001", QID)
+        PublicDeclares.de_public.public_de_screenname = "step16a"
+        PublicDeclares.de_public.public_de_overridetable = "STEP16A"
+        basSilverPlatter.Load_One_To_Many_PublicRecordsets("STEP16A", "select * from STEP16A where qid='" & QID & "' and pbp_d_opt_identifier='001'")
+        ManageVars.Load_Dictionary_Variables(PublicDeclares.ScreenVars, "step16a")
+        PublicDeclares.ScreenControls = New PublicDeclares.ControlCollection
+        Using entry As New frmdataentry
+            PublicDeclares.de_public.currentform = entry
+            basPBPgroups.CopyStepUps("STEP16A", QID & "001", basPBPShare.PBPDataConn, QID, "001", "TEST")
+        End Using
+        Assert.Equal("Two cleanings", Transaction.GetScalar("SELECT PBP_B16A_NOTES FROM STEP16A WHERE QID='" & QID & "' AND PBP_B16A_BENDESC_YN='1'", basPBPShare.PBPDataConn))
+        Assert.Equal("Copy from Section B-16A in Opt Sup # 1", Transaction.GetScalar("SELECT event FROM history WHERE QID='" & QID & "'", basPBPShare.PBPDataConn))
+    End Sub
+
     ' Section Rx with an actuarially equivalent benefit, plan cost sharing and three tiers, answered
     ' on rx1 as a user would; the tier count's group rule creates the standard (type 1) tiers.
     Private Sub OpenRxWithThreeTiers()
