@@ -37,6 +37,13 @@ Public Class DataEntryTests
         LoadData.LoadData_Into_Collection_From_Database(PublicDeclares.ScreenVars, QID, Nothing)
     End Sub
 
+    ' A value entered as On_Entry saves it: into the screen's variables, then into its plan table.
+    ' item_number is the radio button's position, or "" for typed text.
+    Private Sub Enter(ByVal fieldname As String, ByVal item_value As String, ByVal item_number As String)
+        SaveItemData.Save_Item_to_Collection(item_value, item_number, fieldname, PublicDeclares.ScreenVars)
+        SaveData.Save_Item_To_Database(PublicDeclares.ScreenVars(fieldname).value, basPBPShare.PBPDataConn, fieldname, PublicDeclares.ScreenVars, Nothing, QID)
+    End Sub
+
     <Fact>
     Public Sub SectionAOpensOnItsScreensWithTheSavedValues()
         OpenScreenSet("WKSHTA", "a1")
@@ -47,8 +54,7 @@ Public Class DataEntryTests
     <Fact>
     Public Sub AValueEnteredIsSavedIntoItsPlanTable()
         OpenScreenSet("WKSHTB5", "b5")
-        SaveItemData.Save_Item_to_Collection("600", "", "PBP_B5_DED_AMT", PublicDeclares.ScreenVars)
-        SaveData.Save_Item_To_Database("600", basPBPShare.PBPDataConn, "PBP_B5_DED_AMT", PublicDeclares.ScreenVars, Nothing, QID)
+        Enter("PBP_B5_DED_AMT", "600", "")
         Assert.Equal("600", Transaction.GetScalar("SELECT PBP_B5_DED_AMT FROM PBPB5 WHERE QID='" & QID & "'", basPBPShare.PBPDataConn))
     End Sub
 
@@ -77,8 +83,7 @@ Public Class DataEntryTests
     <Fact>
     Public Sub TheVbidPackageCountCreatesThePackages()
         OpenScreenSet("WKSHTB19", "b19")
-        SaveItemData.Save_Item_to_Collection("2", "", "PBP_B19A_REDUCT_PACKAGE_NUM", PublicDeclares.ScreenVars)
-        SaveData.Save_Item_To_Database("2", basPBPShare.PBPDataConn, "PBP_B19A_REDUCT_PACKAGE_NUM", PublicDeclares.ScreenVars, Nothing, QID)
+        Enter("PBP_B19A_REDUCT_PACKAGE_NUM", "2", "")
         basPBPgroups.Equation_Process_Group_Record(New System.Windows.Forms.ComboBox, "b19", QID, "PBP_B19A_REDUCT_PACKAGE_NUM", PublicDeclares.ScreenVars, "WKSHTB19")
         Assert.Equal(2, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPB19_VBID WHERE QID='" & QID & "'", basPBPShare.VBIDDataConn)))
     End Sub
@@ -107,10 +112,9 @@ Public Class DataEntryTests
     ' on rx1 as a user would; the tier count's group rule creates the standard (type 1) tiers.
     Private Sub OpenRxWithThreeTiers()
         OpenScreenSet("MRXSS000", "rx1")
-        For Each answer As String() In {New String() {"MRX_BENEFIT_TYPE", "", "2"}, New String() {"MRX_AE_CSTSHR_APPLY", "", "2"}, New String() {"MRX_FORMULARY_TIERS_NUM", "3", ""}}
-            SaveItemData.Save_Item_to_Collection(answer(1), answer(2), answer(0), PublicDeclares.ScreenVars)
-            SaveData.Save_Item_To_Database(PublicDeclares.ScreenVars(answer(0)).value, basPBPShare.PBPDataConn, answer(0), PublicDeclares.ScreenVars, Nothing, QID)
-        Next
+        Enter("MRX_BENEFIT_TYPE", "", "2")
+        Enter("MRX_AE_CSTSHR_APPLY", "", "2")
+        Enter("MRX_FORMULARY_TIERS_NUM", "3", "")
         basPBPgroups.Equation_Process_Group_Record(New System.Windows.Forms.ComboBox, "rx1", QID, "MRX_FORMULARY_TIERS_NUM", PublicDeclares.ScreenVars, "MRXSS000")
     End Sub
 

@@ -1,6 +1,5 @@
 Imports PBP2022
 Imports System.ComponentModel
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports System.Xml
 Imports OfficeOpenXml
@@ -15,22 +14,16 @@ Public Class ReportTests
 
     Private Const QID As String = "H1234001000"
     Private ReadOnly Dialogs As New List(Of String)
-    Private WithEvents Closer As New Timer With {.Interval = 200, .Enabled = True}
+    Private ReadOnly Closer As Timer = TestData.DialogCloser(Dialogs)
 
-    ''' <summary>Stops the closer: a Windows Forms timer keeps ticking after the test, closing a later test's dialogs.</summary>
+    Public Sub New()
+        Closer.Start()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Closer.Dispose()
     End Sub
     Private ReadOnly Worker As New BackgroundWorker With {.WorkerReportsProgress = True}
-
-    Private Sub Closer_Tick(sender As Object, e As EventArgs) Handles Closer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Modal Then
-                Dialogs.Add(String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
-                f.Close()
-            End If
-        Next
-    End Sub
 
     ''' <summary>A fresh data folder holding one plan with Section A and B-1 answers, a B-1 note and two history rows.</summary>
     Private Function NewPlan() As String

@@ -38,6 +38,22 @@ Public Module TestData
         End With
     End Sub
 
+    ''' <summary>
+    ''' A timer that closes every modal dialog shown on this thread and records its title and
+    ''' texts in dialogs, so a test fails instead of hanging. Dispose it after the test: a Windows
+    ''' Forms timer keeps ticking, closing a later test's dialogs.
+    ''' </summary>
+    Public Function DialogCloser(ByVal dialogs As List(Of String)) As System.Windows.Forms.Timer
+        Dim closer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(x) x.Modal).ToList()
+                                        dialogs.Add(f.Text & ": " & String.Join(" ", f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
+                                        f.Close()
+                                    Next
+                                End Sub
+        Return closer
+    End Function
+
     Public Function SourceFolder() As String
         Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(dir, "src", "Data"))

@@ -1,5 +1,4 @@
 Imports PBP2022
-Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
@@ -14,18 +13,10 @@ Public Class ValidationTests
     Private Const QID As String = "H1234001000"
     Private Shared ReadOnly Sections As String() = {"WKSHTA", "WKSHTB1", "WKSHTB2", "WKSHTB3", "WKSHTB4", "WKSHTB5", "WKSHTB6", "WKSHTB7", "WKSHTB8", "WKSHTB9", "WKSHTB10", "WKSHTB11", "WKSHTB12", "WKSHTB13", "WKSHTB14", "WKSHTB15", "WKSHTB16", "WKSHTB17", "WKSHTB18", "WKSHTB19", "WKSHTB20", "WKSHTC", "SCNSETD", "MRXSS000"}
     Private ReadOnly Dialogs As New List(Of String)
-    Private WithEvents Closer As New Timer With {.Interval = 200}
+    Private ReadOnly Closer As Timer = TestData.DialogCloser(Dialogs)
 
-    ''' <summary>Stops the closer: a Windows Forms timer keeps ticking after the test, closing a later test's dialogs.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Closer.Dispose()
-    End Sub
-
-    Private Sub Closer_Tick(sender As Object, e As EventArgs) Handles Closer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
-            Dialogs.Add(f.Text & ": " & String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
-            f.Close()
-        Next
     End Sub
 
     ''' <summary>A fresh data folder with one PPO plan (type 04), with the rows a plan update gives a new plan.</summary>
