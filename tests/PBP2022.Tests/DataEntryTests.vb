@@ -72,7 +72,7 @@ Public Class DataEntryTests
     Public Sub AddPackageCreatesTheNextOptionalPackage()
         OpenScreenSet("SCNSETD", "d1")
         For i As Integer = 1 To 2
-            basPBPgroups.Equation_Process_Group_Record(New System.Windows.Forms.ComboBox, "d1", QID, "PBP_D_OPT_SUP_ADD_LBL", PublicDeclares.ScreenVars, "SCNSETD")
+            ValidateFire.Validate_Item(New System.Windows.Forms.ComboBox, 0, "PBP_D_OPT_SUP_ADD_LBL", PublicDeclares.ScreenVars, PublicDeclares.VarRules)
         Next
         Assert.Equal("002", PublicDeclares.de_public.public_de_OPTID)
         Assert.Equal(2, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPD_OPT WHERE QID='" & QID & "'", basPBPShare.PBPDataConn)))
@@ -83,8 +83,9 @@ Public Class DataEntryTests
     <Fact>
     Public Sub TheVbidPackageCountCreatesThePackages()
         OpenScreenSet("WKSHTB19", "b19")
+        Enter("PBP_B19A_VBD_YN", "", "1")
         Enter("PBP_B19A_REDUCT_PACKAGE_NUM", "2", "")
-        basPBPgroups.Equation_Process_Group_Record(New System.Windows.Forms.ComboBox, "b19", QID, "PBP_B19A_REDUCT_PACKAGE_NUM", PublicDeclares.ScreenVars, "WKSHTB19")
+        Assert.False(ValidateFire.Validate_Item(New System.Windows.Forms.ComboBox, 0, "PBP_B19A_REDUCT_PACKAGE_NUM", PublicDeclares.ScreenVars, PublicDeclares.VarRules))
         Assert.Equal(2, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPB19_VBID WHERE QID='" & QID & "'", basPBPShare.VBIDDataConn)))
     End Sub
 
@@ -115,7 +116,7 @@ Public Class DataEntryTests
         Enter("MRX_BENEFIT_TYPE", "", "2")
         Enter("MRX_AE_CSTSHR_APPLY", "", "2")
         Enter("MRX_FORMULARY_TIERS_NUM", "3", "")
-        basPBPgroups.Equation_Process_Group_Record(New System.Windows.Forms.ComboBox, "rx1", QID, "MRX_FORMULARY_TIERS_NUM", PublicDeclares.ScreenVars, "MRXSS000")
+        ValidateFire.Validate_Item(New System.Windows.Forms.ComboBox, 0, "MRX_FORMULARY_TIERS_NUM", PublicDeclares.ScreenVars, PublicDeclares.VarRules)
     End Sub
 
     <Fact>
@@ -160,6 +161,28 @@ Public Class DataEntryTests
         basSilverPlatter.Load_One_To_Many_PublicRecordsets("PBPMRX_T", "select * from PBPMRX_T where qid='" & QID & "' and MRX_TIER_TYPE_ID='1' and MRX_TIER_ID='2'")
         basPBPgroups.CalculateDailyCopay("Pre-ICL Location Supply, Copayment and Coinsurance (2)", New System.Windows.Forms.Form)
         Assert.Equal("3.33", Transaction.GetScalar("SELECT MRX_TIER_RSTD_COPAY_DAILY FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='2'", basPBPShare.PBPDataConn))
+    End Sub
+
+    ' Packages > Copy Package on a VBID package screen: after both questions are answered (closing a
+    ' question counts as Yes, as MsgBoxYN reads it), package 2 holds package 1's answers.
+    <Fact>
+    Public Sub CopyPackageCopiesOneVbidPackageIntoAnother()
+        TheVbidPackageCountCreatesThePackages()
+        Transaction.TransactionExecute(basPBPShare.VBIDDataConn, "UPDATE PBPB19_VBID SET PBP_B19A_REDUCT_PREREQ='Diabetes' WHERE QID='" & QID & "' AND PBP_VBID_GROUP_ID='1'")
+        Dim fromPackage As New System.Windows.Forms.MenuItem("From Package #1")
+        Dim toPackage As System.Windows.Forms.MenuItem = fromPackage.MenuItems.Add("To Package #2")
+        Dim dialogs As List(Of String)
+        Using entry As New frmdataentry
+            ' The form stands on the package screen, as after FormDataEntry.
+            PublicDeclares.de_public.currentform = entry
+            PublicDeclares.ScreenControls = New PublicDeclares.ControlCollection
+            PublicDeclares.startDataEntryflag = True
+            basSilverPlatter.SilverLoadAllScreens(Nothing, Nothing, Nothing, False, "WKSHTB19", PublicDeclares.Screens)
+            basSilverPlatter.LoadScreenCombo(entry.cmbgoto, "", False, "b19_a_b1_GROUP1")
+            dialogs = ImportExportTests.Answered(Sub() entry.CopyVBIDPackage(toPackage, EventArgs.Empty))
+        End Using
+        Assert.Equal("Diabetes", Transaction.GetScalar("SELECT PBP_B19A_REDUCT_PREREQ FROM PBPB19_VBID WHERE QID='" & QID & "' AND PBP_VBID_GROUP_ID='2'", basPBPShare.VBIDDataConn))
+        Assert.Equal("Package #1 successfully copied to Package #2", dialogs.Last())
     End Sub
 
     <Theory>
