@@ -69,7 +69,7 @@ Public Class DataEntryTests
     End Sub
 
     <Fact>
-    Public Sub AddPackageCreatesTheNextOptionalPackage()
+    Public Sub AddPackageCreatesTheNextOptionalPackageAndDeleteRenumbersTheRest()
         OpenScreenSet("SCNSETD", "d1")
         For i As Integer = 1 To 2
             ValidateFire.Validate_Item(New System.Windows.Forms.ComboBox, 0, "PBP_D_OPT_SUP_ADD_LBL", PublicDeclares.ScreenVars, PublicDeclares.VarRules)
@@ -78,6 +78,13 @@ Public Class DataEntryTests
         Assert.Equal(2, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPD_OPT WHERE QID='" & QID & "'", basPBPShare.PBPDataConn)))
         basSilverPlatter.SilverLoadAllScreens(Nothing, Nothing, Nothing, False, "SCNSETD", PublicDeclares.Screens)
         Assert.Contains(PublicDeclares.Screens.Cast(Of clsScreens), Function(s) s.id = "setd5a_GROUP2")
+
+        ' Delete Package on "001" (ButtonClick sets public_de_OPTID), answered Yes: the package
+        ' after it moves down to 001.
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBPD_OPT SET PBP_D_OPT_DESCRIPTION='Vision' WHERE QID='" & QID & "' AND PBP_D_OPT_IDENTIFIER='002'")
+        PublicDeclares.de_public.public_de_OPTID = "001"
+        ImportExportTests.Answered(Sub() ValidateFire.Validate_Item(New System.Windows.Forms.ComboBox, 0, "PBP_D_OPT_SUP_DELETE_LBL", PublicDeclares.ScreenVars, PublicDeclares.VarRules))
+        Assert.Equal("001|Vision", Transaction.GetScalar("SELECT PBP_D_OPT_IDENTIFIER & '|' & PBP_D_OPT_DESCRIPTION FROM PBPD_OPT WHERE QID='" & QID & "'", basPBPShare.PBPDataConn))
     End Sub
 
     <Fact>
