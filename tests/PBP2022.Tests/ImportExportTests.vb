@@ -72,15 +72,16 @@ Public Class ImportExportTests
     End Function
 
     ''' <summary>
-    ''' ExportPlans, its first step done here: it copies empty.MDB from the program folder, which
-    ''' under the test host is the SDK's, to the three IE*.MDB files; errors are skipped.
+    ''' ExportPlans, with the build's empty.MDB in the startup folder (the test host's), which it
+    ''' copies to the three IE*.MDB files.
     ''' </summary>
     Private Shared Function Export() As List(Of String)
-        For Each file As String In {"IEPBP2022.MDB", "IEPBPPLANS2022.MDB", "IEVBID_PBP2022.MDB"}
-            IO.File.WriteAllBytes(Global.PBP2022.My.Settings.ImpExpPath & file, {})
-        Next
-        basMain.ShowErrors = False
-        Return Answered(Sub() basPlanImportExport.ExportPlans(Chosen, Worker(), New DoWorkEventArgs(Nothing)))
+        Dim emptyMdb As String = TestData.PlaceBuiltEmptyMdb()
+        Try
+            Return Answered(Sub() basPlanImportExport.ExportPlans(Chosen, Worker(), New DoWorkEventArgs(Nothing)))
+        Finally
+            File.Delete(emptyMdb)
+        End Try
     End Function
 
     ''' <summary>ImportPlans of the chosen plans, each error shown.</summary>

@@ -54,6 +54,18 @@ Public Module TestData
         Return closer
     End Function
 
+    ''' <summary>
+    ''' Puts the program build's empty.MDB (src/bin/<configuration>/net48) in the startup folder,
+    ''' here the test host's, where the code copies it from; returns its path there. It copies as
+    ''' the code does, which finds the file only under its exact name.
+    ''' </summary>
+    Public Function PlaceBuiltEmptyMdb() As String
+        Dim configuration As String = Path.GetFileName(Path.GetDirectoryName(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)))
+        Dim emptyMdb As String = PBP2022.Share.QualifyPath(System.Windows.Forms.Application.StartupPath) & "empty.MDB"
+        Microsoft.VisualBasic.FileIO.FileSystem.CopyFile(Path.Combine(SourceFolder(), "bin", configuration, "net48", "empty.MDB"), emptyMdb, True)
+        Return emptyMdb
+    End Function
+
     Public Function SourceFolder() As String
         Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(dir, "src", "Data"))

@@ -100,9 +100,7 @@ Public Class UploadTests
         File.WriteAllText(Folder & QID & "MA.XML", "<bpt/>")
         Dim uploads As New Collection From {New clsBidUpload With {.qid = QID, .hasMABPT = True, .VBIDPlan = True}}
         Dim uploadError As String = Nothing, failed As Boolean
-        ' UploadZip takes the empty database from the startup folder, here the test host's.
-        Dim emptyMdb As String = Share.QualifyPath(System.Windows.Forms.Application.StartupPath) & "empty.MDB"
-        File.Copy(Folder & "empty.MDB", emptyMdb, True)
+        Dim emptyMdb As String = TestData.PlaceBuiltEmptyMdb()
         Try
             basBidUpload.UploadZip(uploadError, failed, uploads, New BackgroundWorker With {.WorkerReportsProgress = True})
         Finally
