@@ -428,7 +428,7 @@ ERROR_HANDLER:
         isEsrdChronicSNP = SetESRDChronicSNPFlag(inQID)
 
         If InStr(1, ";01;02;04;05;06;09;20;31;33;34;35;36;10;08;42;43;44;45;", ";" & inPlanType & ";") > 0 Then
-            sFile = My.Settings.UploadPath & UCase(inQID) & "MA.XLSM"
+            sFile = My.Settings.UploadPath & UCase(inQID) & "_MA.XLSM"
             If My.Computer.FileSystem.FileExists(sFile) Then
                 My.Computer.FileSystem.DeleteFile(sFile)
                 DeleteBPT = True
@@ -437,7 +437,7 @@ ERROR_HANDLER:
 
         'TFS 226
         If isEsrdChronicSNP Then
-            sFile = My.Settings.UploadPath & UCase(inQID) & "ESRD-SNP.XLSM"
+            sFile = My.Settings.UploadPath & UCase(inQID) & "_ESRD-SNP.XLSM"
             If My.Computer.FileSystem.FileExists(sFile) Then
                 My.Computer.FileSystem.DeleteFile(sFile)
                 DeleteBPT = True
@@ -445,7 +445,7 @@ ERROR_HANDLER:
         End If
 
         If InStr(1, ";07;", ";" & inPlanType & ";") > 0 Then
-            sFile = My.Settings.UploadPath & UCase(inQID) & "MSA.XLSM"
+            sFile = My.Settings.UploadPath & UCase(inQID) & "_MSA.XLSM"
             If My.Computer.FileSystem.FileExists(sFile) Then
                 My.Computer.FileSystem.DeleteFile(sFile)
                 DeleteBPT = True
@@ -453,7 +453,7 @@ ERROR_HANDLER:
         End If
 
         If inDrugBenYN = "1" Then
-            sFile = My.Settings.UploadPath & UCase(inQID) & "PD.XLSM"
+            sFile = My.Settings.UploadPath & UCase(inQID) & "_PD.XLSM"
             If My.Computer.FileSystem.FileExists(sFile) Then
                 My.Computer.FileSystem.DeleteFile(sFile)
                 DeleteBPT = True

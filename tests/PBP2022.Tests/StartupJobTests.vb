@@ -75,6 +75,32 @@ Public Class StartupJobTests
         Assert.Equal("H1234 002", Value("SELECT PBP_A_CONTRACT_NUMBER & ' ' & PBP_A_PLAN_IDENTIFIER FROM DELETED_PLANS", basPBPShare.PBPDataConn))
     End Sub
 
+    ''' <summary>
+    ''' A dropped plan of type 01 brings the question about its BPT spreadsheets; Yes (answered by a
+    ''' timer) deletes the workbook under the name CreateBPT gives it.
+    ''' </summary>
+    <Fact>
+    Public Sub YesDeletesTheBPTOfADroppedPlan()
+        Dim folder As String = NewInstallation()
+        Global.PBP2022.My.Settings.UploadPath = folder & "/"
+        Exec(basPBPShare.PBPPlansConn, "INSERT INTO [user](username,access) VALUES('SUPERUSER1','S')")
+        For Each qid As String In {Gold, Silver}
+            Exec(basPBPShare.PBPPlansConn, "INSERT INTO pbpplans(PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_SQUISH_ID,PBP_A_PLAN_TYPE) VALUES('H1234','" & Mid(qid, 6, 3) & "','000','" & qid & "','01')")
+        Next
+        Synch()
+        Exec(basPBPShare.PBPPlansConn, "DELETE FROM pbpplans WHERE PBP_A_SQUISH_ID='" & Silver & "'")
+        File.WriteAllText(folder & "/" & Silver & "_MA.XLSM", "")
+        Dim answer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    Dim dialog As frmCustomMsgBox = Windows.Forms.Application.OpenForms.OfType(Of frmCustomMsgBox).FirstOrDefault()
+                                    If dialog IsNot Nothing Then answer.Stop() : dialog.btnYes.PerformClick()
+                                End Sub
+        answer.Start()
+        Synch()
+        answer.Dispose()
+        Assert.False(File.Exists(folder & "/" & Silver & "_MA.XLSM"))
+    End Sub
+
     ''' <summary>Login marks the user in use; a second login of a user who is not the Super User is refused.</summary>
     <Fact>
     Public Sub LoginMarksTheUserInUseAndRefusesASecondLogin()
