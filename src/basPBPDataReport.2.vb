@@ -365,7 +365,7 @@ Partial Module basPBPDataReport
                             Call GetPBPData(rs_dict, DataValue, 0, .Item("fieldtitle") & Nothing, CurrentCase, locrptorder, locgrporder, prnheadrflg, newHeadrStr, RptCollection, i, Trim$(.Item("view_fieldname") & Nothing))
 
                         End If
-                    ElseIf .Item("edittype").Value = 4 Or .Item("edittype").Value = 21 Then  'NOTE:  This logic causes a problem with processing screen names if the note is the first field on the screen
+                    ElseIf .Item("edittype") = 4 Or .Item("edittype") = 21 Then  'NOTE:  This logic causes a problem with processing screen names if the note is the first field on the screen
                         GoTo Continueloop
                     End If
 Continueloop:
