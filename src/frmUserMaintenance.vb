@@ -396,6 +396,8 @@ Public Class frmUserMaintenance
                     sRow(4) = bWriter
 
                     .Rows.Add(sRow)
+                    ' Save renames only the Super User, so a saved user's name is not edited here.
+                    .Rows(.Rows.Count - 1).Cells("UID").ReadOnly = Not bAdmin
                 Next
             End With
 

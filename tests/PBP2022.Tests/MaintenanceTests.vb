@@ -60,6 +60,21 @@ Public Class MaintenanceTests
         Assert.Equal("BOSS", basPBPShare.CurrentUser)
     End Sub
 
+    ''' <summary>The User Maintenance grid lets the Super User's name be edited (Save renames it), but not a saved user's.</summary>
+    <Fact>
+    Public Sub OnlyTheSuperUsersSavedNameCanBeEdited()
+        Exec(basPBPShare.PBPDataConn, "INSERT INTO [user](username,access) VALUES('JSMITH','U')")
+        Using form As New frmUserMaintenance
+            form.Show()
+            With form.dgvUsers
+                .CurrentCell = .Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Cells("UID").Value = "JSMITH").Cells("UID")
+                Assert.False(.BeginEdit(True))
+                .CurrentCell = .Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Cells("UID").Value = "ADMIN").Cells("UID")
+                Assert.True(.BeginEdit(True))
+            End With
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AssignIsRefusedForAnOpenPlanUntilItsOpenFlagIsReset()
         Dim cur As String = Nothing, msg As String = Nothing
