@@ -150,8 +150,8 @@ Public Class frmUserMaintenance
             FillUsersListView()
 #End If
 
-            ' Without the SQLDB symbol, nothing is deleted. The button only enables Save and marks
-            ' a change. With it, the rows are removed from the table but stay in the grid.
+            ' Without the SQLDB symbol, the users are deleted through basUser and the grid is filled
+            ' again. With it, the rows are removed from the table but stay in the grid.
             btnSave.Enabled = True
 
             _bWasChangeMade = True
