@@ -4493,3 +4493,66 @@ INSERT INTO equations(equationid,"order",equation,eventtype,editmode,message,sav
 ('D05',12,'E07(PBP_D_OPT_OTHER_BENEFITS,);:|T01|=|NULL|','EDITSTEPUP',NULL,NULL,NULL,'allall');
 INSERT INTO equation_fieldnames VALUES ('D05','PBP_D_OPT_OTHER_BENEFITS');
 INSERT INTO equation_actionfieldnames VALUES ('D05','PBP_D_OPT_OTHER_BENEFITS');
+-- Section D deductible categories (read by ValidateBD and ValidateBD6) and the non-Medicare
+-- benefit groups (ValidateNonMedicareSelectedMandtory_Or_Optional). A _YN of Yes puts every
+-- category under that deductible; otherwise its _CATS list names them: the Medicare-covered
+-- categories with a Section B deductible, or the non-Medicare ones. They follow d1, ahead of the packages.
+UPDATE screenlevel_xwalktest SET "order"="order"+3 WHERE screenname IN ('setd5.0','setd5a');
+INSERT INTO screenlevel_xwalktest(screensetname,screenname,"order",title,Help) VALUES
+('SCNSETD','d2',2,'Section D - In-Network Deductible Categories','Choose the categories that the in-network and combined in-network deductibles apply to.'),
+('SCNSETD','d3',3,'Section D - Out-of-Network Deductible Categories','Choose the categories that the out-of-network, combined out-of-network and non-network deductibles apply to.'),
+('SCNSETD','d4',4,'Section D - Non-Medicare Benefit Groups','Choose the non-Medicare-covered categories of each reduced cost sharing and combined benefit group.');
+INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,optional) VALUES
+('d2','PBP_D_INN_DEDUCT_M_YN',1,10,0,'In-network deductible applies to all Medicare-covered categories?',-1),
+('d2','PBP_D_INN_DEDUCT_M_CATS',2,110,150,'In-network deductible: Medicare-covered categories',-1),
+('d2','PBP_D_INN_DEDUCT_NM_YN',3,290,0,'In-network deductible applies to all non-Medicare-covered categories?',-1),
+('d2','PBP_D_INN_DEDUCT_NM_CATS',4,390,150,'In-network deductible: non-Medicare-covered categories',-1),
+('d2','PBP_D_COMB_DEDUCT_INN_M_YN',5,570,0,'Combined deductible applies to all in-network Medicare-covered categories?',-1),
+('d2','PBP_D_COMB_DEDUCT_INN_M_CATS',6,670,150,'Combined deductible: in-network Medicare-covered categories',-1),
+('d2','PBP_D_COMB_DEDUCT_INN_NM_YN',7,850,0,'Combined deductible applies to all in-network non-Medicare-covered categories?',-1),
+('d2','PBP_D_COMB_DEDUCT_INN_NM_CATS',8,950,150,'Combined deductible: in-network non-Medicare-covered categories',-1),
+('d3','PBP_D_OON_DEDUCT_M_YN',1,10,0,'Out-of-network deductible applies to all Medicare-covered categories?',-1),
+('d3','PBP_D_OON_DEDUCT_M_CATS',2,110,150,'Out-of-network deductible: Medicare-covered categories',-1),
+('d3','PBP_D_OON_DEDUCT_NM_YN',3,290,0,'Out-of-network deductible applies to all non-Medicare-covered categories?',-1),
+('d3','PBP_D_OON_DEDUCT_NM_CATS',4,390,150,'Out-of-network deductible: non-Medicare-covered categories',-1),
+('d3','PBP_D_COMB_DEDUCT_OON_M_YN',5,570,0,'Combined deductible applies to all out-of-network Medicare-covered categories?',-1),
+('d3','PBP_D_COMB_DEDUCT_OON_M_CATS',6,670,150,'Combined deductible: out-of-network Medicare-covered categories',-1),
+('d3','PBP_D_COMB_DEDUCT_OON_NM_YN',7,850,0,'Combined deductible applies to all out-of-network non-Medicare-covered categories?',-1),
+('d3','PBP_D_COMB_DEDUCT_OON_NM_CATS',8,950,150,'Combined deductible: out-of-network non-Medicare-covered categories',-1),
+('d3','PBP_D_NON_DEDUCT_M_YN',9,1130,0,'Non-network deductible applies to all Medicare-covered categories?',-1),
+('d3','PBP_D_NON_DEDUCT_M_CATS',10,1230,150,'Non-network deductible: Medicare-covered categories',-1),
+('d3','PBP_D_NON_DEDUCT_NM_YN',11,1410,0,'Non-network deductible applies to all non-Medicare-covered categories?',-1),
+('d3','PBP_D_NON_DEDUCT_NM_CATS',12,1510,150,'Non-network deductible: non-Medicare-covered categories',-1),
+('d4','PBP_D_RICS_NMC_CATS_1',1,10,150,'Reduced cost sharing group 1: non-Medicare-covered categories',-1),
+('d4','PBP_D_RICS_NMC_CATS_2',2,190,150,'Reduced cost sharing group 2: non-Medicare-covered categories',-1),
+('d4','PBP_D_RICS_NMC_CATS_3',3,370,150,'Reduced cost sharing group 3: non-Medicare-covered categories',-1),
+('d4','PBP_D_COMBO_NMC_CATS_1',4,550,150,'Combined benefit group 1: non-Medicare-covered categories',-1),
+('d4','PBP_D_COMBO_NMC_CATS_2',5,730,150,'Combined benefit group 2: non-Medicare-covered categories',-1),
+('d4','PBP_D_COMBO_NMC_CATS_3',6,910,150,'Combined benefit group 3: non-Medicare-covered categories',-1);
+UPDATE master SET title=(SELECT view_fieldtitle FROM views v WHERE v.fieldname=master.fieldname) WHERE fieldname IN (SELECT fieldname FROM views WHERE screenname IN ('d2','d3','d4'));
+UPDATE master SET fieldtitle=title, edittype=1, fieldlen=1, fielddata='Yes;No;', fieldvalue='1;2;' WHERE fieldname IN (SELECT fieldname FROM views WHERE screenname IN ('d2','d3')) AND fieldname LIKE '%_YN';
+UPDATE master SET fieldtitle=title, edittype=3, fielddata=';;;category_title;category_id' WHERE fieldname IN (SELECT fieldname FROM views WHERE screenname IN ('d2','d3','d4')) AND fieldname LIKE '%CATS%';
+INSERT INTO master_picklist(category_id,category_title,nmc_category_title,sort_order) SELECT column1,column2,column2,column3 FROM (VALUES
+('1a','Inpatient Hospital-Acute',1),('1b','Inpatient Hospital Psychiatric',1),('4c','Worldwide Emergency/Urgent Coverage',4),
+('7a','Primary Care Physician Services',7),('7b','Chiropractic Services',7),('7c','Occupational Therapy Services',7),
+('7d','Physician Specialist Services',7),('7e','Mental Health Specialty Services',7),('7f','Podiatry Services',7),
+('7g','Other Health Care Professional',7),('7h','Psychiatric Services',7),
+('7i','Physical Therapy and Speech-Language Pathology Services',7),('7j','Additional Telehealth Services',7),
+('7k','Opioid Treatment Program Services',7),('8a','Diagnostic Procedures/Tests/Lab Services',8),
+('8b','Outpatient Diagnostic/Therapeutic Radiological Services',8),('9a','Outpatient Hospital Services',9),
+('9b','Ambulatory Surgical Center (ASC) Services',9),('9c','Outpatient Substance Abuse',9),('9d','Outpatient Blood Services',9),
+('10a','Ambulance Services',10),('10b','Transportation Services',10),('11a','Durable Medical Equipment (DME)',11),
+('11b','Prosthetics/Medical Supplies',11),('11c','Diabetic Supplies and Services',11),('13a','Acupuncture',13),
+('13b','Over-the-Counter (OTC) Items',13),('13c','Meal Benefit',13),('13d','Other 1',13),('13e','Other 2',13),('13f','Other 3',13),
+('13g','Dual Eligible SNPs with Highly Integrated Services',13),('14b','Annual Physical Exam',14),
+('14c','Eligible Supplemental Benefits',14),('14d','Kidney Disease Education Services',14),
+('14e','Other Medicare-covered Preventive Services',14),('16b','Comprehensive Dental',16),('17b','Eyewear',17),
+('18a','Hearing Exams',18),('18b','Hearing Aids',18),('20','Prescription Drugs (Cost Plans Only)',20));
+INSERT INTO picklist_lookup(fieldname,category_id,nmc_display,custom_display) SELECT f.column1,c.column1,0,'' FROM (VALUES
+('PBP_D_INN_DEDUCT_M_CATS'),('PBP_D_COMB_DEDUCT_INN_M_CATS'),('PBP_D_OON_DEDUCT_M_CATS'),('PBP_D_COMB_DEDUCT_OON_M_CATS'),('PBP_D_NON_DEDUCT_M_CATS')) f,
+(VALUES ('1a'),('1b'),('2'),('3'),('5'),('6'),('7a'),('7b'),('7c'),('7d'),('7e'),('7f'),('7g'),('7h'),('7i'),('7j'),('7k'),('8a'),('8b'),
+('9a'),('9b'),('9c'),('9d'),('10a'),('11a'),('11b'),('11c'),('12'),('14d'),('14e'),('15'),('16b'),('17a'),('17b'),('18a'),('20')) c;
+INSERT INTO picklist_lookup(fieldname,category_id,nmc_display,custom_display) SELECT f.column1,c.column1,-1,'' FROM (VALUES
+('PBP_D_INN_DEDUCT_NM_CATS'),('PBP_D_COMB_DEDUCT_INN_NM_CATS'),('PBP_D_OON_DEDUCT_NM_CATS'),('PBP_D_COMB_DEDUCT_OON_NM_CATS'),('PBP_D_NON_DEDUCT_NM_CATS'),
+('PBP_D_RICS_NMC_CATS_1'),('PBP_D_RICS_NMC_CATS_2'),('PBP_D_RICS_NMC_CATS_3'),('PBP_D_COMBO_NMC_CATS_1'),('PBP_D_COMBO_NMC_CATS_2'),('PBP_D_COMBO_NMC_CATS_3')) f,
+(VALUES ('4c'),('10b'),('13a'),('13b'),('13c'),('13d'),('13e'),('13f'),('13g'),('14b'),('14c'),('16a'),('16b'),('17a'),('17b'),('18a'),('18b')) c;

@@ -39,7 +39,7 @@ Public Class DataEntryTests
 
     ' A value entered as On_Entry saves it: into the screen's variables, then into its plan table.
     ' item_number is the radio button's position, or "" for typed text.
-    Private Sub Enter(ByVal fieldname As String, ByVal item_value As String, ByVal item_number As String)
+    Friend Shared Sub Enter(ByVal fieldname As String, ByVal item_value As String, ByVal item_number As String)
         SaveItemData.Save_Item_to_Collection(item_value, item_number, fieldname, PublicDeclares.ScreenVars)
         SaveData.Save_Item_To_Database(PublicDeclares.ScreenVars(fieldname).value, basPBPShare.PBPDataConn, fieldname, PublicDeclares.ScreenVars, Nothing, QID)
     End Sub

@@ -81,6 +81,11 @@ Public Class ValidationTests
         If screenset = "WKSHTA" Then SetField("PBP_A_CONTINUE_COSTSHARE_YN", "1")
         If screenset = "WKSHTC" Then SetField("PBP_C_OON_BENDESC_BENS", "11")
         Open(screenset)
+        Return ExitValidate(screenset)
+    End Function
+
+    ''' <summary>Exit (Validate) on the open section, its status saved: the status given.</summary>
+    Private Function ExitValidate(screenset As String) As String
         Dim status As String = "I"
         ValidateFire.Validate_All_Items(status, Nothing, Nothing)
         PBPValidate_CaseSaves(status, False, GetSection(screenset), "", "", "3", QID)
@@ -144,6 +149,41 @@ Public Class ValidationTests
         SetField("PBP_B3_BENDESC_AMO_PRS", "2")
         Assert.DoesNotContain(Validate("SCNSETD"), Function(x) x.Contains("Mandatory or Optional Benefit"))
         Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    ''' <summary>
+    ''' Section D answered screen by screen as data entry saves each answer, then Exit (Validate),
+    ''' on the PPO plan with a B-5 deductible: B-5 under the in-network deductible (all
+    ''' Medicare-covered categories) and a non-Medicare category that no Section B benefit offers
+    ''' keep it Incomplete; with the categories apart it completes.
+    ''' </summary>
+    <Fact>
+    Public Sub ExitValidateChecksTheDeductibleAndNonMedicareCategoriesEntered()
+        NewPlan()
+        SetField("PBP_B5_DED_YN", "1")
+        Open("SCNSETD")
+        Load_Dictionary_Variables(ScreenVars, "d1")
+        DataEntryTests.Enter("PBP_D_ANN_DEDUCT_YN", "", "2")
+        Load_Dictionary_Variables(ScreenVars, "d2")
+        DataEntryTests.Enter("PBP_D_INN_DEDUCT_M_YN", "", "1")
+        Load_Dictionary_Variables(ScreenVars, "d4")
+        DataEntryTests.Enter("PBP_D_RICS_NMC_CATS_1", "13a;", "")
+        Dim errors As New Collection
+        PBPValidate(QID, "SCNSETD", errors)
+        Assert.Contains(errors.Cast(Of clserror), Function(x) x.errorstring.Contains("plan-level In-Network deductible") And x.errorstring.Contains("B5:"))
+        Assert.Contains(errors.Cast(Of clserror), Function(x) x.errorstring.Contains("Acupuncture category cannot be selected unless at least one Mandatory or Optional Benefit is offered in B13A"))
+        Assert.Equal("I", ExitValidate("SCNSETD"))
+        Assert.Equal("2", PlanStatus("STATUS_D"))
+
+        Load_Dictionary_Variables(ScreenVars, "d2")
+        DataEntryTests.Enter("PBP_D_INN_DEDUCT_M_YN", "", "2")
+        DataEntryTests.Enter("PBP_D_INN_DEDUCT_M_CATS", "7a;9a;", "")
+        Load_Dictionary_Variables(ScreenVars, "d4")
+        DataEntryTests.Enter("PBP_D_RICS_NMC_CATS_1", "", "")
+        Assert.Equal("C", ExitValidate("SCNSETD"))
+        Assert.Equal("3", PlanStatus("STATUS_D"))
+        ' The error list of the first Exit (Validate) is the only dialog: no VxBDx33 box.
+        Assert.True(Dialogs.Count = 1 AndAlso Dialogs(0).StartsWith("Errors/Warnings"), String.Join(vbLf, Dialogs))
     End Sub
 
     <Fact>
