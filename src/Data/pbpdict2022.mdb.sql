@@ -4069,6 +4069,7 @@ INSERT INTO master(fieldname,pcfile) SELECT column1,'PBPMRX_VBID' FROM (VALUES
 ('MRX_GROUP_TIERS_OOP'),
 ('MRX_TIER_GROUP_ID'));
 UPDATE master SET edittype=1,fieldlen=1,fielddata='Yes;No;',fieldvalue='1;2;' WHERE fieldname IN ('PBP_A_CONTINUE_COSTSHARE_YN','PBP_B1A_AUTH_YN','PBP_B2_AUTH_YN','PBP_B3_AUTH_YN','PBP_B4A_COPAY_YN','PBP_B5_DED_YN','PBP_B5_COPAY_YN','PBP_B6_AUTH_YN','PBP_B7A_DED_YN','PBP_B8A_AUTH_YN','PBP_B9A_DED_YN','PBP_B10A_AUTH_YN','PBP_B11A_AUTH_YN','PBP_B12_AUTH_YN','PBP_B13A_BENDESC_YN','PBP_B14B_BENDESC_YN','MRX_B_AUTH_YN','PBP_B16A_BENDESC_YN','PBP_B17A_AUTH_YN','PBP_B18A_AUTH_YN','PBP_B19A_VBD_YN','PBP_B19A_UF_YN','PBP_B20_AUTH_YN','PBP_C_POS_AUTH_YN','PBP_D_ANN_DEDUCT_YN');
+UPDATE master SET edittype=1,fieldlen=1,fielddata='Part A and Part B;Part B Only;',fieldvalue='1;2;' WHERE fieldname='PBP_A_BEN_COV';
 UPDATE master SET edittype=7,fieldlen=8,fieldformat='#####.##' WHERE fieldname IN ('PBP_B5_DED_AMT','PBP_B5_COPAY_MCIA_AMT_MIN','PBP_B5_COPAY_MCIA_AMT_MAX','PBP_D_ANN_DEDUCT_AMT');
 UPDATE master SET edittype=30,fieldlen=4000 WHERE fieldname IN ('PBP_A_CONTINUE_COSTSHARE_DESC','PBP_B1A_NOTES','PBP_B2_NOTES','PBP_B3_NOTES','PBP_B4A_NOTES','PBP_B5_NOTES','PBP_B6_NOTES','PBP_B7A_NOTES','PBP_B8A_LAB_NOTES','PBP_B9A_NOTES','PBP_B10A_NOTES','PBP_B11A_NOTES','PBP_B12_NOTES','PBP_B13A_NOTES','PBP_B14B_NOTES','MRX_B_NOTES','PBP_B16A_NOTES','PBP_B17A_NOTES','PBP_B18A_NOTES','PBP_B20_NOTES','PBP_C_POS_NOTES','MRX_NOTES');
 UPDATE master SET isamovar=-1 WHERE fieldname IN ('PBP_B20_BENDESC_AMO','PBP_C_POS_BENDESC_AMO','PBP_C_VT_US_MO');
@@ -4148,6 +4149,7 @@ INSERT INTO screenlevel_xwalktest(screensetname,screenname,title) VALUES
 INSERT INTO views(screenname,fieldname,"order",top,view_fieldtitle) VALUES
 ('a1','PBP_A_CONTINUE_COSTSHARE_YN',1,10,'Continue cost sharing?'),
 ('a1','PBP_A_CONTINUE_COSTSHARE_DESC',2,110,'Description'),
+('a1','PBP_A_BEN_COV',3,210,'Plan benefit enrollee type'),
 ('b1','PBP_B1A_AUTH_YN',1,10,'Authorization required?'),
 ('b1','PBP_B1A_NOTES',2,110,'Notes'),
 ('b2','PBP_B2_AUTH_YN',1,10,'Authorization required?'),

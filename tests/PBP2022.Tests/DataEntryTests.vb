@@ -68,6 +68,18 @@ Public Class DataEntryTests
         Assert.False(PublicDeclares.ScreenVars("PBP_B5_DED_AMT").disabled)
     End Sub
 
+    ' Section A's enrollee type, answered in data entry, offers the plan as a Copy Plan source.
+    <Fact>
+    Public Sub AnsweringTheEnrolleeTypeMakesThePlanACopySource()
+        OpenScreenSet("WKSHTA", "a1")
+        Using closer As System.Windows.Forms.Timer = TestData.DialogCloser(New List(Of String)), copy As New frmPlanCopy
+            closer.Start()
+            Enter("PBP_A_BEN_COV", "", "1")
+            copy.Show()
+            Assert.Equal(1, copy.lstFrom.Items.Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AddPackageCreatesTheNextOptionalPackageAndDeleteRenumbersTheRest()
         OpenScreenSet("SCNSETD", "d1")
