@@ -4214,7 +4214,7 @@ CREATE TABLE equation_actionfieldnames_rx(equationid TEXT COLLATE NOCASE NOT NUL
 INSERT INTO equations(equationid,"order",equation,eventtype,editmode,message,savevalue,screenname) VALUES
 ('A01',1,'E01(PBP_A_CONTINUE_COSTSHARE_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
 ('B501',2,'E01(PBP_B5_DED_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
-('B502',3,'E01(PBP_B5_COPAY_YN,=,{1});:|T01|=|0|','DISABLE',NULL,NULL,NULL,'allall'),
+('B502',3,'E01(PBP_B5_COPAY_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
 ('B503',4,'E01(PBP_B5_DED_YN,=,{1});E07(PBP_B5_DED_AMT,);:|T01|=|-1|AND|T02|=|NULL|','AESAVE',NULL,NULL,'0','allall'),
 ('B504',5,'E07(PBP_B5_DED_AMT,);:|T01|>|5000|','AEWARN','R','must not be more than $5000.',NULL,'allall'),
 ('B505',6,'E07(PBP_B5_DED_AMT,);:|T01|>|500|','AEWARN',NULL,'is more than $500.',NULL,'allall');

@@ -68,6 +68,19 @@ Public Class DataEntryTests
         Assert.False(PublicDeclares.ScreenVars("PBP_B5_DED_AMT").disabled)
     End Sub
 
+    ' B-5: Copayment No disables the two copayment amounts and clears the one entered.
+    <Fact>
+    Public Sub CopaymentNoDisablesTheCopaymentAmounts()
+        OpenScreenSet("WKSHTB5", "b5")
+        Enter("PBP_B5_COPAY_YN", "", "1")
+        Enter("PBP_B5_COPAY_MCIA_AMT_MIN", "10", "")
+        Enter("PBP_B5_COPAY_YN", "", "2")
+        EnableDisable.Enable_Disable_Item("PBP_B5_COPAY_YN", PublicDeclares.ScreenVars, PublicDeclares.VarRules, New PublicDeclares.ControlCollection)
+        Assert.True(PublicDeclares.ScreenVars("PBP_B5_COPAY_MCIA_AMT_MIN").disabled)
+        Assert.True(PublicDeclares.ScreenVars("PBP_B5_COPAY_MCIA_AMT_MAX").disabled)
+        Assert.Equal("", Transaction.GetScalar("SELECT PBP_B5_COPAY_MCIA_AMT_MIN FROM PBPB5 WHERE QID='" & QID & "'", basPBPShare.PBPDataConn) & "")
+    End Sub
+
     ' Section A's enrollee type, answered in data entry, offers the plan as a Copy Plan source.
     <Fact>
     Public Sub AnsweringTheEnrolleeTypeMakesThePlanACopySource()
