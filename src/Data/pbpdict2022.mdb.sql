@@ -4069,6 +4069,7 @@ INSERT INTO master(fieldname,pcfile) SELECT column1,'PBPMRX_VBID' FROM (VALUES
 ('MRX_GROUP_TIERS_OOP'),
 ('MRX_TIER_GROUP_ID'));
 UPDATE master SET edittype=1,fieldlen=1,fielddata='Yes;No;',fieldvalue='1;2;' WHERE fieldname IN ('PBP_A_CONTINUE_COSTSHARE_YN','PBP_B1A_AUTH_YN','PBP_B2_AUTH_YN','PBP_B3_AUTH_YN','PBP_B4A_COPAY_YN','PBP_B5_DED_YN','PBP_B5_COPAY_YN','PBP_B6_AUTH_YN','PBP_B7A_DED_YN','PBP_B8A_AUTH_YN','PBP_B9A_DED_YN','PBP_B10A_AUTH_YN','PBP_B11A_AUTH_YN','PBP_B12_AUTH_YN','PBP_B13A_BENDESC_YN','PBP_B14B_BENDESC_YN','MRX_B_AUTH_YN','PBP_B16A_BENDESC_YN','PBP_B17A_AUTH_YN','PBP_B18A_AUTH_YN','PBP_B19A_VBD_YN','PBP_B19A_UF_YN','PBP_B20_AUTH_YN','PBP_C_POS_AUTH_YN','PBP_D_ANN_DEDUCT_YN');
+UPDATE master SET edittype=1,fieldlen=1,fielddata='Part A and Part B;Part B Only;',fieldvalue='1;2;' WHERE fieldname='PBP_A_BEN_COV';
 UPDATE master SET edittype=7,fieldlen=8,fieldformat='#####.##' WHERE fieldname IN ('PBP_B5_DED_AMT','PBP_B5_COPAY_MCIA_AMT_MIN','PBP_B5_COPAY_MCIA_AMT_MAX','PBP_D_ANN_DEDUCT_AMT');
 UPDATE master SET edittype=30,fieldlen=4000 WHERE fieldname IN ('PBP_A_CONTINUE_COSTSHARE_DESC','PBP_B1A_NOTES','PBP_B2_NOTES','PBP_B3_NOTES','PBP_B4A_NOTES','PBP_B5_NOTES','PBP_B6_NOTES','PBP_B7A_NOTES','PBP_B8A_LAB_NOTES','PBP_B9A_NOTES','PBP_B10A_NOTES','PBP_B11A_NOTES','PBP_B12_NOTES','PBP_B13A_NOTES','PBP_B14B_NOTES','MRX_B_NOTES','PBP_B16A_NOTES','PBP_B17A_NOTES','PBP_B18A_NOTES','PBP_B20_NOTES','PBP_C_POS_NOTES','MRX_NOTES');
 UPDATE master SET isamovar=-1 WHERE fieldname IN ('PBP_B20_BENDESC_AMO','PBP_C_POS_BENDESC_AMO','PBP_C_VT_US_MO');
@@ -4148,6 +4149,7 @@ INSERT INTO screenlevel_xwalktest(screensetname,screenname,title) VALUES
 INSERT INTO views(screenname,fieldname,"order",top,view_fieldtitle) VALUES
 ('a1','PBP_A_CONTINUE_COSTSHARE_YN',1,10,'Continue cost sharing?'),
 ('a1','PBP_A_CONTINUE_COSTSHARE_DESC',2,110,'Description'),
+('a1','PBP_A_BEN_COV',3,210,'Plan benefit enrollee type'),
 ('b1','PBP_B1A_AUTH_YN',1,10,'Authorization required?'),
 ('b1','PBP_B1A_NOTES',2,110,'Notes'),
 ('b2','PBP_B2_AUTH_YN',1,10,'Authorization required?'),
@@ -4212,7 +4214,7 @@ CREATE TABLE equation_actionfieldnames_rx(equationid TEXT COLLATE NOCASE NOT NUL
 INSERT INTO equations(equationid,"order",equation,eventtype,editmode,message,savevalue,screenname) VALUES
 ('A01',1,'E01(PBP_A_CONTINUE_COSTSHARE_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
 ('B501',2,'E01(PBP_B5_DED_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
-('B502',3,'E01(PBP_B5_COPAY_YN,=,{1});:|T01|=|0|','DISABLE',NULL,NULL,NULL,'allall'),
+('B502',3,'E01(PBP_B5_COPAY_YN,=,{1});:|T01|=|-1|','OEENABLE',NULL,NULL,NULL,'allall'),
 ('B503',4,'E01(PBP_B5_DED_YN,=,{1});E07(PBP_B5_DED_AMT,);:|T01|=|-1|AND|T02|=|NULL|','AESAVE',NULL,NULL,'0','allall'),
 ('B504',5,'E07(PBP_B5_DED_AMT,);:|T01|>|5000|','AEWARN','R','must not be more than $5000.',NULL,'allall'),
 ('B505',6,'E07(PBP_B5_DED_AMT,);:|T01|>|500|','AEWARN',NULL,'is more than $500.',NULL,'allall');
@@ -4556,3 +4558,41 @@ INSERT INTO picklist_lookup(fieldname,category_id,nmc_display,custom_display) SE
 ('PBP_D_INN_DEDUCT_NM_CATS'),('PBP_D_COMB_DEDUCT_INN_NM_CATS'),('PBP_D_OON_DEDUCT_NM_CATS'),('PBP_D_COMB_DEDUCT_OON_NM_CATS'),('PBP_D_NON_DEDUCT_NM_CATS'),
 ('PBP_D_RICS_NMC_CATS_1'),('PBP_D_RICS_NMC_CATS_2'),('PBP_D_RICS_NMC_CATS_3'),('PBP_D_COMBO_NMC_CATS_1'),('PBP_D_COMBO_NMC_CATS_2'),('PBP_D_COMBO_NMC_CATS_3')) f,
 (VALUES ('4c'),('10b'),('13a'),('13b'),('13c'),('13d'),('13e'),('13f'),('13g'),('14b'),('14c'),('16a'),('16b'),('17a'),('17b'),('18a'),('18b')) c;
+-- Help > Category Description (frmVarHelp) shows the open screen's Help.
+UPDATE screenlevel_xwalktest SET Help='Section A: whether the plan continues its cost sharing (and how it differs), and the plan benefit enrollee type: Part A and Part B, or Part B Only.' WHERE screenname='a1';
+UPDATE screenlevel_xwalktest SET Help='Section A - Tiering: the Medicare-covered and the non-Medicare-covered service categories that have tiered cost sharing.' WHERE screenname='a2';
+UPDATE screenlevel_xwalktest SET Help='B-1 Inpatient Hospital: whether inpatient hospital stays need authorization, with notes.' WHERE screenname='b1';
+UPDATE screenlevel_xwalktest SET Help='B-2 Skilled Nursing Facility: whether SNF stays need authorization, with notes.' WHERE screenname='b2';
+UPDATE screenlevel_xwalktest SET Help='B-3 Cardiac and Pulmonary Rehabilitation: whether these services need authorization, with notes.' WHERE screenname='b3';
+UPDATE screenlevel_xwalktest SET Help='B-4 Emergency/Urgently Needed Services: whether a copayment applies, with notes.' WHERE screenname='b4';
+UPDATE screenlevel_xwalktest SET Help='B-5 Partial Hospitalization: whether a deductible applies and its amount, whether a copayment applies and its minimum and maximum amounts, with notes.' WHERE screenname='b5';
+UPDATE screenlevel_xwalktest SET Help='B-6 Home Health Services: whether home health services need authorization, with notes.' WHERE screenname='b6';
+UPDATE screenlevel_xwalktest SET Help='B-7 Health Care Professional Services: whether a deductible applies, with notes.' WHERE screenname='b7';
+UPDATE screenlevel_xwalktest SET Help='B-8 Diagnostic Procedures/Tests/Lab and Radiological Services: whether these services need authorization, with notes.' WHERE screenname='b8';
+UPDATE screenlevel_xwalktest SET Help='B-9 Outpatient Services: whether a deductible applies, with notes.' WHERE screenname='b9';
+UPDATE screenlevel_xwalktest SET Help='B-10 Ambulance/Transportation Services: whether these services need authorization, with notes.' WHERE screenname='b10';
+UPDATE screenlevel_xwalktest SET Help='B-11 DME, Prosthetics and Diabetic Supplies: whether these items need authorization, with notes.' WHERE screenname='b11';
+UPDATE screenlevel_xwalktest SET Help='B-12 Dialysis Services: whether dialysis needs authorization, with notes.' WHERE screenname='b12';
+UPDATE screenlevel_xwalktest SET Help='B-13 Other Supplemental Services: whether the benefit is offered, with notes.' WHERE screenname='b13';
+UPDATE screenlevel_xwalktest SET Help='B-14 Preventive and Other Defined Supplemental Services: whether the benefit is offered, with notes.' WHERE screenname='b14';
+UPDATE screenlevel_xwalktest SET Help='B-14c Eligible Supplemental Benefits: the plan and enrollee maximum periodicity of each eligible supplemental benefit.' WHERE screenname='b14c';
+UPDATE screenlevel_xwalktest SET Help='B-15 Medicare Part B Rx Drugs: whether Part B drugs need authorization, with notes.' WHERE screenname='b15';
+UPDATE screenlevel_xwalktest SET Help='B-16 Dental Services: whether the dental benefit is offered, with notes.' WHERE screenname='b16';
+UPDATE screenlevel_xwalktest SET Help='B-17 Eye Exams/Eyewear: whether eye exams and eyewear need authorization, with notes.' WHERE screenname='b17';
+UPDATE screenlevel_xwalktest SET Help='B-18 Hearing Exams/Hearing Aids: whether hearing exams and hearing aids need authorization, with notes.' WHERE screenname='b18';
+UPDATE screenlevel_xwalktest SET Help='B-19 VBID/UF/SSBCI: whether VBID and UF are offered, and how many VBID reduced cost sharing packages the plan has.' WHERE screenname='b19';
+UPDATE screenlevel_xwalktest SET Help='B-19A VBID Reduced Cost Sharing: the VBID packages of the plan, one screen each.' WHERE screenname='vbidb19a';
+UPDATE screenlevel_xwalktest SET Help='B-19A VBID Package: the package type and the prerequisites an enrollee must meet.' WHERE screenname='b19_a_b1';
+UPDATE screenlevel_xwalktest SET Help='B-20 Prescription Drugs (Cost Plans Only): whether prescription drugs need authorization, with notes.' WHERE screenname='b20';
+UPDATE screenlevel_xwalktest SET Help='Section C: whether point-of-service benefits need authorization, with notes.' WHERE screenname='c1';
+UPDATE screenlevel_xwalktest SET Help='Section D: whether the plan has an annual deductible and its amount, and the optional supplemental packages (Add Package, Delete Package).' WHERE screenname='d1';
+UPDATE screenlevel_xwalktest SET Help='Optional Supplemental Benefits: the optional supplemental packages of the plan, one screen each.' WHERE screenname='setd5.0';
+UPDATE screenlevel_xwalktest SET Help='Optional Supplemental Package: the package description, its premium amount and the step-up benefits it includes.' WHERE screenname='setd5a';
+UPDATE screenlevel_xwalktest SET Help='Step-Up: Preventive Dental: whether the step-up preventive dental benefit is offered, with notes.' WHERE screenname='step16a';
+UPDATE screenlevel_xwalktest SET Help='Step-Up: Eye Exams: whether step-up eye exams need authorization, with notes.' WHERE screenname='step17a';
+UPDATE screenlevel_xwalktest SET Help='Section Rx: the Part D benefit type, the cost sharing before the initial coverage limit, the number of formulary tiers, and notes.' WHERE screenname='rx1';
+UPDATE screenlevel_xwalktest SET Help='Pre-ICL Cost Sharing: the formulary tiers before the initial coverage limit, one screen each.' WHERE screenname='acteq2';
+UPDATE screenlevel_xwalktest SET Help='Pre-ICL Location Supply, Copayment and Coinsurance: the supplies the tier offers, the days supply, the copayment and the daily copayment.' WHERE screenname='rxae1';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage: whether the plan offers coverage in the gap.' WHERE screenname='rx2';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage: the formulary tiers covered in the gap, one screen each.' WHERE screenname='bscgap';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage Copayment and Coinsurance: the tier''s extended days supply, copayment, days supply and daily copayment in the gap.' WHERE screenname='rxgap';
