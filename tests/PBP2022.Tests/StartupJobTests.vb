@@ -62,12 +62,7 @@ Public Class StartupJobTests
     <Fact>
     Public Sub SynchDeletesDroppedPlansAndUpdatesChangedOnes()
         NewInstallation()
-        Exec(basPBPShare.PBPPlansConn, "INSERT INTO [user](username,access) VALUES('SUPERUSER1','S')")
-        For Each qid As String In {Gold, Silver}
-            Exec(basPBPShare.PBPPlansConn, "INSERT INTO pbpplans(PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_SQUISH_ID,PBP_A_PLAN_NAME,PBP_A_PLAN_TYPE) VALUES('H1234','" & Mid(qid, 6, 3) & "','000','" & qid & "','Old','48')")
-        Next
-        Synch()
-        Exec(basPBPShare.PBPPlansConn, "DELETE FROM pbpplans WHERE PBP_A_SQUISH_ID='" & Silver & "'")
+        SynchBothThenDropSilver("48")
         Exec(basPBPShare.PBPPlansConn, "UPDATE pbpplans SET PBP_A_PLAN_NAME='New'")
         Synch()
         Assert.Equal(Gold & " New", Value("SELECT qid & ' ' & pbp_a_plan_name FROM pbp", basPBPShare.PBPDataConn))
@@ -83,12 +78,7 @@ Public Class StartupJobTests
     Public Sub YesDeletesTheBPTOfADroppedPlan()
         Dim folder As String = NewInstallation()
         Global.PBP2022.My.Settings.UploadPath = folder & "/"
-        Exec(basPBPShare.PBPPlansConn, "INSERT INTO [user](username,access) VALUES('SUPERUSER1','S')")
-        For Each qid As String In {Gold, Silver}
-            Exec(basPBPShare.PBPPlansConn, "INSERT INTO pbpplans(PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_SQUISH_ID,PBP_A_PLAN_TYPE) VALUES('H1234','" & Mid(qid, 6, 3) & "','000','" & qid & "','01')")
-        Next
-        Synch()
-        Exec(basPBPShare.PBPPlansConn, "DELETE FROM pbpplans WHERE PBP_A_SQUISH_ID='" & Silver & "'")
+        SynchBothThenDropSilver("01")
         File.WriteAllText(folder & "/" & Silver & "_MA.XLSM", "")
         Dim answer As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler answer.Tick, Sub()
@@ -99,6 +89,16 @@ Public Class StartupJobTests
         Synch()
         answer.Dispose()
         Assert.False(File.Exists(folder & "/" & Silver & "_MA.XLSM"))
+    End Sub
+
+    ''' <summary>The Super User's synch adds Gold and Silver (named Old) of the plan type given; Silver is then dropped from the plan list.</summary>
+    Private Sub SynchBothThenDropSilver(planType As String)
+        Exec(basPBPShare.PBPPlansConn, "INSERT INTO [user](username,access) VALUES('SUPERUSER1','S')")
+        For Each qid As String In {Gold, Silver}
+            Exec(basPBPShare.PBPPlansConn, "INSERT INTO pbpplans(PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_SQUISH_ID,PBP_A_PLAN_NAME,PBP_A_PLAN_TYPE) VALUES('H1234','" & Mid(qid, 6, 3) & "','000','" & qid & "','Old','" & planType & "')")
+        Next
+        Synch()
+        Exec(basPBPShare.PBPPlansConn, "DELETE FROM pbpplans WHERE PBP_A_SQUISH_ID='" & Silver & "'")
     End Sub
 
     ''' <summary>Login marks the user in use; a second login of a user who is not the Super User is refused.</summary>
