@@ -88,11 +88,11 @@ Module basSilverPlatter
         On Error Resume Next
 
         'Now also update the public recordsets that are @ the @PLATTER level...This is really only needed if there is Data Copy logic
-        If GroupID < 1 Then
+        If GroupID < 0 Then
             Exit Sub
         End If
         ' GroupID is used as a zero-based row index into the cached table, so GroupID 1 updates
-        ' rows(1), the second row. A GroupID below 1 leaves the cache alone.
+        ' rows(1), the second row. A GroupID below 0 leaves the cache alone.
         Dim drow As DataRow
         drow = ScreensetRecordSets.Item(pcfile).zDataTable.rows(GroupID)
         drow.Item(fieldname) = CObj(item_value)

@@ -4366,9 +4366,7 @@ INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle) VALUE
 ('setd5.0','PBP_D_OPT_IDENTIFIER',1,10,0,'Package'),
 ('setd5a','PBP_D_OPT_DESCRIPTION',1,10,60,'Package description'),
 ('setd5a','PBP_D_AMT_OPT_PREMIUM',2,110,0,'Premium amount'),
-('bscgap','MRX_TIER_ID',1,10,0,'Tier'),
-('rxgap','MRX_TIER_EXTD_DAYS_YN',1,10,0,'Extended days supply?'),
-('rxgap','MRX_TIER_RSTD_COPAY_1M',2,110,0,'Copayment amount (one month)');
+('bscgap','MRX_TIER_ID',1,10,0,'Tier');
 UPDATE master SET edittype=3, fielddata=';;;category_title;category_id', title='Medicare-covered categories with tiered cost sharing' WHERE fieldname='PBP_A_TIER_MC_BENDESC_CATS';
 UPDATE master SET edittype=3, fielddata=';;;category_title;category_id', title='Non-Medicare-covered categories with tiered cost sharing' WHERE fieldname='PBP_A_TIER_NMC_BENDESC_CATS';
 UPDATE master SET edittype=7, fieldformat='##', title='Number of reduced cost sharing packages' WHERE fieldname='PBP_B19A_REDUCT_PACKAGE_NUM';
@@ -4424,10 +4422,8 @@ UPDATE master SET pcfile='PBPD' WHERE fieldname IN ('PBP_D_OPT_SUP_LIST_LBL','PB
 -- runs them on screens whose title names Gap and Copayment and Coinsurance).
 UPDATE screenlevel_xwalktest SET title='Gap Coverage Copayment and Coinsurance' WHERE screenname='rxgap';
 INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,optional) VALUES
-('rxgap','MRX_TIER_RSTD_1M_NUM',3,210,0,'Days supply (one month)',0),
-('rxgap','MRX_TIER_RSTD_COPAY_DAILY',4,310,0,'Daily copayment amount',-1),
-('rxgap','MRX_CALCULATE_DAILY_COPAY_LBL_RO_1',95,410,30,'Calculate Daily Copay',-1),
-('rxgap','MRX_CLEAR_DAILY_COPAY_LBL_RO_1',96,450,30,'Clear Daily Copay',-1);
+('rxgap','MRX_CALCULATE_DAILY_COPAY_LBL_RO_1',95,10,30,'Calculate Daily Copay',-1),
+('rxgap','MRX_CLEAR_DAILY_COPAY_LBL_RO_1',96,50,30,'Clear Daily Copay',-1);
 UPDATE master SET edittype=5, title='Calculate Daily Copay' WHERE fieldname='MRX_CALCULATE_DAILY_COPAY_LBL_RO_1';
 UPDATE master SET edittype=5, title='Clear Daily Copay' WHERE fieldname='MRX_CLEAR_DAILY_COPAY_LBL_RO_1';
 UPDATE master SET title='Days supply (one month)' WHERE fieldname='MRX_TIER_RSTD_1M_NUM';
@@ -4447,15 +4443,12 @@ INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,option
 ('rx1','MRX_AE_CSTSHR_APPLY',3,230,0,'Cost sharing before the initial coverage limit',0),
 ('rx1','MRX_FORMULARY_TIERS_NUM',4,310,0,'Number of formulary tiers',0),
 ('acteq2','MRX_TIER_ID',1,10,0,'Tier',0),
-('rxae1','MRX_TIER_LOCAT_RSTD',1,10,0,'Standard retail supplies offered',0),
-('rxae1','MRX_TIER_LOCAT_OON',2,110,0,'Out-of-network supplies offered',-1),
-('rxae1','MRX_TIER_RSTD_1M_NUM',3,190,0,'Days supply (one month)',0),
-('rxae1','MRX_TIER_RSTD_COPAY_1M',4,250,0,'Copayment amount (one month)',0),
-('rxae1','MRX_TIER_RSTD_COPAY_DAILY',5,310,0,'Daily copayment amount',-1),
-('rxae1','MRX_AUTOPOP_LOC_SUP_LBL',94,370,30,'Fill Days Supply',-1),
-('rxae1','MRX_CALCULATE_DAILY_COPAY_LBL_RO_1',95,410,30,'Calculate Daily Copay',-1),
-('rxae1','MRX_CLEAR_DAILY_COPAY_LBL_RO_1',96,450,30,'Clear Daily Copay',-1),
-('rx2','MRX_ALT_GAP_COVG_YN',1,10,0,'Gap coverage offered?',-1);
+('rxae1','MRX_AUTOPOP_LOC_SUP_LBL',94,10,30,'Fill Days Supply',-1),
+('rxae1','MRX_CALCULATE_DAILY_COPAY_LBL_RO_1',95,50,30,'Calculate Daily Copay',-1),
+('rxae1','MRX_CLEAR_DAILY_COPAY_LBL_RO_1',96,90,30,'Clear Daily Copay',-1),
+('rx2','MRX_ALT_GAP_COVG_YN',1,10,0,'Gap coverage offered?',-1),
+('rx2','MRX_ALT_COV_LMT_YN',2,100,0,'Initial coverage limit',-1),
+('rx2','MRX_ALT_GAP_COVG_TIER',3,210,0,'Tiers with gap coverage',-1);
 UPDATE master SET edittype=1, fielddata='Defined Standard;Actuarially Equivalent;Basic Alternative;Enhanced Alternative;', fieldvalue='1;2;3;4;', title='Benefit type' WHERE fieldname='MRX_BENEFIT_TYPE';
 UPDATE master SET edittype=1, fielddata='Standard cost sharing;Plan cost sharing;', fieldvalue='1;2;', title='Cost sharing before the initial coverage limit' WHERE fieldname='MRX_AE_CSTSHR_APPLY';
 UPDATE master SET edittype=7, fieldformat='#', title='Number of formulary tiers' WHERE fieldname='MRX_FORMULARY_TIERS_NUM';
@@ -4464,6 +4457,8 @@ UPDATE master SET edittype=2, fielddata='One-month supply;Other days supply;', f
 UPDATE master SET edittype=7, fieldformat='###' WHERE fieldname='MRX_TIER_RSTD_1M_NUM';
 UPDATE master SET edittype=5, pcfile='PBPMRX_T', title='Fill Days Supply' WHERE fieldname='MRX_AUTOPOP_LOC_SUP_LBL';
 UPDATE master SET edittype=1, fielddata='Yes;No;', fieldvalue='1;2;', title='Gap coverage offered?' WHERE fieldname='MRX_ALT_GAP_COVG_YN';
+UPDATE master SET edittype=1, fielddata='Medicare defined amount;Plan defined amount;No initial coverage limit (full gap coverage);', fieldvalue='1;2;3;', title='Initial coverage limit' WHERE fieldname='MRX_ALT_COV_LMT_YN';
+UPDATE master SET edittype=2, fielddata='Tier 1;Tier 2;Tier 3;Tier 4;Tier 5;Tier 6;Tier 7;', fieldvalue='1;2;3;4;5;6;7;', title='Tiers with gap coverage' WHERE fieldname='MRX_ALT_GAP_COVG_TIER';
 INSERT INTO helplookup(fieldname,help) VALUES
 ('MRX_AUTOPOP_LOC_SUP_LBL','Choose the days supply of each location; they are written to every tier that offers that supply.');
 UPDATE master SET help=(SELECT h.help FROM helplookup h WHERE h.fieldname=master.fieldname) WHERE fieldname='MRX_AUTOPOP_LOC_SUP_LBL';
@@ -4472,6 +4467,33 @@ INSERT INTO equations_rx(equationid,"order",equation,eventtype,editmode,message,
 ('RX02',2,'E07(MRX_FORMULARY_TIERS_NUM,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall');
 INSERT INTO equation_fieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),('RX02','MRX_FORMULARY_TIERS_NUM');
 INSERT INTO equation_actionfieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),('RX02','MRX_FORMULARY_TIERS_NUM');
+-- Rx tier screens with every tier on one screen (CustomDisplay): the code names a tier's copy of a
+-- field <field>_<tier> (views_rx.fieldname_display), saves it to that tier's PBPMRX_T row, and the
+-- daily copay buttons refresh the controls of that name. The gap tier (type 3) rows are made by
+-- the gap answers on rx2, as by the cost-sharing answer and the tier count on rx1.
+UPDATE screenlevel_xwalktest SET CustomDisplay=-1 WHERE screenname IN ('acteq2','rxae1','bscgap','rxgap');
+INSERT INTO views_rx(screenname,fieldname,fieldname_display,"order",top,left,width,view_fieldtitle,optional)
+SELECT f.column1, f.column2, f.column2 || '_' || t.column1, t.column1*10+f.column3, f.column4+(t.column1-1)*f.column5, f.column6, 180,
+ 'Tier ' || t.column1 || ': ' || f.column7, f.column8 FROM (VALUES
+('rxae1','MRX_TIER_LOCAT_RSTD',1,140,140,10,'Standard retail supplies offered',0),
+('rxae1','MRX_TIER_LOCAT_OON',2,140,140,200,'Out-of-network supplies offered',-1),
+('rxae1','MRX_TIER_RSTD_1M_NUM',3,140,140,390,'Days supply (one month)',0),
+('rxae1','MRX_TIER_RSTD_COPAY_1M',4,140,140,580,'Copayment amount (one month)',0),
+('rxae1','MRX_TIER_RSTD_COPAY_DAILY',5,140,140,770,'Daily copayment amount',-1),
+('rxgap','MRX_TIER_EXTD_DAYS_YN',1,100,110,10,'Extended days supply?',0),
+('rxgap','MRX_TIER_RSTD_COPAY_1M',2,100,110,200,'Copayment amount (one month)',0),
+('rxgap','MRX_TIER_RSTD_1M_NUM',3,100,110,390,'Days supply (one month)',0),
+('rxgap','MRX_TIER_RSTD_COPAY_DAILY',4,100,110,580,'Daily copayment amount',-1)) f,
+(VALUES (1),(2),(3),(4),(5),(6),(7)) t;
+-- The dictionary loads master and views_rx as one list keyed by field name (ALLMASTERVARS), in
+-- which a display name is a tier's copy of its field; the master rows of the same names go.
+DELETE FROM master WHERE fieldname IN (SELECT fieldname_display FROM views_rx);
+INSERT INTO equations_rx(equationid,"order",equation,eventtype,editmode,message,savevalue,screenname) VALUES
+('RX03',3,'E07(MRX_ALT_GAP_COVG_YN,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall'),
+('RX04',4,'E07(MRX_ALT_COV_LMT_YN,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall'),
+('RX05',5,'E07(MRX_ALT_GAP_COVG_TIER,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall');
+INSERT INTO equation_fieldnames_rx VALUES ('RX03','MRX_ALT_GAP_COVG_YN'),('RX04','MRX_ALT_COV_LMT_YN'),('RX05','MRX_ALT_GAP_COVG_TIER');
+INSERT INTO equation_actionfieldnames_rx VALUES ('RX03','MRX_ALT_GAP_COVG_YN'),('RX04','MRX_ALT_COV_LMT_YN'),('RX05','MRX_ALT_GAP_COVG_TIER');
 -- Section D step-ups: the categories chosen in a package's PBP_D_OPT_OTHER_BENEFITS (codes of
 -- STEPUP_position_array) each get a step-up row and screen (EDITSTEPUP); a step-up screen holds
 -- the Section B fields of its category, stored in its STEP table, and Opt Sup Packages > Step Up

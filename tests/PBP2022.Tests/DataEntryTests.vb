@@ -131,7 +131,47 @@ Public Class DataEntryTests
         OpenRxWithThreeTiers()
         Assert.Equal(3, CInt(Transaction.GetScalar("SELECT count(*) FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_TYPE_ID='1'", basPBPShare.PBPDataConn)))
         basSilverPlatter.SilverLoadAllScreens(Nothing, Nothing, Nothing, False, "MRXSS000", PublicDeclares.Screens)
-        Assert.Contains(PublicDeclares.Screens.Cast(Of clsScreens), Function(s) s.id = "rxae1_GROUP3_ACT_ICL")
+        Assert.Contains(PublicDeclares.Screens.Cast(Of clsScreens), Function(s) s.id = "rxae1__ACT_ICL")
+    End Sub
+
+    ' The tier screen (every tier on one screen) opened as data entry opens it: its tier rows
+    ' loaded, its fields keyed by their tier names (MRX_TIER_RSTD_COPAY_1M_2 is tier 2's copayment).
+    Private Sub OpenRxTierScreen()
+        OpenRxWithThreeTiers()
+        Dim table As String = Nothing, sql As String = Nothing
+        basSilverPlatter.SilverLoadAllScreens("rxae1__ACT_ICL", table, sql, False, "MRXSS000", PublicDeclares.Screens)
+        Assert.NotNull(sql)
+        Assert.True(basSilverPlatter.Load_One_To_Many_PublicRecordsets(table, sql))
+        PublicDeclares.de_public.public_de_screenname = "rxae1"
+        PublicDeclares.de_public.public_screentitle = "Pre-ICL Location Supply, Copayment and Coinsurance"
+        ManageVars.Load_Dictionary_Variables(PublicDeclares.ScreenVars, "rxae1")
+        LoadData.LoadData_Into_Collection_From_Database(PublicDeclares.ScreenVars, QID, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub AnEntryOnTierTwoIsSavedToTierTwosRow()
+        OpenRxTierScreen()
+        Enter("MRX_TIER_RSTD_COPAY_1M_2", "15", "")
+        Assert.Equal("15", Transaction.GetScalar("SELECT MRX_TIER_RSTD_COPAY_1M FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='2'", basPBPShare.PBPDataConn))
+        Assert.Equal("", Transaction.GetScalar("SELECT MRX_TIER_RSTD_COPAY_1M FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='1'", basPBPShare.PBPDataConn) & "")
+    End Sub
+
+    ' Calculate Daily Copay then Clear Daily Copay on the tier screen: tier 1's daily copay shows on
+    ' the screen, then is cleared from the screen and from its row.
+    <Fact>
+    Public Sub ClearDailyCopayClearsWhatCalculateJustWrote()
+        OpenRxTierScreen()
+        Enter("MRX_TIER_RSTD_1M_NUM_1", "30", "")
+        Enter("MRX_TIER_RSTD_COPAY_1M_1", "10", "")
+        Using entry As New frmPaint
+            Dim daily As New System.Windows.Forms.TextBox With {.Tag = "MRX_TIER_RSTD_COPAY_DAILY_1"}
+            entry.Controls.Add(daily)
+            FormEvents.ButtonClick(entry.cmbgoto, 0, "MRX_CALCULATE_DAILY_COPAY_LBL_RO_1", PublicDeclares.ScreenVars, entry, PublicDeclares.VarRules, Nothing)
+            Assert.Equal("0.33", daily.Text)
+            FormEvents.ButtonClick(entry.cmbgoto, 0, "MRX_CLEAR_DAILY_COPAY_LBL_RO_1", PublicDeclares.ScreenVars, entry, PublicDeclares.VarRules, Nothing)
+            Assert.Equal("", daily.Text)
+        End Using
+        Assert.Equal("", Transaction.GetScalar("SELECT MRX_TIER_RSTD_COPAY_DAILY FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='1'", basPBPShare.PBPDataConn) & "")
     End Sub
 
     ' Fill Days Supply: the days chosen in frmCalcDailyCopay go to the tiers whose location flags
