@@ -4427,7 +4427,7 @@ INSERT INTO views(screenname,fieldname,"order",top,height,view_fieldtitle,option
 UPDATE master SET edittype=5, title='Calculate Daily Copay' WHERE fieldname='MRX_CALCULATE_DAILY_COPAY_LBL_RO_1';
 UPDATE master SET edittype=5, title='Clear Daily Copay' WHERE fieldname='MRX_CLEAR_DAILY_COPAY_LBL_RO_1';
 UPDATE master SET title='Days supply (one month)' WHERE fieldname='MRX_TIER_RSTD_1M_NUM';
-UPDATE master SET title='Daily copayment amount' WHERE fieldname='MRX_TIER_RSTD_COPAY_DAILY';
+UPDATE master SET edittype=7, fieldformat='####.##', title='Daily copayment amount' WHERE fieldname='MRX_TIER_RSTD_COPAY_DAILY';
 UPDATE master SET pcfile='PBPMRX_T' WHERE fieldname IN ('MRX_CALCULATE_DAILY_COPAY_LBL_RO_1','MRX_CLEAR_DAILY_COPAY_LBL_RO_1');
 -- Rx standard cost-sharing tiers (type 1): the benefit type, the cost-share answer and the tier
 -- count on rx1 create the tier rows (EDITGROUP); each tier has a location supply screen with the
@@ -4470,7 +4470,9 @@ INSERT INTO equation_actionfieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),(
 -- Rx tier screens with every tier on one screen (CustomDisplay): the code names a tier's copy of a
 -- field <field>_<tier> (views_rx.fieldname_display), saves it to that tier's PBPMRX_T row, and the
 -- daily copay buttons refresh the controls of that name. The gap tier (type 3) rows are made by
--- the gap answers on rx2, as by the cost-sharing answer and the tier count on rx1.
+-- the gap answers on rx2, as by the cost-sharing answer and the tier count on rx1. The daily copay is
+-- a number (edittype 7): a tier with no row leaves its fields empty (Nothing), which the text check
+-- of edittypes 18 and 30 (ValidateFire) reports as a ';' fault.
 UPDATE screenlevel_xwalktest SET CustomDisplay=-1 WHERE screenname IN ('acteq2','rxae1','bscgap','rxgap');
 INSERT INTO views_rx(screenname,fieldname,fieldname_display,"order",top,left,width,view_fieldtitle,optional)
 SELECT f.column1, f.column2, f.column2 || '_' || t.column1, t.column1*10+f.column3, f.column4+(t.column1-1)*f.column5, f.column6, 180,
