@@ -4615,8 +4615,10 @@ UPDATE screenlevel_xwalktest SET Help='Optional Supplemental Package: the packag
 UPDATE screenlevel_xwalktest SET Help='Step-Up: Preventive Dental: whether the step-up preventive dental benefit is offered, with notes.' WHERE screenname='step16a';
 UPDATE screenlevel_xwalktest SET Help='Step-Up: Eye Exams: whether step-up eye exams need authorization, with notes.' WHERE screenname='step17a';
 UPDATE screenlevel_xwalktest SET Help='Section Rx: the Part D benefit type, the cost sharing before the initial coverage limit, the number of formulary tiers, and notes.' WHERE screenname='rx1';
-UPDATE screenlevel_xwalktest SET Help='Pre-ICL Cost Sharing: the formulary tiers before the initial coverage limit, one screen each.' WHERE screenname='acteq2';
-UPDATE screenlevel_xwalktest SET Help='Pre-ICL Location Supply, Copayment and Coinsurance: the supplies the tier offers, the days supply, the copayment and the daily copayment.' WHERE screenname='rxae1';
-UPDATE screenlevel_xwalktest SET Help='Gap Coverage: whether the plan offers coverage in the gap.' WHERE screenname='rx2';
-UPDATE screenlevel_xwalktest SET Help='Gap Coverage: the formulary tiers covered in the gap, one screen each.' WHERE screenname='bscgap';
-UPDATE screenlevel_xwalktest SET Help='Gap Coverage Copayment and Coinsurance: the tier''s extended days supply, copayment, days supply and daily copayment in the gap.' WHERE screenname='rxgap';
+UPDATE screenlevel_xwalktest SET Help='Pre-ICL Cost Sharing: the formulary tiers before the initial coverage limit, all on one screen.' WHERE screenname='acteq2';
+UPDATE screenlevel_xwalktest SET Help='Pre-ICL Location Supply, Copayment and Coinsurance: for each tier, the supplies it offers, the days supply, the copayment and the daily copayment.' WHERE screenname='rxae1';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage: whether the plan offers coverage in the gap, its initial coverage limit and the tiers covered in the gap.' WHERE screenname='rx2';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage: the formulary tiers covered in the gap, all on one screen.' WHERE screenname='bscgap';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage Copayment and Coinsurance: for each gap tier, the extended days supply, copayment, days supply and daily copayment.' WHERE screenname='rxgap';
+-- The Data report titles each field by master.fieldtitle: the fields given a title above get it there too.
+UPDATE master SET fieldtitle=title WHERE fieldtitle='' AND title<>'';

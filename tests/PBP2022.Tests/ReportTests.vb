@@ -74,14 +74,14 @@ Public Class ReportTests
         Assert.Empty(Dialogs)
     End Sub
 
-    ''' <summary>Section D's package buttons (edit type 5) are passed over; the plan's Rx answers follow them.</summary>
+    ''' <summary>Section D's package buttons (edit type 5) are passed over; the plan's Rx answers follow them, with their titles.</summary>
     <Fact>
     Public Sub DataReportPassesOverSectionDButtonsAndHoldsRx()
         NewPlan()
         Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBPMRX SET MRX_BENEFIT_TYPE='1' WHERE QID='H1234001000'")
         Dim rows As Collection = basPBPDataReport.GeneratePBPDataReports(ReportArgs(False, "Section D", "Section Rx"), Worker, New DoWorkEventArgs(Nothing))
         Dim lines = rows.Cast(Of clsDataRpt).Select(Function(r) r.ReptTitle & "=" & r.ReptData).ToList()
-        Assert.Contains(lines, Function(l) l.EndsWith("=Defined Standard"))
+        Assert.Contains("Benefit type=Defined Standard", lines)
         Assert.Empty(Dialogs)
     End Sub
 
