@@ -205,21 +205,14 @@ Public Class DataEntryTests
     Public Sub FillDaysSupplyWritesTheChosenDaysToTheTiersThatOfferThem()
         OpenRxWithThreeTiers()
         Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBPMRX_T SET MRX_TIER_LOCAT_RSTD='010' WHERE QID='" & QID & "' AND MRX_TIER_ID='1'")
-        Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each days As frmCalcDailyCopay In System.Windows.Forms.Application.OpenForms.OfType(Of frmCalcDailyCopay).ToList()
-                                        answer.Stop()
-                                        days.chkStdRetail.Checked = True
-                                        days.cmbStdRetail1M.SelectedItem = 31
-                                        days.btnOK.PerformClick()
-                                    Next
-                                End Sub
-        answer.Start()
         PublicDeclares.startDataEntryflag = True
-        Using entry As New frmdataentry
+        Using answer = TestData.Answerer(Of frmCalcDailyCopay)(Sub(days)
+                                                                   days.chkStdRetail.Checked = True
+                                                                   days.cmbStdRetail1M.SelectedItem = 31
+                                                                   days.btnOK.PerformClick()
+                                                               End Sub), entry As New frmdataentry
             FormEvents.ButtonClick(entry.cmbgoto, 0, "MRX_AUTOPOP_LOC_SUP_LBL", PublicDeclares.ScreenVars, entry, PublicDeclares.VarRules, Nothing)
         End Using
-        answer.Dispose()
         Assert.Equal("31", Transaction.GetScalar("SELECT MRX_TIER_RSTD_1M_NUM FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='1'", basPBPShare.PBPDataConn))
         Assert.Equal("", Transaction.GetScalar("SELECT MRX_TIER_RSTD_1M_NUM FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='2'", basPBPShare.PBPDataConn) & "")
     End Sub

@@ -80,14 +80,9 @@ Public Class StartupJobTests
         Global.PBP2022.My.Settings.UploadPath = folder & "/"
         SynchBothThenDropSilver("01")
         File.WriteAllText(folder & "/" & Silver & "_MA.XLSM", "")
-        Dim answer As New Windows.Forms.Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    Dim dialog As frmCustomMsgBox = Windows.Forms.Application.OpenForms.OfType(Of frmCustomMsgBox).FirstOrDefault()
-                                    If dialog IsNot Nothing Then answer.Stop() : dialog.btnYes.PerformClick()
-                                End Sub
-        answer.Start()
-        Synch()
-        answer.Dispose()
+        Using TestData.Answerer(Of frmCustomMsgBox)(Sub(dialog) dialog.btnYes.PerformClick())
+            Synch()
+        End Using
         Assert.False(File.Exists(folder & "/" & Silver & "_MA.XLSM"))
     End Sub
 

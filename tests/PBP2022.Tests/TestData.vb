@@ -55,6 +55,22 @@ Public Module TestData
     End Function
 
     ''' <summary>
+    ''' A started timer that answers, once, the first form of type T opened on this thread (a modal
+    ''' dialog shown by the work under test). Dispose it after the work.
+    ''' </summary>
+    Public Function Answerer(Of T As System.Windows.Forms.Form)(ByVal answer As Action(Of T)) As System.Windows.Forms.Timer
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog As T = System.Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault()
+                                   If dialog Is Nothing Then Exit Sub
+                                   timer.Stop()
+                                   answer(dialog)
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    ''' <summary>
     ''' Puts the program build's empty.MDB (src/bin/<configuration>/net48) in the startup folder,
     ''' here the test host's, where the code copies it from; returns its path there. It copies as
     ''' the code does, which finds the file only under its exact name.

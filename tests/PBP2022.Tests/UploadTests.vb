@@ -118,17 +118,13 @@ Public Class UploadTests
     ''' <summary>The confirmation dialog is answered by a timer on this thread.</summary>
     <Fact>
     Public Sub UploadConfirmSavesTheConfirmationNumberAndAHistoryRow()
-        Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    Dim dialog As frmUploadErrorList = System.Windows.Forms.Application.OpenForms.OfType(Of frmUploadErrorList).FirstOrDefault()
-                                    If dialog Is Nothing Then Exit Sub
-                                    answer.Stop()
-                                    dialog.rdbUploadTrue.Checked = True
-                                    dialog.txtUploadConfirm.Text = "HPMS-42"
-                                    dialog.Close()
-                                End Sub
-        answer.Start()
-        Assert.Equal("HPMS-42", basBidUpload.UploadConfirm(New Collection From {New clsBidUpload With {.qid = QID}}, New BackgroundWorker With {.WorkerReportsProgress = True}))
+        Using TestData.Answerer(Of frmUploadErrorList)(Sub(dialog)
+                                                          dialog.rdbUploadTrue.Checked = True
+                                                          dialog.txtUploadConfirm.Text = "HPMS-42"
+                                                          dialog.Close()
+                                                      End Sub)
+            Assert.Equal("HPMS-42", basBidUpload.UploadConfirm(New Collection From {New clsBidUpload With {.qid = QID}}, New BackgroundWorker With {.WorkerReportsProgress = True}))
+        End Using
         Assert.Equal("HPMS-42", Transaction.GetScalarViaQuery("SELECT uploaded FROM pbp WHERE qid = '" & QID & "'", basPBPShare.PBPDataConn))
         Assert.Equal("Plan Upload,HPMS-42", Transaction.GetScalarViaQuery("SELECT event FROM history WHERE qid = '" & QID & "' AND section = 'UPLD'", basPBPShare.PBPDataConn))
         Assert.Equal("", Transaction.GetScalarViaQuery("SELECT uploaded FROM pbp WHERE qid = 'H1234002000'", basPBPShare.PBPDataConn))
