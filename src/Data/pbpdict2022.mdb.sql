@@ -4474,7 +4474,8 @@ INSERT INTO equation_actionfieldnames_rx VALUES ('RX01','MRX_AE_CSTSHR_APPLY'),(
 -- daily copay buttons refresh the controls of that name. The gap tier (type 3) rows are made by
 -- the gap answers on rx2, as by the cost-sharing answer and the tier count on rx1. The daily copay is
 -- a number (edittype 7): a tier with no row leaves its fields empty (Nothing), which the text check
--- of edittypes 18 and 30 (ValidateFire) reports as a ';' fault.
+-- of edittypes 18 and 30 (ValidateFire) reports as a ';' fault. The extended days supply is asked
+-- with the pre-ICL supplies, since the code copies a tier's supplies from pre-ICL to its gap tier.
 UPDATE screenlevel_xwalktest SET CustomDisplay=-1 WHERE screenname IN ('acteq2','rxae1','bscgap','rxgap');
 INSERT INTO views_rx(screenname,fieldname,fieldname_display,"order",top,left,width,view_fieldtitle,optional)
 SELECT f.column1, f.column2, f.column2 || '_' || t.column1, t.column1*10+f.column3, f.column4+(t.column1-1)*f.column5, f.column6, 180,
@@ -4484,10 +4485,10 @@ SELECT f.column1, f.column2, f.column2 || '_' || t.column1, t.column1*10+f.colum
 ('rxae1','MRX_TIER_RSTD_1M_NUM',3,140,140,390,'Days supply (one month)',0),
 ('rxae1','MRX_TIER_RSTD_COPAY_1M',4,140,140,580,'Copayment amount (one month)',0),
 ('rxae1','MRX_TIER_RSTD_COPAY_DAILY',5,140,140,770,'Daily copayment amount',-1),
-('rxgap','MRX_TIER_EXTD_DAYS_YN',1,100,110,10,'Extended days supply?',0),
-('rxgap','MRX_TIER_RSTD_COPAY_1M',2,100,110,200,'Copayment amount (one month)',0),
-('rxgap','MRX_TIER_RSTD_1M_NUM',3,100,110,390,'Days supply (one month)',0),
-('rxgap','MRX_TIER_RSTD_COPAY_DAILY',4,100,110,580,'Daily copayment amount',-1)) f,
+('rxae1','MRX_TIER_EXTD_DAYS_YN',6,140,140,960,'Extended days supply?',0),
+('rxgap','MRX_TIER_RSTD_COPAY_1M',1,100,110,10,'Copayment amount (one month)',0),
+('rxgap','MRX_TIER_RSTD_1M_NUM',2,100,110,200,'Days supply (one month)',0),
+('rxgap','MRX_TIER_RSTD_COPAY_DAILY',3,100,110,390,'Daily copayment amount',-1)) f,
 (VALUES (1),(2),(3),(4),(5),(6),(7)) t;
 -- The dictionary loads master and views_rx as one list keyed by field name (ALLMASTERVARS), in
 -- which a display name is a tier's copy of its field; the master rows of the same names go.
@@ -4498,6 +4499,16 @@ INSERT INTO equations_rx(equationid,"order",equation,eventtype,editmode,message,
 ('RX05',5,'E07(MRX_ALT_GAP_COVG_TIER,);:|T01|<>|NULL|','EDITGROUP',NULL,NULL,NULL,'allall');
 INSERT INTO equation_fieldnames_rx VALUES ('RX03','MRX_ALT_GAP_COVG_YN'),('RX04','MRX_ALT_COV_LMT_YN'),('RX05','MRX_ALT_GAP_COVG_TIER');
 INSERT INTO equation_actionfieldnames_rx VALUES ('RX03','MRX_ALT_GAP_COVG_YN'),('RX04','MRX_ALT_COV_LMT_YN'),('RX05','MRX_ALT_GAP_COVG_TIER');
+-- Rx tiers the plan does not have: on the all-tier screens a tier's fields are enabled (OEENABLE)
+-- for tiers 1 to MRX_FORMULARY_TIERS_NUM (rxae1) and for the tiers ticked in MRX_ALT_GAP_COVG_TIER
+-- (rxgap); the code puts the tier into @TIERNUM, @TIERID and @TIERBTSTR, and validation skips the
+-- fields so disabled.
+INSERT INTO equations_rx(equationid,"order",equation,eventtype,screenname) VALUES
+('RX06',6,'E07(MRX_FORMULARY_TIERS_NUM,);:|T01|>=|@TIERID|','OEENABLE','rxae1'),
+('RX07',7,'E02(MRX_ALT_GAP_COVG_TIER,=,{@TIERBTSTR});:|T01|=|-1|','OEENABLE','rxgap');
+INSERT INTO equation_fieldnames_rx VALUES ('RX06','MRX_FORMULARY_TIERS_NUM'),('RX07','MRX_ALT_GAP_COVG_TIER');
+INSERT INTO equation_actionfieldnames_rx SELECT DISTINCT CASE screenname WHEN 'rxae1' THEN 'RX06' ELSE 'RX07' END, fieldname || '@TIERNUM'
+ FROM views_rx WHERE screenname IN ('rxae1','rxgap');
 -- Section D step-ups: the categories chosen in a package's PBP_D_OPT_OTHER_BENEFITS (codes of
 -- STEPUP_position_array) each get a step-up row and screen (EDITSTEPUP); a step-up screen holds
 -- the Section B fields of its category, stored in its STEP table, and Opt Sup Packages > Step Up
@@ -4616,9 +4627,9 @@ UPDATE screenlevel_xwalktest SET Help='Step-Up: Preventive Dental: whether the s
 UPDATE screenlevel_xwalktest SET Help='Step-Up: Eye Exams: whether step-up eye exams need authorization, with notes.' WHERE screenname='step17a';
 UPDATE screenlevel_xwalktest SET Help='Section Rx: the Part D benefit type, the cost sharing before the initial coverage limit, the number of formulary tiers, and notes.' WHERE screenname='rx1';
 UPDATE screenlevel_xwalktest SET Help='Pre-ICL Cost Sharing: the formulary tiers before the initial coverage limit, all on one screen.' WHERE screenname='acteq2';
-UPDATE screenlevel_xwalktest SET Help='Pre-ICL Location Supply, Copayment and Coinsurance: for each tier, the supplies it offers, the days supply, the copayment and the daily copayment.' WHERE screenname='rxae1';
+UPDATE screenlevel_xwalktest SET Help='Pre-ICL Location Supply, Copayment and Coinsurance: for each tier, the supplies it offers, the days supply, the copayment, the daily copayment and whether an extended days supply is offered (copied to the gap tier).' WHERE screenname='rxae1';
 UPDATE screenlevel_xwalktest SET Help='Gap Coverage: whether the plan offers coverage in the gap, its initial coverage limit and the tiers covered in the gap.' WHERE screenname='rx2';
 UPDATE screenlevel_xwalktest SET Help='Gap Coverage: the formulary tiers covered in the gap, all on one screen.' WHERE screenname='bscgap';
-UPDATE screenlevel_xwalktest SET Help='Gap Coverage Copayment and Coinsurance: for each gap tier, the extended days supply, copayment, days supply and daily copayment.' WHERE screenname='rxgap';
+UPDATE screenlevel_xwalktest SET Help='Gap Coverage Copayment and Coinsurance: for each gap tier, the copayment, days supply and daily copayment.' WHERE screenname='rxgap';
 -- The Data report titles each field by master.fieldtitle: the fields given a title above get it there too.
 UPDATE master SET fieldtitle=title WHERE fieldtitle='' AND title<>'';

@@ -186,6 +186,39 @@ Public Class ValidationTests
         Assert.True(Dialogs.Count = 1 AndAlso Dialogs(0).StartsWith("Errors/Warnings"), String.Join(vbLf, Dialogs))
     End Sub
 
+    ''' <summary>
+    ''' Section Rx with three formulary tiers and gap coverage on tiers 1 and 2, every tier it has
+    ''' answered, Exit (Validate) on the pre-ICL tier screen (which copies each tier's supplies to
+    ''' its gap tier): the tiers it does not have are disabled on the all-tier screens, so it
+    ''' completes; with seven tiers, tier 7 is asked for.
+    ''' </summary>
+    <Fact>
+    Public Sub ExitValidateAsksOnlyForTheRxTiersThePlanHas()
+        NewPlan()
+        Exec("UPDATE PBPMRX SET MRX_BENEFIT_TYPE='2', MRX_AE_CSTSHR_APPLY='2', MRX_FORMULARY_TIERS_NUM='3', MRX_ALT_GAP_COVG_YN='1', MRX_ALT_COV_LMT_YN='2', MRX_ALT_GAP_COVG_TIER='0110000', MRX_NOTES='None' WHERE QID='" & QID & "'")
+        For tier As Integer = 1 To 3
+            Exec("INSERT INTO PBPMRX_T(QID,MRX_TIER_BENEFIT_TYPE,MRX_TIER_TYPE_ID,MRX_TIER_ID,MRX_TIER_LOCAT_RSTD,MRX_TIER_RSTD_1M_NUM,MRX_TIER_RSTD_COPAY_1M,MRX_TIER_EXTD_DAYS_YN) VALUES('" & QID & "','2','1','" & tier & "','100','30','10','2')")
+            If tier < 3 Then Exec("INSERT INTO PBPMRX_T(QID,MRX_TIER_BENEFIT_TYPE,MRX_TIER_TYPE_ID,MRX_TIER_ID,MRX_TIER_RSTD_COPAY_1M) VALUES('" & QID & "','2','3','" & tier & "','5')")
+        Next
+        Open("MRXSS000")
+        Dim table As String = Nothing, sql As String = Nothing
+        SilverLoadAllScreens("rxae1__ACT_ICL", table, sql, False, "MRXSS000", Screens)
+        Load_One_To_Many_PublicRecordsets(table, sql)
+        de_public.public_screentitle = "Pre-ICL Location Supply, Copayment and Coinsurance"
+        Assert.Equal("C", ExitValidate("MRXSS000"))
+        Assert.Equal("3", PlanStatus("STATUS_RX"))
+
+        Exec("UPDATE PBPMRX SET MRX_FORMULARY_TIERS_NUM='7' WHERE QID='" & QID & "'")
+        For tier As Integer = 4 To 7
+            Exec("INSERT INTO PBPMRX_T(QID,MRX_TIER_BENEFIT_TYPE,MRX_TIER_TYPE_ID,MRX_TIER_ID) VALUES('" & QID & "','2','1','" & tier & "')")
+        Next
+        Dim errors As New Collection
+        Open("MRXSS000")
+        PBPValidate(QID, "MRXSS000", errors)
+        Assert.Contains(errors.Cast(Of clserror), Function(x) x.fieldname = "MRX_TIER_LOCAT_RSTD_7")
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
     <Fact>
     Public Sub ValidateRxChecksTheVbidDSDeductible()
         NewPlan()
