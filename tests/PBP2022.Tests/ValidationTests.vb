@@ -187,18 +187,23 @@ Public Class ValidationTests
     End Sub
 
     ''' <summary>
-    ''' Section Rx with three formulary tiers and gap coverage on tiers 1 and 2, every tier it has
-    ''' answered, Exit (Validate) on the pre-ICL tier screen (which copies each tier's supplies to
-    ''' its gap tier): the tiers it does not have are disabled on the all-tier screens, so it
-    ''' completes; with seven tiers, tier 7 is asked for.
+    ''' Section Rx with three formulary tiers and gap coverage on tiers 1 and 2, every field its
+    ''' tier screens ask answered for the tiers it has, Exit (Validate) on the pre-ICL tier screen
+    ''' (which copies each tier's supplies to its gap tier): the tiers it does not have are disabled
+    ''' on the all-tier screens, so it completes; with seven tiers, tier 7 is asked for.
     ''' </summary>
     <Fact>
     Public Sub ExitValidateAsksOnlyForTheRxTiersThePlanHas()
         NewPlan()
         Exec("UPDATE PBPMRX SET MRX_BENEFIT_TYPE='2', MRX_AE_CSTSHR_APPLY='2', MRX_FORMULARY_TIERS_NUM='3', MRX_ALT_GAP_COVG_YN='1', MRX_ALT_COV_LMT_YN='2', MRX_ALT_GAP_COVG_TIER='0110000', MRX_NOTES='None' WHERE QID='" & QID & "'")
-        For tier As Integer = 1 To 3
-            Exec("INSERT INTO PBPMRX_T(QID,MRX_TIER_BENEFIT_TYPE,MRX_TIER_TYPE_ID,MRX_TIER_ID,MRX_TIER_LOCAT_RSTD,MRX_TIER_RSTD_1M_NUM,MRX_TIER_RSTD_COPAY_1M,MRX_TIER_EXTD_DAYS_YN) VALUES('" & QID & "','2','1','" & tier & "','100','30','10','2')")
-            If tier < 3 Then Exec("INSERT INTO PBPMRX_T(QID,MRX_TIER_BENEFIT_TYPE,MRX_TIER_TYPE_ID,MRX_TIER_ID,MRX_TIER_RSTD_COPAY_1M) VALUES('" & QID & "','2','3','" & tier & "','5')")
+        For Each row As String In {"1','1", "1','2", "1','3", "3','1", "3','2"}
+            Exec("INSERT INTO PBPMRX_T(QID,MRX_TIER_BENEFIT_TYPE,MRX_TIER_TYPE_ID,MRX_TIER_ID) VALUES('" & QID & "','2','" & row & "')")
+        Next
+        Open("MRXSS000")
+        For Each group As String In {"ACTEQ2", "BSCGAP"}
+            For Each sv As clsscreensetvars In ScreensetVarsMultiple(group).multiplevariables
+                If Not sv.isoptional Then Exec("UPDATE PBPMRX_T SET " & sv.fieldname & "='2' WHERE MRX_TIER_TYPE_ID='" & If(group = "ACTEQ2", 1, 3) & "' AND MRX_TIER_ID=" & sv.custom_tier_where)
+            Next
         Next
         Open("MRXSS000")
         Dim table As String = Nothing, sql As String = Nothing
