@@ -5,6 +5,7 @@ Module basPBPTransact
     ''' </summary>
     Public Function GetTableSchemaDataSet(ByVal locConn As String) As DataTable
         Dim dt As New DataTable()
+        Dim schemaFailed As Boolean = False
 
         On Error GoTo Err
         If publicData.Contains(CacheLookup.TABLESCHEMA, New String() {locConn}) Then
@@ -23,15 +24,17 @@ Module basPBPTransact
         objConn.Open()
         dt = objConn.GetSchema(OleDb.OleDbMetaDataCollectionNames.Tables, listDataType)
         objConn.Close()
-        PublicDeclares.publicData.Add(dt, CacheLookup.TABLESCHEMA, New String() {locConn})
+        If Not schemaFailed Then PublicDeclares.publicData.Add(dt, CacheLookup.TABLESCHEMA, New String() {locConn})
         Return dt
 Err:
 
         ' After the message the function returns Nothing; otherwise execution resumes after the
         ' failing statement.
         If basMain.ShowErrors Then
+            If objConn IsNot Nothing Then objConn.Close()
             Share.MsgBox(Err.Description)
         Else
+            schemaFailed = True
             Resume Next
         End If
     End Function
@@ -56,6 +59,7 @@ Err:
 Err:
 
         If basMain.ShowErrors Then
+            If objConn IsNot Nothing Then objConn.Close()
             Share.MsgBox(Err.Description)
         Else
             Resume Next
