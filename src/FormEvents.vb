@@ -234,7 +234,7 @@ Module FormEvents
                 basPBPgroups.ClearDailyCopay_VBID(de_public.public_screentitle, inform)
             End If
         ElseIf item_name.StartsWith("MRX_AUTOPOP_LOC_SUP_LBL") Then
-            Dim frmDays As New frmCalcDailyCopay
+            Using frmDays As New frmCalcDailyCopay
             frmDays.QID = de_public.public_de_qid
             Dim dlgResult As DialogResult = frmDays.ShowDialog()
             If dlgResult = DialogResult.OK Then
@@ -314,6 +314,7 @@ Module FormEvents
                 ' The screen is reloaded only when at least one tier row was updated.
                 If anyUpdated Then CType(cmbgoto.Parent, frmdataentry).ReloadDataEntryScreen()
             End If
+            End Using
         Else
             FormProperties.DisplayHelp(item_name)
         End If
