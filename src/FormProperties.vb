@@ -257,8 +257,9 @@ L0:
             End If
         Next i
         Exit Sub
-' An error ends the sub here; fields after the failing one are not refreshed.
+' An error skips the failing statement; fields after the failing one are still refreshed.
 L0:
+        Resume Next
     End Sub
 
     ''' <summary>
@@ -270,19 +271,25 @@ L0:
         On Error GoTo L0
         Dim i As Integer, j As Integer
         Dim varname As String
+        Dim varlookup As String
         For i = 1 To Varcollection.Count
             ' The ";" appended to the name means a match must end at a separator, so
             ' "MRX_TIER_POST_INCLUDES_1" is not excluded while "MRX_TIER_POST_INCLUDES" is.
             If InStr("MRX_TIER_POST_LABEL_LIST;MRX_TIER_POST_DRUG_TYPE;MRX_TIER_POST_INCLUDES;", Varcollection(i).fieldname & ";") = 0 Then
                 If Varcollection(i).disabled = True Then
                     Varcollection(i).value = ""
+                    If PublicDeclares.de_public.public_de_screensetname = "MRXSS000" AndAlso (Varcollection(i).fieldname <> Varcollection(i).fieldname_display And Varcollection(i).fieldname_display <> Nothing) Then
+                        varlookup = Varcollection(i).fieldname_display
+                    Else
+                        varlookup = Varcollection(i).fieldname
+                    End If
                     On Error Resume Next
-                    ' Unlike the subs above, controls are found by field name only, never by
-                    ' display name.
-                    varname = If(Controlcollection.ContainsKey(Varcollection(i).fieldname) = True, Varcollection(i).fieldname, "zebraskunk")
+                    ' As in the subs above, controls are found by display name on the MRXSS000
+                    ' screen set when it differs from the field name.
+                    varname = If(Controlcollection.ContainsKey(varlookup) = True, varlookup, "zebraskunk")
                     On Error GoTo L0
                     If varname <> "zebraskunk" Then
-                        With Controlcollection(Varcollection(i).fieldname)
+                        With Controlcollection(varlookup)
                             For j = 0 To .Count - 1
                                 If Varcollection(i).svreadonly = False Then
                                     .Item(j).Enabled = Not Varcollection(i).disabled
@@ -298,6 +305,7 @@ L0:
         Next i
         Exit Sub
 L0:
+        PublicDeclares.de_public.startDataEntryflag = False
     End Sub
 
     ''' <summary>
