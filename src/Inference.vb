@@ -836,7 +836,7 @@ L0:
                             If disabled = True Then
                                 If clear_values = True Then
                                     If ValidatedVariables.ContainsKey(actionvariable) Then
-                                        ValidatedVariables.Remove(DISABLEDvariable)
+                                        ValidatedVariables.Remove(actionvariable)
                                     End If
                                     SaveData.Save_Item_To_Database(Nothing, de_public.public_de_dataconn, actionvariable, Varcollection, de_public.public_de_overridetable, de_public.public_de_qid)
                                 End If
@@ -1021,7 +1021,7 @@ Handler:
                         Else
                             If disabled = True Then
                                 If ValidatedVariables.ContainsKey(actionvariable) Then
-                                    ValidatedVariables.Remove(DISABLEDvariable)
+                                    ValidatedVariables.Remove(actionvariable)
                                 End If
                                 If clear_values = True Then
                                     SaveData.Save_Item_To_Database(Nothing, de_public.public_de_dataconn, actionvariable, Varcollection, de_public.public_de_overridetable, de_public.public_de_qid)
@@ -1308,7 +1308,9 @@ Handler:
             rule_type = vett(I).rule_type
 
             If rule_type = "FIRERULE" Then
-                FireItemValidateRules = FireItemValidateRules(cmbgoto, theindex, vett(I).fire_rule_id, Varcollection, Rulecollection, warning_type, False, do_firerule, display_message)
+                If FireItemValidateRules(cmbgoto, theindex, vett(I).fire_rule_id, Varcollection, Rulecollection, warning_type, False, do_firerule, display_message) Then
+                    FireItemValidateRules = True
+                End If
             ElseIf rule_type = "EDITGROUP" Then
                 ' Screens is indexed one above theindex. A "CANCEL" result from the group editor
                 ' stops entry.
@@ -1503,7 +1505,7 @@ Handler:
                 End If
             ElseIf Varcollection(varname).edittype = 11 And Varcollection(varname2).edittype = 11 Then
                 If IsDate(value1) And IsDate(value2) And value1 <> Nothing And value2 <> Nothing Then
-                    Save_Item = Trim(Str(DateDiff("h", DateValue(value2), DateValue(value1))))
+                    Save_Item = Trim(Str(DateDiff("h", CDate(value2), CDate(value1))))
                 End If
             End If
         Else
@@ -1672,9 +1674,10 @@ ErrHandler:
         Dim ti As Integer = 1
 
         Do
+            response = True
             ' A rule whose network location, benefit type or tier does not match is treated as not
             ' matched. A DISABLE rule then enables its fields, and an ENABLE rule disables them.
-            ' response is never set back to True, so later tiers skip the evaluation.
+            ' response is set back to True for each tier, so every tier is checked on its own.
             If (myrulet.network_Ok(networkloc) = False) Or (myrulet.bentype_Ok(bentype) = False) Or (myrulet.tier_Ok(tieractive, tier_temp, key, tiernum, ti) = False) Then
                 rule_matched = False
                 response = False
@@ -1778,7 +1781,7 @@ ErrHandler:
             ' disabled.
             If rule_response = True Then
                 If ValidatedVariables.ContainsKey(actionvariable) Then
-                    ValidatedVariables.Remove(displayvariable)
+                    ValidatedVariables.Remove(actionvariable)
                 End If
                 SaveData.Save_Item_To_Database(Nothing, de_public.public_de_dataconn, actionvariable, varcollection, de_public.public_de_overridetable, de_public.public_de_qid)
             End If
