@@ -13,7 +13,7 @@ Module LoadData
             End If
             ' Back colours are applied only to top-level text boxes here. Nested ones get theirs
             ' in Load_Control. Type 7 boxes that are read-only are also disabled, not just greyed.
-            If TypeOf tempControl Is TextBox Then
+            If TypeOf tempControl Is TextBox AndAlso tempControl.Tag <> Nothing AndAlso Varcollection.Contains(tempControl.Tag) Then
                 Select Case Varcollection(tempControl.Tag).edittype
                     Case 7
                         If tempControl.Enabled = False Or Varcollection(tempControl.Tag).svreadonly = True Then
@@ -77,11 +77,10 @@ Module LoadData
 
             'This code is to deal with load in and Error_check_saving_3_arrays_in_one_field()
             tempstring = GetTableName(overridetable, Varcollection(x).fieldname, Nothing)
-            ' This leaves the whole sub, not just this item. Every later entry in the collection
-            ' stays unloaded.
+            ' This skips only this item. Later entries in the collection are still loaded.
             If tempstring = Nothing Then
                 'this else is true with fieldname is not a database field
-                Exit Sub
+                Continue For
             End If
 
             On Error Resume Next
@@ -214,9 +213,9 @@ HandleError:
 
     Public Sub Load_Data_Into_Combo(ByRef combo As ComboBox, ByRef Varcollection As Collection, ByVal item_value As String, ByVal item_name As String)
         Dim counter As Integer
-        ' If no lookup entry matches, combo_value stays 0 and the first item is selected. When
+        ' If no lookup entry matches, combo_value stays -1 and no item is selected. When
         ' several entries match, the last one wins.
-        Dim combo_value As Integer
+        Dim combo_value As Integer = -1
         On Error Resume Next
         With Varcollection(item_name)
             For counter = 1 To .lookup.Count
@@ -232,6 +231,9 @@ HandleError:
         ' Read-only combos carry their shown text in AccessibleName so a screen reader can
         ' announce it.
         If InStr(combo.AccessibleName, "Item is Read Only") > 0 Then
+            If InStr(combo.AccessibleName, " Read only value=") > 0 Then
+                combo.AccessibleName = Mid(combo.AccessibleName, 1, InStr(combo.AccessibleName, " Read only value=") - 1)
+            End If
             combo.AccessibleName = combo.AccessibleName & " Read only value=" & combo.Text
         End If
     End Sub
@@ -270,13 +272,14 @@ HandleError:
                 Else
                     ' This branch maps flag characters to list indexes with the checkbox rotation.
                     ' The length of .value sets how many items are touched. For "1010" without
-                    ' NOLSBF, character 1 sets index 3 and characters 2 to 4 set indexes 0 to 2.
+                    ' NOLSBF and four lookup entries, character 1 sets index 3 and characters 2 to 4
+                    ' set indexes 0 to 2.
                     For counter = 1 To Len(.value)
                         If InStr(.additional_properties, "NOLSBF") > 0 Then
                             mappedtovalue = counter - 1
                         Else
                             If counter = 1 Then
-                                mappedtovalue = Len(.value) - 1
+                                mappedtovalue = .lookup.Count - 1
                             Else
                                 mappedtovalue = counter - 2
                             End If
@@ -572,7 +575,7 @@ HandleError:
                     ' Those rows share its first two characters and are adjacent because of the
                     ' ORDER BY. Skipping three here, plus the loop's own step, leaves one grid row
                     ' per group. If fewer than four rows remain, the read at r+i raises an error
-                    ' and the Catch below silently stops the build.
+                    ' and the Catch below stops the build and reports it.
                     r = r + 3
                     comboCell.DataSource = combodatasource
                     comboCell.DisplayMember = "Key"
@@ -695,8 +698,8 @@ HandleError:
             If numtiers >= 5 Then
                 AddHandler datagrid.SelectionChanged, AddressOf frmdataentry.SelectionChanged
             End If
-        Catch
-
+        Catch ex As Exception
+            MsgBox("Oops! (Error loading data into grid: " & ex.Message & ")")
         End Try
     End Sub
 
