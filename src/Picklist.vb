@@ -129,8 +129,11 @@ Public Class Picklist
     End Sub
 
     Public Overrides Function ToString() As String
-        ' With an empty list DataString is left as it was.
-        If (DataList Is Nothing OrElse DataList.Count = 0) Then Return ""
+        ' With an empty list DataString is cleared.
+        If (DataList Is Nothing OrElse DataList.Count = 0) Then
+            DataString = ""
+            Return ""
+        End If
         Dim currentString As String = String.Join(";", DataList.ToArray)
         If (currentString <> DataString) Then
             DataString = currentString
