@@ -7,7 +7,7 @@ Imports Softrams.Utils
 Imports Softrams.DBAccess
 
 Friend Module PublicDeclares
-	<DllImport("user32", CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)> Public Function LockWindowUpdate(ByVal hwndLock As Long) As Long
+	<DllImport("user32", CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)> Public Function LockWindowUpdate(ByVal hwndLock As IntPtr) As Integer
 	End Function
 	Public Voice
 	Public backgroundWindow As frmLoadingNew
