@@ -32,7 +32,8 @@ Module SaveData
         End If
 
         On Error Resume Next
-        Dim patfile As String = If(ScreensetRecordSets.Contains(tableName), ScreensetRecordSets(tableName).pcfile, "z")
+        Dim patfile As String = "z"
+        patfile = If(ScreensetRecordSets.Contains(tableName), ScreensetRecordSets(tableName).pcfile, "z")
         On Error GoTo Error_Handler
 
         If Not IsNothing(item_value) Then
@@ -177,12 +178,12 @@ Error_Handler:
 
         Try
             If (item_name = "MRX_TIER_ID" Or item_name = "MRX_TIER_TYPE_ID") AndAlso (If(de_public.public_de_screenname, "").Contains("vbid") _
-                Or LCase(If(screenInfo, "").Contains("vbid"))) Then
+                Or LCase(If(screenInfo, "")).Contains("vbid")) Then
                 maintable = "PBPMRX_T_VBID"
                 Return maintable
             End If
             If (item_name = "MRX_TIER_POST_ID" Or item_name = "MRX_TIER_POST_TYPE_ID") AndAlso (If(de_public.public_de_screenname, "").Contains("vbid") _
-                Or LCase(If(screenInfo, "").Contains("vbid"))) Then
+                Or LCase(If(screenInfo, "")).Contains("vbid")) Then
                 maintable = "PBPMRX_P_VBID"
                 Return maintable
             End If
@@ -292,7 +293,7 @@ Error_Handler:
                     keysCode = "UPDATE " & "PBPB14_3_VBID SET " & item_name & "='" & Replace(Trim(item_value), "'", "''") & "' " & ScreensetRecordSets(tableName).where.replace("PBPB14_2_VBID", "PBPB14_3_VBID")
                     TransactionExecute(de_public.public_de_vbidconn, keysCode)
                 End If
-            Else
+            ElseIf overridetable <> "" Then
                 tableName = GetTableName("", item_name)
                 If tableName = Nothing Then MsgBox("Error in Save_Item_To_Database_CustomPartCVBID:  " & Err.Description) : Exit Sub
                 If InStr(tableName, "PBPB") > 0 Or tableName = "PBP" Or tableName = "PBPC" Or tableName = "PBPD" Then
@@ -418,6 +419,8 @@ Error_Handler:
 
                     End If
                 End If
+            Else
+                MsgBox("Record not found, data will not be saved.  Please report this error immediately")
             End If
         Else
             MsgBox("Record not found, data will not be saved.  Please report this error immediately")
@@ -429,7 +432,7 @@ Error_Handler:
 Error_Handler:
 
         If ShowErrors Then
-            If overridetable = "" Then MsgBox("Error in Save_Item_To_Database_CustomRx:  " & Err.Description)
+            If overridetable = "" Then MsgBox("Error in Save_Item_To_Database_CustomRx:  " & Err.Description) : Exit Sub
             ' we have to retrieve the actual table name for each item_name.
             maintable = GetTableName("", item_name)
 
