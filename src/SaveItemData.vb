@@ -165,12 +165,15 @@ Err_Sub:
                                 ByVal item_number As String, _
                                 ByVal item_name As String) As String
         Dim i As Integer
+        Dim selected_number As Integer
         On Error Resume Next
         radioLookup = Nothing
+        selected_number = 0
+        selected_number = CInt(item_number)
         For i = 1 To Varcollection.Item(item_name).lookup.Count
             ' item_number is a 1-based index into lookup; a non-numeric or out-of-range number
             ' leaves the result Nothing, because errors are skipped.
-            If CInt(item_number) = i Then
+            If selected_number = i Then
                 radioLookup = Varcollection.Item(item_name).lookup(i).govalue
                 Varcollection.Item(item_name).valueenglish = Varcollection.Item(item_name).lookup(i).golookup
             End If
