@@ -103,7 +103,7 @@ chkend:
             regen = Mid$(regen, 1, lf - 1) & chto & Mid$(regen, lf + Len(chfrom), Len(chstr))
             ' Each pass searches from the start, so a replacement containing the search text would
             ' match again. In that case only the first occurrence is replaced.
-            If InStr(chto, chfrom) > 0 Then Exit Do
+            If InStr(UCase(chto), UCase(chfrom)) > 0 Then Exit Do
         Loop
         Return regen
 finito:
