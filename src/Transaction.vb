@@ -146,10 +146,11 @@ ErrHandler:
                 sql.Append(" and e2.actionfieldname=v.fieldname ")
                 sql.Append(" and (e.screenname='allall' or  e.screenname=v.screenname) ")
                 sql.Append(" and (e.eventtype='OEENABLE' or e.eventtype='CUSTOMRULE')")
-                If String.IsNullOrEmpty(screentitle) = False Then
-                    If screentitle.Contains("VBID/UF/SSBCI 19A #1a") Or screentitle.Contains("VBID/UF/SSBCI 19A #1b") Or screentitle.Contains("VBID/UF/SSBCI 19A #2") Then
+                Dim rulestitle As String = If(String.IsNullOrEmpty(screentitle), de_public.public_screentitle, screentitle)
+                If String.IsNullOrEmpty(rulestitle) = False Then
+                    If rulestitle.Contains("VBID/UF/SSBCI 19A #1a") Or rulestitle.Contains("VBID/UF/SSBCI 19A #1b") Or rulestitle.Contains("VBID/UF/SSBCI 19A #2") Then
                         sql.Append(" and (e.VBIDABFLAG = 'A' or e.VBIDABFLAG IS NULL)")
-                    ElseIf screentitle.Contains("VBID/UF/SSBCI 19B #1a") Or screentitle.Contains("VBID/UF/SSBCI 19B #1b") Or screentitle.Contains("VBID/UF/SSBCI 19B #2") Then
+                    ElseIf rulestitle.Contains("VBID/UF/SSBCI 19B #1a") Or rulestitle.Contains("VBID/UF/SSBCI 19B #1b") Or rulestitle.Contains("VBID/UF/SSBCI 19B #2") Then
                         sql.Append(" and (e.VBIDABFLAG = 'B' or e.VBIDABFLAG IS NULL)")
                     End If
                 End If
@@ -588,14 +589,15 @@ ErrHandler:
         Try
             Dim da As OleDbDataAdapter = FindConnection(locconnect)
             If da Is Nothing Then
-                Dim dataconn As New OleDbConnection(locconnect)
-                Dim datacomm As New OleDbCommand(locsql, dataconn)
-                dataconn.Open()
-                ' ExecuteScalar returns Nothing when there are no rows, so ToString throws. The
-                ' Catch then shows the message and returns an empty string. A DBNull value gives
-                ' an empty string without an error.
-                _val = datacomm.ExecuteScalar().ToString()
-                dataconn.Close()
+                Using dataconn As New OleDbConnection(locconnect)
+                    Dim datacomm As New OleDbCommand(locsql, dataconn)
+                    dataconn.Open()
+                    ' ExecuteScalar returns Nothing when there are no rows, so ToString throws. The
+                    ' Catch then shows the message and returns an empty string. A DBNull value gives
+                    ' an empty string without an error.
+                    _val = datacomm.ExecuteScalar().ToString()
+                    dataconn.Close()
+                End Using
             Else
                 Dim datacomm As New OleDbCommand(locsql, da.SelectCommand.Connection)
                 _val = datacomm.ExecuteScalar().ToString()
