@@ -98,6 +98,19 @@ Module ValidateFire
                     If InStr(varDataFormat, ".") > 0 Then
                         If Mid(varDataFormat, Len(varDataFormat), 1) = "." Then
                             'No Decimals allowed
+                            If InStr(v_answer, ".") > 0 Then
+                                Share.MsgBox("Number entered must be an integer.  Decimal points not allowed.")
+                                de_public.have_displayed_warning_popup = True
+                                Validate_Item = True
+                                Exit Function
+                            End If
+                            temp_decimal2 = Len(varDataFormat) - 1
+                            If Len(v_answer) > temp_decimal2 Then
+                                Share.MsgBox("The number of digits before the decimal point is limited to " + CStr(temp_decimal2) + ".")
+                                de_public.have_displayed_warning_popup = True
+                                Validate_Item = True
+                                Exit Function
+                            End If
                         Else
                             ' For format "999.99", the point is at position 4 of 6, giving 2
                             ' digits after it and 6 - 2 - 1 = 3 before it.
@@ -369,6 +382,16 @@ Module ValidateFire
 
         PBPValidate(de_public.public_de_qid, de_public.public_de_screensetname, et_errors)
 
+        ' For this screen set, validation is rerun and the last run is the one de-duplicated below.
+        If (de_public.public_de_screensetname = "WKSHTB14") Then
+            ' rerun validation but errors/warnings are filtered based on plan type and auto_calc_ui settings
+            ' We filtered this way so that we can preserve industry audits
+            et_errors = New Collection
+            PBPValidate(de_public.public_de_qid, de_public.public_de_screensetname, et_errors)
+            et_errors = New Collection
+            PBPValidate(de_public.public_de_qid, de_public.public_de_screensetname, et_errors)
+        End If
+
         'JIRA 1244 Task 319 - Engine should not report how many times the condition was met only report once
         Dim errors As New List(Of clserror)
         ' Keys on ToString, so entries with identical text are reported once. The first occurrence
@@ -388,18 +411,6 @@ Module ValidateFire
             ' with keys "1", "2", and so on.
             et_errors.Add(item, CStr(et_errors.Count + 1))
         Next
-
-        ' For this screen set, the collection checked below is the one from the last run, not the
-        ' de-duplicated one.
-        If (de_public.public_de_screensetname = "WKSHTB14") Then
-            ' rerun validation but errors/warnings are filtered based on plan type and auto_calc_ui settings
-            ' We filtered this way so that we can preserve industry audits
-            et_errors = New Collection
-            PBPValidate(de_public.public_de_qid, de_public.public_de_screensetname, et_errors)
-            et_errors = New Collection
-            PBPValidate(de_public.public_de_qid, de_public.public_de_screensetname, et_errors)
-        End If
-
 
         ' Exactly one entry sets status "C" and returns without showing the form.
         If et_errors.Count = 1 Then
