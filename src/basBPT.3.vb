@@ -14,7 +14,7 @@ Partial Module basBPT
         GetPBPBidData = False
 
         ' Inner join: a plan with no pbpmrx or pbpb19 row returns no rows. The fields in the block
-        ' below then keep their values from the previous call.
+        ' below are then set to Nothing.
         RecPtr = Transaction.OpenRecordset("select a.*, b.MRX_VBD_YN, b.mrx_drug_ben_yn,b.MRX_BENEFIT_TYPE, b.MRX_ALT_EXCL_DRUGS_YN, " & _
                                            " b.MRX_ALT_PRE_ICL_COST_SHARE, b.MRX_ALT_COV_LMT_YN, b.MRX_ALT_CSTSHR_POST_OOPT, b.MRX_REDUCT_COST_YN, c.PBP_B19A_VBD_YN" & _
                                            " from pbp a, pbpmrx b, pbpb19 c" & _
@@ -115,6 +115,28 @@ Partial Module basBPT
 
 
             End With      'RecPtr.Tables("BASE").Rows(0)
+        Else
+            BidContract = Nothing
+            BidOrgName = Nothing
+            BidPlan = Nothing
+            BidSegment = Nothing
+            BidQID = Nothing
+            BidPlanName = Nothing
+            BidPlanType = Nothing
+            BidPlanTypeDesc = Nothing
+            BidEnrolleeType = Nothing
+            BidSNPTypeYN = Nothing
+            BidSNPType = Nothing
+            BidPartD = Nothing
+            BidPartDType = Nothing
+            BidExcludedDrugs = Nothing
+            BidNoCostPreICL = Nothing
+            BidCostICLGap = Nothing
+            BidNoCostCat = Nothing
+            BidVBIDIndicator_PartC = Nothing
+            BidVBIDIndicator_PartD = Nothing
+            BidSSMIndicator = Nothing
+            BidPartDModelIndicator = Nothing
         End If
 
         ' Regions start as Nothing each call. They stay Nothing when the plan options do not
@@ -132,10 +154,11 @@ Partial Module basBPT
             Else
                 BidMARegion = "N/A"
             End If
+            RecPtr.Dispose()
         End If
 
-        ' Depends on BidPartD being set above. If the first query found no row, BidPartD still
-        ' holds the previous plan's value.
+        ' Depends on BidPartD being set above. If the first query found no row, BidPartD is
+        ' Nothing.
         If (inPlanOptions(inQID)("require_pd_bpt") = 1 Or _
             inPlanOptions(inQID)("require_pd_bpt") = 3) And _
             BidPartD = "Y" Then
@@ -145,6 +168,7 @@ Partial Module basBPT
             Else
                 BidPDRegion = "N/A"
             End If
+            RecPtr.Dispose()
         End If
         '*****************************************************************************
 
@@ -152,7 +176,7 @@ Partial Module basBPT
 
         ' BidOptSupDescrip must already be dimensioned. UBound on an unallocated array raises an
         ' error.
-        For i = 0 To UBound(BidOptSupDescrip) - 1
+        For i = 0 To UBound(BidOptSupDescrip)
             BidOptSupDescrip(i) = Nothing
         Next
 
