@@ -827,8 +827,9 @@ Cleanup1:
         Exit Function
 
 Cleanup2:
+        On Error Resume Next    'Ignore if there is an error during the Cleanup process
         BidErrorMsg &= lBPTFileErr
-        BidWarnMsg = lWbkCompare
+        BidWarnMsg &= lBatchMsg
         gObjExcel.DisplayAlerts = False
         gObjExcel.ScreenUpdating = False
         gObjWbook = Nothing
