@@ -114,7 +114,7 @@ Module basBPT
       'SECTION C OON
       If BidPlanOptions.Item(inBidQID)("SECTION_C_OON") = 1 Then
         If Trim(.Item("PBP_C_OON_YN") & vbNullString) = vbNullString _
-        Or .Item("status_c") <> "3" Then
+        Or .Item("status_c") & vbNullString <> "3" Then
           If Trim(.Item("pbp_c_oon_yn") & vbNullString) = vbNullString Then
             BidErrorMsg = BidErrorMsg & "ERROR E2:  PBP Section C OON is required and PBP Section C OON Flag is blank." & vbNewLine & vbNewLine
           End If
@@ -127,7 +127,7 @@ Module basBPT
       'SECTION C POS
       If BidPlanOptions.Item(inBidQID)("SECTION_C_POS") = 1 Then
         If Trim(.Item("pbp_c_pos_yn") & vbNullString) = vbNullString _
-        Or .Item("status_c") <> "3" Then
+        Or .Item("status_c") & vbNullString <> "3" Then
           If Trim(.Item("pbp_c_pos_yn") & vbNullString) = vbNullString Then
             BidErrorMsg = BidErrorMsg & "ERROR E2:  PBP Section C POS is required and PBP Section C POS Flag is blank." & vbNewLine & vbNewLine
           End If
@@ -142,11 +142,11 @@ Module basBPT
       If BidPlanOptions.Item(inBidQID)("SECTION_C_VT_US") = 1 Then
         If BidPlanOptions.Item(inBidQID)("SECTION_C_VT_US") = 1 _
         And (Trim(.Item("PBP_C_VT_US_YN") & vbNullString) = vbNullString _
-        Or .Item("status_c") <> "3") Then
+        Or .Item("status_c") & vbNullString <> "3") Then
           If Trim(.Item("PBP_C_VT_US_YN") & vbNullString) = vbNullString Then
             BidErrorMsg = BidErrorMsg & "ERROR E2:  PBP Section C Vistor Travel US is required and PBP Section C Vistor Travel Flag is blank." & vbNewLine & vbNewLine
           End If
-          If .Item("status_c") <> "3" Then
+          If .Item("status_c") & vbNullString <> "3" Then
             BidErrorMsg = BidErrorMsg & "ERROR E2:  PBP Section C Vistor is required and PBP Section C status is not 'Completed'." & vbNewLine & vbNewLine
           End If
         End If
