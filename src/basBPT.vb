@@ -227,10 +227,12 @@ ErrHandler:
                 Next
             End If
 
-            gObjWsheet = gObjWbook.Worksheets(InfoWS)
-            gObjRange = gObjWsheet.Range("B4")
-            ' Marks the workbook as pre-populated on the BPT Information sheet.
-            gObjRange.Value = "True"
+            If InfoWS <> 0 Then
+                gObjWsheet = gObjWbook.Worksheets(InfoWS)
+                gObjRange = gObjWsheet.Range("B4")
+                ' Marks the workbook as pre-populated on the BPT Information sheet.
+                gObjRange.Value = "True"
+            End If
             ' Alerts are turned off again so that saving does not raise a dialog.
             gObjExcel.DisplayAlerts = False
             gObjExcel.ScreenUpdating = False
