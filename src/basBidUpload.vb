@@ -393,9 +393,6 @@ Module basBidUpload
                         If UCase(rst.Rows(i)("TABLE_NAME")) = "USER" Then
                             sqlstr = "SELECT [" & Trim(rst.Rows(i)("TABLE_NAME")) & "].* INTO [" & rst.Rows(i)("TABLE_NAME") & "] IN '" & UploadDir & "VBID_UPLD2022.MDB' FROM [" & rst.Rows(i)("TABLE_NAME") & "] "
                             Transaction.TransactionExecute(VBIDDataConn, sqlstr)
-                            ' In this loop USER also sets vbidtable, so its copy is count-checked
-                            ' by qid as well.
-                            vbidtable = True
                         End If
                     End If
 
@@ -471,7 +468,7 @@ Module basBidUpload
     ''' through the Jet 4.0 provider. The result is true only when the two counts are equal.
     ''' </summary>
     Private Function CheckDataIntegrityAfterUpload(ByVal locDataRow As DataRow, ByVal locQIDstr As String, ByVal sourceConnStr As String, ByVal strDestinationMdb As String) As Object
-        Dim countSql = String.Format("SELECT count(*) FROM {0} WHERE qid IN ({1})", Trim(locDataRow("TABLE_NAME")), locQIDstr)
+        Dim countSql = String.Format("SELECT count(*) FROM [{0}] WHERE qid IN ({1})", Trim(locDataRow("TABLE_NAME")), locQIDstr)
         Dim sourceCount = Transaction.GetScalarViaQuery(countSql, sourceConnStr)
         Dim destConnStr = String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};Persist Security Info=True;", strDestinationMdb)
         Dim destCount = Transaction.GetScalarViaQuery(countSql, destConnStr)
@@ -655,8 +652,8 @@ errhandler:
 
     ''' <summary>
     ''' Shows the confirmation dialog and writes whatever UploadConfirmStr holds after it closes
-    ''' into pbp.uploaded and into each plan's history. On error, the function returns Nothing
-    ''' without a message.
+    ''' into pbp.uploaded and into each plan's history. On error, a message is shown and the
+    ''' function returns Nothing.
     ''' </summary>
     Public Function UploadConfirm(ByVal n As Collection, ByVal worker As BackgroundWorker) As String
         Dim sqlstr As String = Nothing
@@ -690,6 +687,7 @@ errhandler:
         worker.ReportProgress(locCount, "Confirm Upload")
 
         frmUploadErrorList.ShowDialog()
+        frmUploadErrorList.Dispose()
 
         ' The value applies to every selected plan at once, through the same quoted IN list built
         ' above.
@@ -705,6 +703,7 @@ errhandler:
         Return UploadConfirmStr
 
 errhand:
+        MsgBox("Error in UploadConfirm: " & Err.Description)
 
     End Function
 
@@ -751,6 +750,8 @@ errhand:
         Exit Function
 
 errhand:
+        CheckPBPIndexes = False
+        MsgBox("Error in CheckPBPIndexes: " & Err.Description)
 
     End Function
 
@@ -1093,9 +1094,10 @@ errhand:
             rsMy.Dispose()
             rsOther.Dispose()
 
-            ' msg is not cleared between segments, so each later message also repeats the fields
-            ' listed for earlier segments.
+            ' msg is cleared after each segment, so each message lists only the fields for that
+            ' segment.
             If msg <> Nothing Then MsgBox("The following fields contained values that did not match between " & locPlan & " and " & rsAllOthers.Tables("BASE").Rows(x)("QID") & ":" & vbCr & msg)
+            msg = Nothing
 
             'VBID VALIDATIONS
             If locVBID_IND Then ValidateVBIDSegments(locPlan, rsAllOthers.Tables("BASE").Rows(x)("QID"), CheckPlanSegment)
@@ -1106,7 +1108,10 @@ errhand:
 
 errhand:
         ' Also reached on normal completion, where Err.Number is 0 and no message is shown.
-        If Err.Number <> 0 Then MsgBox("Error in CheckPlanSegment: " & Err.Description)
+        If Err.Number <> 0 Then
+            MsgBox("Error in CheckPlanSegment: " & Err.Description)
+            CheckPlanSegment = False
+        End If
 
     End Function
 
