@@ -542,8 +542,12 @@ Public Module basCategoryLookup
         Try
             ' Case-insensitive match against member names, not codes. "b3-2" becomes "b3_2" and
             ' yields B3_2, while a bare code like "3-2" fails. A digits-only string such as "5" is
-            ' read by Enum.Parse as an underlying value and gives the sixth member, B1b.
-            e = [Enum].Parse(GetType(c), cat.Replace("-", "_"), True)
+            ' read by Enum.Parse as an underlying value, so the parsed name must match the input.
+            Dim parsed As c = [Enum].Parse(GetType(c), cat.Replace("-", "_"), True)
+            If Not String.Equals(parsed.ToString(), cat.Replace("-", "_").Trim(), StringComparison.OrdinalIgnoreCase) Then
+                Throw New ArgumentException(cat)
+            End If
+            e = parsed
         Catch ex As Exception
             ' Reached for every failure, including a Nothing cat, whose Replace call throws before
             ' Enum.Parse runs. Debug.Write produces output only in debug builds.
