@@ -202,7 +202,7 @@ Module basInferenceOld
                     ' The value is read as a 0/1 string and compared by its count of 1s; any other
                     ' character makes the condition false. For example, '0110' with {3} and '>='
                     ' gives 2 >= 3, which is false.
-                    substringsearch = searchid.Replace("0", "")
+                    substringsearch = (searchid & "").Replace("0", "")
                     leftstrlength = Len(substringsearch)
                     If Len(substringsearch.Replace("1", "")) > 0 Then
                         StringBoolean = False
@@ -699,7 +699,7 @@ errorhandler:
                         sql = sql & " and " & svfld & "='" & svwhr & "'"
                     ElseIf tblname = "PBPB19_2_VBID" Then
                         sql = sql & " AND " & svfld & "='" & svwhr & "' "
-                    ElseIf tblname = "PBPB19_VBID" Or tblname = "PBPB19_4_VBID" Then
+                    ElseIf tblname = "PBPB19_VBID" Or tblname = "PBPB19_3_VBID" Or tblname = "PBPB19_4_VBID" Then
                         svfld = "PBP_VBID_GROUP_ID"
                         If de_public.public_screentitle <> Nothing Then
                             If InStr(de_public.public_screentitle, "(") > 0 Then
@@ -823,6 +823,7 @@ errorhandler:
                 End If
                 rs.Dispose()
 point1:
+                On Error GoTo -1
                 On Error GoTo errorhandler
                 If tblname = "PBPMRX_T" Or tblname = "PBPMRX_P" Or tblname = "PBPMRX_T_VBID" Or tblname = "PBPMRX_P_VBID" Then
                     If tblname = "PBPMRX_T" Or tblname = "PBPMRX_T_VBID" Then
@@ -877,7 +878,7 @@ point1:
                 End If
 
                 If rs.Tables("BASE").Rows.Count > 0 Then
-                    zitemvalue = rs.Tables("BASE").Rows(0)(item_name) & Nothing
+                    zitemvalue = rs.Tables("BASE").Rows(0)(SavFieldName) & Nothing
                     Equation_GetVar_Value = zitemvalue
                     rs.Dispose()
                     GoTo point3
