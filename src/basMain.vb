@@ -321,7 +321,7 @@ ERROR_HANDLER:
             CheckPBPDatabase(My.Settings.DataPath & "PBP2022.MDB:", False, fuvers, PBPDataConn)   'Check version in version PBP2022.MDB
             CheckPBPDatabase(My.Settings.DataPath & "VBID_PBP2022.MDB:", False, fuvers, VBIDDataConn)   'Check version in vbid_PBP2022.MDB
             'check database update version of new PBPPLANSYYYY.MDB code
-            CheckPBPPLans(QualifyPath(Application.StartupPath) & "PBPPLANS2022.mdb", PBPPlansConn, False)
+            CheckPBPPLans(QualifyPath(My.Settings.DataPath) & "PBPPLANS2022.mdb", PBPPlansConn, False)
         Catch ex As Exception
             MsgBox("There is a problem with your PBP data files.  Please contact the system manager." & ex.Message)
             End
@@ -494,7 +494,7 @@ ERROR_HANDLER:
         coll.Add(fl, fl.FileName)
         fl = Nothing
         If My.Computer.FileSystem.DirectoryExists(archivedir) Then
-            My.Computer.FileSystem.CopyFile(QualifyPath(Application.StartupPath) & "PBPPLANS2022.MDB", archivedir & "/PBPPLANS2022.MDB", True)
+            My.Computer.FileSystem.CopyFile(QualifyPath(My.Settings.DataPath) & "PBPPLANS2022.MDB", archivedir & "/PBPPLANS2022.MDB", True)
             ZipFiles(coll, archivedir & "/PBPPLANS2022_" & curdate & ".ZIP")
             My.Computer.FileSystem.DeleteFile(archivedir & "/PBPPLANS2022.MDB")
         Else
@@ -743,6 +743,7 @@ ERROR_HANDLER:
         End If
         Return retval
 ERROR_HANDLER:
+        retval = False
         Return retval
     End Function
 
@@ -775,7 +776,7 @@ ERROR_HANDLER:
             Return False
         End If
         notfound = Nothing
-        For count = LBound(tabledata) To UBound(tabledata) - 1
+        For count = LBound(tabledata) To UBound(tabledata)
             If Not My.Computer.FileSystem.FileExists(idata & tabledata(count)) Then
                 notfound = notfound & tabledata(count) & vbCrLf
             End If
@@ -786,7 +787,7 @@ ERROR_HANDLER:
             Return False
         End If
 
-        'we have a schema file and all 4 table files.  
+        'we have a schema file and all 5 table files.  
         ' Go ahead and process - within single transaction
 
         If My.Computer.FileSystem.FileExists(QualifyPath(My.Settings.DataPath) & "PBPPLANS2022.MDB") Then
@@ -860,10 +861,13 @@ ERROR_HANDLER:
                 Dim data As String = reader.ReadLine
                 Dim field As Array = data.Split(Chr(9))      ' tab is the field character
                 ' Fields are counted from 0 after splitting on tabs: field 64 is the flag and
-                ' field 3 is the squish id. A line with fewer than 65 fields raises an error and
-                ' goes to ERROR_HANDLER2.
-                Dim swflag As String = field(64)
-                Dim squishid As String = field(3)
+                ' field 3 is the squish id. A line with fewer than 65 fields is skipped.
+                Dim swflag As String = ""
+                Dim squishid As String = ""
+                If field.Length > 64 Then
+                    swflag = field(64)
+                    squishid = field(3)
+                End If
                 'Set the record to 1 or a 0, no nulls or blanks in this file, except on header row.
                 'set the 0 value as it may have bee updated in the Central Data Update as the file is being created.  
                 'that update does not change the text file.  There is a file mismatch in teh cfsw files
@@ -946,10 +950,10 @@ ERROR_HANDLER3:
             Directory.CreateDirectory(update)
         End If
         Dim allFiles As List(Of String) = GetAllUpdateFiles(update)
-        ' Only dictionary scripts with a "_to_" part decide the newest version, and the name that
-        ' sorts last wins.
+        ' Only dictionary scripts with a "_to_" part decide the newest version, and the script
+        ' with the highest "to" version wins.
         Dim allUpdateFiles As IEnumerable(Of String) = allFiles.Where(Function([file]) [file].Contains("_to_") AndAlso [file].StartsWith($"{update}PBPDICT2022_") AndAlso [file].EndsWith(".sql"))
-        Dim sortedFiles As IOrderedEnumerable(Of String) = allUpdateFiles.OrderByDescending(Function([file]) [file])
+        Dim sortedFiles As IOrderedEnumerable(Of String) = allUpdateFiles.OrderByDescending(Function([file]) Val(GetFileNameUpdateTo([file])))
         Dim latestFile = sortedFiles.Select(Function([file]) [file]).FirstOrDefault()
         If String.IsNullOrEmpty(latestFile) Then Return String.Empty
         Dim update_to_version = GetFileNameUpdateTo(latestFile)
