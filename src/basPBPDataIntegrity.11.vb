@@ -145,7 +145,7 @@ Partial Module basPBPDataIntegrity
                                         If item.Contains("MRX") And IsNumeric(Mid(obj, obj.Length)) Then
                                             tablename = Mid(obj, 1, obj.Length - 1).TrimEnd("_"c, ChrW(0))
                                         End If
-                                        If SQLStr.Contains(tablename) = False Then
+                                        If (", " & SQLStr).Contains(", " & tablename & ", ") = False Then
                                             SQLStr &= tablename & ", "
                                         End If
                                     Next
@@ -186,7 +186,7 @@ Partial Module basPBPDataIntegrity
                                                                     ' Nothing, this Add throws, SLC035 is shown, and the
                                                                     ' column is not cleared.
                                                                     varErrs.Add("Section " & tmpSec1 & ": " & basCopyPriorYear.Get_Single_value("SELECT FIELDTITLE FROM MASTER WHERE FIELDNAME = '" & col.ColumnName & "'", PBPDictConn) & vbCr)
-                                                                    Transaction.SaveSQLToDBRaw(PBPDataConn, item, "QID = '" & Replace(locQid, "'", "''") & "'", col.ColumnName, Nothing)
+                                                                    Transaction.SaveSQLToDBRaw(If(item.Contains("VBID"), VBIDDataConn, PBPDataConn), item, "QID = '" & Replace(locQid, "'", "''") & "'", col.ColumnName, Nothing)
                                                                     Dim tmpMsg As String = "Data Format Error-Upload (" & col.ColumnName & ")"
                                                                     basPBPHistoryReport.AddHistory(locQid, tmpMsg, tmpSec1, CurrentUser, Now)
                                                                     Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", "QID = '" & Replace(locQid, "'", "''") & "'", "STATUS_" & tmpSec1, "2")
