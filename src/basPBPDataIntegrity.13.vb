@@ -197,6 +197,8 @@ Partial Module basPBPDataIntegrity
         'Note: select package from VBID(B19A) where [Add NMC category P/F/S benefits?] = Yes (Code:1)
         'Note: select package from VBID(B19B) where [Remove NMC category P/F/S benefits?] = Yes (Code:1)
 
+        Selections = ""
+
         Sql = "select qid from
         (
         select  qid from pbpb19_vbid a where pbp_b19a_package_type = '3'
@@ -208,8 +210,8 @@ Partial Module basPBPDataIntegrity
             With RDr
                 If .Tables("BASE").Rows.Count > 0 Then
                     For I = 0 To .Tables("BASE").Rows.Count - 1
-                        ' Selections is never reset, so the second check exempts plans listed here
-                        ' as well as plans with a B19A package of type '2' from the first query.
+                        ' Selections is reset above, so the second check exempts only plans
+                        ' listed here.
                         Selections = Selections & "'" & .Tables("BASE").Rows(I)("qid") & "',"
                     Next
                 End If
@@ -247,6 +249,8 @@ Partial Module basPBPDataIntegrity
         End Using
 
 
+        Selections = ""
+
         Sql = "select qid from
         (
         select  qid from pbpb19_4_vbid a where pbp_b19b_package_type = '3'
@@ -258,9 +262,8 @@ Partial Module basPBPDataIntegrity
             With RDr
                 If .Tables("BASE").Rows.Count > 0 Then
                     For I = 0 To .Tables("BASE").Rows.Count - 1
-                        ' The list keeps growing, so the check on the first character below
-                        ' exempts plans with any B19A type '2', B19A type '3' or B19B type '3'
-                        ' package. Reordering these blocks changes which plans get flagged.
+                        ' The list is reset above, so the check on the first character below
+                        ' exempts only plans with a B19B type '3' package.
                         Selections = Selections & "'" & .Tables("BASE").Rows(I)("qid") & "',"
                     Next
                 End If
