@@ -224,8 +224,10 @@ ErrHandler:
                                     ' together. When the table changes, the pending SET list is
                                     ' flushed to the previous table. The last character is dropped
                                     ' to remove the trailing comma.
-                                    Sql = "UPDATE " & strSourceFile & " SET " & Mid(dsSQL, 1, Len(dsSQL) - 1) & " WHERE qid = '" & Replace(newQID, "'", "''") & "'"
-                                    TransactionExecute(PBPDataConn, Sql)
+                                    If dsSQL <> Nothing Then
+                                        Sql = "UPDATE " & strSourceFile & " SET " & Mid(dsSQL, 1, Len(dsSQL) - 1) & " WHERE qid = '" & Replace(newQID, "'", "''") & "'"
+                                        TransactionExecute(PBPDataConn, Sql)
+                                    End If
                                     strSourceFile = dsFrom.Tables("BASE").Rows(m).Item("pcfile")
                                     dsSQL = Nothing
                                 End If
@@ -285,6 +287,7 @@ ErrHandler:
     End Sub
 
     Private Function Clear_WKB_B15_Fields(ByVal inQID As String) As Boolean
+        On Error GoTo ErrHandler
 
         Clear_WKB_B15_Fields = False
         'changed logic swapped 04/16
@@ -435,6 +438,7 @@ ErrHandler:
 
         End If
 
+        Clear_WKB_Fields = True
         Exit Function
 ErrHandler:
         If ShowErrors Then
