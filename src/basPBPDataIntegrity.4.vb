@@ -29,10 +29,10 @@ Partial Module basPBPDataIntegrity
             rowCurrentPlanOption = PlanOptions.zDataTable.Rows.Find(strKeys)
 
             If rowCurrentPlanOption Is Nothing Then
-                ' This Nothing does not last: execution still reaches the assignments after the
-                ' If. A plan type with no row in the options table therefore ends with an empty
-                ' collection, which is stored on the plan and returned.
+                ' A plan type with no row in the options table returns Nothing and leaves the
+                ' plan's PlanOptions as it was.
                 LoadPlanOptions = Nothing
+                Exit Function
             Else
                 ' Each column is added once, keyed by its name. Collection keys must be unique, so
                 ' a repeated name raises an error and jumps to Err_Handler before
