@@ -244,7 +244,7 @@ Partial Module basPBPDataIntegrity
         If b_being_copied = True And c_oon_being_copied = True Then
             If sect10_being_copied = True And sect13_being_copied = True And sect16_being_copied = True And sect18_being_copied = True Then
                 did_a_mismatch_occur = False
-            ElseIf sect10_being_copied = True Or sect13_being_copied = True Or sect16_being_copied = True Or sect18_being_copied = True Then
+            Else
                 did_a_mismatch_occur = True
             End If
         ElseIf b_being_copied = True And c_oon_being_copied = False Then
