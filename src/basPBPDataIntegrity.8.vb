@@ -24,7 +24,7 @@ Partial Module basPBPDataIntegrity
         If newPlanType = "41" And oldPlanType <> "41" Then
             MSQL = "select m.pcfile,m.fieldname  from  master m, views v, screenlevel_xwalktest s  where(isamovar = -1)  and m.fieldname=v.fieldname  and v.screenname=s.screenname "
             If b_section = "C" Then
-                MSQL = MSQL & " and s.screensetname='WKSHTC'"
+                MSQL = MSQL & " and s.screensetname='WKSHTC' order by pcfile "
             Else
                 MSQL = MSQL & " and s.screensetname='WKSHTB" & b_section & "' order by pcfile "
             End If
@@ -37,9 +37,9 @@ Partial Module basPBPDataIntegrity
                         ' sized before it is used.
                         ReDim Preserve UpdateQIDSQL_Array(m)
                         UpdateQIDSQL_Array(m) = "UPDATE " & .Item("pcfile") & " SET " & .Item("fieldname") & "=null where qid='" & tolocQID & "' and " & .Item("fieldname") & "='2'"
-                        ' A new alias is added each time pcfile changes. For B sections the query
-                        ' orders by pcfile, so each table gets one alias and each alias after the
-                        ' first is joined to the one before on qid.
+                        ' A new alias is added each time pcfile changes. The query orders by
+                        ' pcfile, so each table gets one alias and each alias after the first is
+                        ' joined to the one before on qid.
                         If oldtablename <> .Item("pcfile") & Nothing Then
                             cnt = cnt + 1
                             fromfilenames = fromfilenames & .Item("pcfile") & " a" & cnt & ","
@@ -159,6 +159,8 @@ err_Renamed:
         If Mid(inSection, 1, 1) = "B" Or Mid(inSection, 1, 1) = "C" Then
             ' Called before the quote doubling below, so it receives the QID unchanged.
             Call basPBPShare.GetStandardBidAuthandReferral(inQID, mAuth, mLBPPARC, mRefer, mRefer_R)
+            auth_cd = If(Mid(inSection, 1, 1) = "C", mLBPPARC, mAuth)
+            ref_cd = If(Mid(inSection, 1, 1) = "C", mRefer_R, mRefer)
         End If
         inQID = Replace(inQID, "'", "''")
 
