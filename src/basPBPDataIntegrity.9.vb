@@ -283,6 +283,7 @@ Partial Module basPBPDataIntegrity
             Share.FuOKMsgBox(Message & ErrorMessage)
         End If
 
+        ValidateStandardBid = True
         Exit Function
 
 ErrorHandler:
