@@ -96,6 +96,8 @@ Partial Module basPBPDataReport
                     ' Nothing, so an emptied string also ends the loop at 278.
                     Do While True
 
+                        RSScrOrd = Nothing
+                        PrevOOP_Where = Nothing
                         Select Case ParentVars.Tables(0).Rows(trow2)("FIELDNAME")
                             Case "PBP_B19A_PACKAGE_TYPE"
 
@@ -218,12 +220,12 @@ Partial Module basPBPDataReport
                                 strSQLbse &= " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
                                 ' ScrGrpWhere and PrevOOP_Where narrow both halves of the union to
                                 ' the same screen set and titles.
-                                strSQLbse &= " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null " & joinDctScr & ScrGrpWhere & PrevOOP_Where
+                                strSQLbse &= " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null " & joinDctScr & ScrGrpWhere & PrevOOP_Where
                                 strSQLbse &= " union all "
                                 strSQLbse &= " SELECT distinct a.fieldname,a.preventprint,a.pcfile,a.edittype,a.fieldtitle,b.fieldname as view_fieldname,b.view_fieldtitle, a.fielddata,a.fieldvalue,a.tag,b.screenname as view_screenname,b.[order] as view_order ,c.screensetname,c.[order] as screenOrder ,c.screenlevel,c.screenname,c.group_screenname,c.title as screentitle,c.fieldtitle as screen_fieldtitle, d.[order] as ScreensetOrder "
                                 strSQLbse &= " FROM master a, views_rx b, screenlevel_xwalktest c, screensets d "
                                 strSQLbse &= " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                                strSQLbse &= " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" & joinDctScr & ScrGrpWhere & PrevOOP_Where
+                                strSQLbse &= " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" & joinDctScr & ScrGrpWhere & PrevOOP_Where
                                 strSQLbse &= " ) c "
                                 ' Sorted so that all rows of one screen come together, because the
                                 ' heading check at 233 prints a heading only when the screen name
@@ -236,9 +238,11 @@ Partial Module basPBPDataReport
                                 PrimVIEW = Transaction.OpenRecordset(strSQLbse, PBPDictConn, Nothing)
                                 PrimData = Transaction.OpenRecordset(strSQL, VBIDDataConn, Nothing)
                                 Dim secBData As Object = New DataSet
+                                Dim secBPCFLE As String = PCFLEVar
                                 For trow As Integer = 0 To PrimData.Tables(0).Rows.Count - 1
                                     ''  secBData is changed at the top of view loop based on criteria in that loop
                                     secBData = Transaction.OpenRecordset(strSQL, VBIDDataConn, Nothing)
+                                    PCFLEVar = secBPCFLE
                                     If RSScrOrd <> Nothing Then
                                         ' MRX tiers pass their own tier id as the screen order.
                                         ' Other tables use 99, the same value used for the
@@ -293,6 +297,7 @@ Partial Module basPBPDataReport
                                                 tempColScr = Trim(secBData.Tables(0).Rows(trow).Item(PrimVIEW.Tables(0).Rows(v)("view_fieldname") & "") & "")
                                             Catch ex As Exception
                                                 Dim newvalue As String = Nothing
+                                                tempColScr = Nothing
                                                 If Equation_GetVAR_VALUE_VBID(newvalue, PrimVIEW.Tables(0).Rows(v)("view_fieldname") & "", "PBPB14_2_VBID" & ";" & "PBPB14_3_VBID", strSQL, "PBPB14_2_VBID") Then
                                                     tempColScr = newvalue
                                                 End If
@@ -330,6 +335,7 @@ Partial Module basPBPDataReport
                     Loop
                 Catch ex As Exception
                     Share.MsgBox(ex.Message)
+                    SectBCatStr = Nothing
                 End Try
 
             Next trow2
