@@ -51,7 +51,7 @@ Partial Module basPBPDataReport
                 If SectsSelected.Item("SECT_B") = True Then
                     ' Subsection number x maps to locSelectBSubcats(x - 1). For example, STATUS_B7
                     ' is checked against index 6.
-                    For x = 1 To 18
+                    For x = 1 To 20
                         If InStr(locfld, "STATUS_B" & Trim(Str(x))) = 1 And locSelectBSubcats(x - 1) = False Then
                             Return True
                         End If
