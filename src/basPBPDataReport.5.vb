@@ -92,13 +92,13 @@ Partial Module basPBPDataReport
                 ' The tier comes from the last character of fieldname, not from where "_T2" or
                 ' "_T3" appears. "X_T3" gets " (for Tier 3)", while "X_T2_A" gets nothing. The
                 ' text goes in just before the last ':' or '?' in the title. A title with neither
-                ' gives index -1, and Insert then raises an error.
+                ' gets the text at its end.
                 If InStr(fieldname, "_T2") > 0 Or InStr(fieldname, "_T3") > 0 Then
                     Select Case Val(Mid(fieldname, fieldname.Length, 1))
                         Case 2
-                            printtitle = printtitle.Insert(printtitle.LastIndexOfAny(":?".ToCharArray), " (for Tier 2)")
+                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 2)")
                         Case 3
-                            printtitle = printtitle.Insert(printtitle.LastIndexOfAny(":?".ToCharArray), " (for Tier 3)")
+                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 3)")
                     End Select
                 End If
 
@@ -270,9 +270,9 @@ Partial Module basPBPDataReport
                 For loopint = 0 To pcount - 1
                     tempfieldval = ParseChar(locfieldval & "", loopint, ";") & "=" & ParseChar(fieldval & "", loopint, ";")
                     If Len(Trim(tempfieldval)) > 110 Then
-                        printval = printval & PrintJustify(LJust(indent, Space(1)) & ": " & Trim(tempfieldval) & "", 110)
+                        printval = printval & PrintJustify(LJust(Space(1), indent) & ": " & Trim(tempfieldval) & "", 110)
                     Else
-                        printval = printval & LJust(indent, Space(1)) & ": " & Trim(tempfieldval) & ""
+                        printval = printval & LJust(Space(1), indent) & ": " & Trim(tempfieldval) & ""
                     End If
                 Next
 
@@ -326,9 +326,9 @@ Partial Module basPBPDataReport
                     DatDS.Dispose()
 
                     If Len(Trim(tempfieldval)) > 110 Then
-                        printval = printval & PrintJustify(LJust(indent, Space(1)) & ": " & Trim(tempfieldval) & "", 110) & vbCrLf
+                        printval = printval & PrintJustify(LJust(Space(1), indent) & ": " & Trim(tempfieldval) & "", 110) & vbCrLf
                     Else
-                        printval = printval & LJust(indent, Space(1)) & ": " & Trim(tempfieldval) & "" & vbCrLf
+                        printval = printval & LJust(Space(1), indent) & ": " & Trim(tempfieldval) & "" & vbCrLf
                     End If
                 Next
 
@@ -392,9 +392,9 @@ Partial Module basPBPDataReport
                 retfieldval = ParseChar(locfieldval & "", 0, ";")
                 ' The title gets the first fielddata entry in parentheses and is not cut to
                 ' MAXTITLELEN.
-                printtitle = LJust(Str(Space(1)) & loctitle & "(" & retfieldval & ")", 41) & ": "
+                printtitle = LJust(Space(1) & loctitle & "(" & retfieldval & ")", 41) & ": "
                 If Len(Trim(fieldval)) <= 110 Then
-                    printval = LJust(indent, "  ") & fieldval
+                    printval = LJust("  ", indent) & fieldval
                 Else
                     printval = PrintJustify(fieldval & "", 110)
                 End If
@@ -466,9 +466,9 @@ Partial Module basPBPDataReport
                 If InStr(fieldname, "_T2") > 0 Or InStr(fieldname, "_T3") > 0 Then
                     Select Case Val(Mid(fieldname, fieldname.Length, 1))
                         Case 2
-                            printtitle = printtitle.Insert(printtitle.LastIndexOfAny(":?".ToCharArray), " (for Tier 2)")
+                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 2)")
                         Case 3
-                            printtitle = printtitle.Insert(printtitle.LastIndexOfAny(":?".ToCharArray), " (for Tier 3)")
+                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 3)")
                     End Select
                 End If
 
