@@ -80,8 +80,8 @@ Partial Module basPBPDataReport
 
         Dim errCode As Integer
 
-        ' Both branches of the handler resume at the statement after the failing one, so an error
-        ' never ends the routine early.
+        ' With ShowErrors off the handler resumes at the statement after the failing one. With it
+        ' on, the message is shown and the routine ends.
         On Error GoTo ErrorHandler
 
         prevnewHeadrStr = Nothing
@@ -152,6 +152,7 @@ Partial Module basPBPDataReport
         ' A plan with no packages writes nothing and shows no message.
         If local_Optds.Tables("BASE").Rows.Count = 0 Then
             local_Optds.Dispose()
+            local_Ods.Dispose()
             Exit Sub
         End If
 
@@ -313,12 +314,12 @@ Partial Module basPBPDataReport
                     local_Nrs = Transaction.OpenRecordset("SELECT fielddata FROM master WHERE fieldname = 'PBP_D_OPT_OTHER_BENEFITS'", basPBPShare.PBPDictConn)
                 End If
 
-                If local_Ners.Tables("BASE").Rows(jj).Item("PBP_D_OPT_OON_CAT_ID") & vbNullString = "1" Then
+                If local_Ners.Tables("BASE").Rows(jj).Item("PBP_D_OPT_OON_TYPE_ID") & vbNullString = "1" Then
                     OnOn_CatType = OnOn_CatType & vbNullString & _
                         GetReportPickListCategoryDescription("PBP_D_OPT_SECB_CATS", Trim(local_Ners.Tables("BASE").Rows(jj).Item("PBP_D_OPT_OON_CAT_ID") & vbNullString))
                 Else
                     OnOn_CatType = OnOn_CatType & vbNullString & _
-                        GetReportPickListCategoryDescription("PBP_D_OPT_SECB_CATS", Trim(local_Ners.Tables("BASE").Rows(jj).Item("PBP_D_OPT_OON_CAT_ID") & vbNullString))
+                        GetReportPickListCategoryDescription("PBP_D_OPT_OTHER_BENEFITS", Trim(local_Ners.Tables("BASE").Rows(jj).Item("PBP_D_OPT_OON_CAT_ID") & vbNullString))
                 End If
 
                 local_Nrs.Dispose()
@@ -379,7 +380,6 @@ Partial Module basPBPDataReport
 ErrorHandler:
         'call error handling routine
         If basMain.ShowErrors = True Then
-            Resume Next
             Share.MsgBox("Error occurred in ProcessOptSupBens.  See your system administrator." & Chr(13) & Chr(10) & _
                          "Error: " & Err.Description & " (" & Trim(Str(Err.Number)) & ")" & _
                          Chr(13) & Chr(10) & Chr(13) & Chr(10) & " Debugstr = " & tmpDebugStr & "")
