@@ -239,10 +239,11 @@ ErrorHandler:
                     ' Semicolons around each name make InStr match whole field names only. These
                     ' notes fields still update the header even though the row is excluded.
                     If InStr(sMRTong, ";" & UCase(Trim(.Item("fieldname") & ";"))) > 0 Then
-                        loccontinue = GetScreenName(newHeadrStr, dfltrs, locrptorder, locSelectBSubcats, SectsSelected, i, 0, 99)
+                        loctemp = vbNullString
+                        loccontinue = GetScreenName(loctemp, dfltrs, locrptorder, locSelectBSubcats, SectsSelected, i, 0, 99)
                         If loccontinue Then
                             prnheadrflg = True
-                            newHeadrStr = newHeadrStr_bak & UCase(loctemp)
+                            newHeadrStr = newHeadrStr_bak & Space(1) & UCase(loctemp)
                         End If
                     End If
                     ' Jumping past the end of the With block skips the prevstepscn update, so
@@ -303,6 +304,7 @@ ErrorHandler:
                             prevData = Trim(SourceTable)
                         End If
                         varinc = 0
+                        varvalue = Nothing
                         ' Only the first row for this case is read, and the column is named by the
                         ' field name. Any error resumes at the next statement, whatever ShowErrors
                         ' holds.
