@@ -131,7 +131,7 @@ Partial Module basPBPDataReport
                             ' ends the loop.
                             If PosOfVbCrLf = 0 Then PosOfVbCrLf = currentRowData.Length
                             rangerow(1, 2).value = Mid(currentRowData, 1, PosOfVbCrLf)
-                            currentRowData = Mid(currentRowData, PosOfVbCrLf + 2, currentRowData.Length)
+                            currentRowData = LTrim(Mid(currentRowData, PosOfVbCrLf + 1, currentRowData.Length))
                             ' Each piece moves down a row, so the next item starts below the last
                             ' piece.
                             rowcounter += 1
