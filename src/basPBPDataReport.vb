@@ -72,10 +72,11 @@ Partial Module basPBPDataReport
                 datarp = Nothing
 
                 'open selected fields recordset
+                resflds = Nothing
                 resflds = Transaction.OpenRecordset("SELECT * FROM pbp WHERE QID = '" & Replace(CurrentQID, "'", "''") & "'", basPBPShare.PBPDataConn, Nothing)
 
                 ' loop through all records of resflds recordset  - there will only be one record per QID
-                For rtnctr = 0 To resflds.Tables("BASE").Rows.Count - 1
+                For rtnctr = 0 To If(resflds Is Nothing, 0, resflds.Tables("BASE").Rows.Count) - 1
                     With resflds.Tables("BASE").Rows(rtnctr)
                         CurrentCase = .Item("qid") & ""
 
