@@ -342,6 +342,8 @@ Partial Module basPBPgroups
                         vb_del_sql = "DELETE FROM PBPB7_VBID WHERE qid = '" & sqlQID & "' and PBP_VBID_GROUP_ID = '" & y & "'"
                         Transaction.TransactionExecute(de_public.public_de_vbidconn, vb_del_sql)
 
+                        vb_del_sql = "DELETE FROM PBPB9_VBID WHERE qid = '" & sqlQID & "' and PBP_VBID_GROUP_ID = '" & y & "'"
+                        Transaction.TransactionExecute(de_public.public_de_vbidconn, vb_del_sql)
                         vb_del_sql = "DELETE FROM PBPB10_VBID WHERE qid = '" & sqlQID & "' and PBP_VBID_GROUP_ID = '" & y & "'"
                         Transaction.TransactionExecute(de_public.public_de_vbidconn, vb_del_sql)
 
