@@ -168,7 +168,7 @@ ErrHandler:
                                     If section = 0 Then
                                         bPPProceed = bPPProceed
                                     End If
-                                    If args.SelectedBSubCats(section - 1) Then bPPProceed = True
+                                    If section > 0 AndAlso args.SelectedBSubCats(section - 1) Then bPPProceed = True
                                 End If
                             Else
                                 bPPProceed = True
@@ -358,6 +358,9 @@ ErrHandler:
                 End If
 
 
+                ' A header item carries only the QID, so the sheet ends after the plan heading.
+                If data.bHeader = True Then Exit For
+
                 ' The semicolons delimit whole codes, so a partial match such as "UP" does not
                 ' count as an activity section.
                 If InStr(";IMP;EXP;UPD;BIDV;SBV;UPLD;", ";" & data.sSection & ";") > 0 Then
@@ -394,6 +397,16 @@ ErrHandler:
             releaseObject(xlWorkSheet)
         Catch ex As Exception
             FuOKMsgBox("Oops! Error!" & ex.Message)
+            Try
+                If xlApp IsNot Nothing Then
+                    xlApp.DisplayAlerts = False
+                    xlApp.Quit()
+                End If
+            Catch
+            End Try
+            releaseObject(xlWorkSheet)
+            releaseObject(xlWorkBook)
+            releaseObject(xlApp)
         End Try
     End Sub
 
@@ -485,6 +498,7 @@ ErrHandler:
                     outputFile.WriteLine("HISTORY REPORT FOR CONTRACT " & Mid(data.sQID, 1, 5) & ", PLAN " & Mid(data.sQID, 6, 3) & ", SEGMENT " & Mid(data.sQID, 9, 3))
                     firstRun = True
                 End If
+                If data.bHeader = True Then Exit For
                 If InStr(";IMP;EXP;UPD;BIDV;SBV;UPLD;", ";" & data.sSection & ";") > 0 Then
                     Select Case data.sSection
                         Case "IMP"
