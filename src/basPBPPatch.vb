@@ -123,13 +123,13 @@ MyError:
     Exit Sub
 
 MyError:
-    Resume Next
+    MsgBox("Error in UpdatePatchHistory:  " & Err.Description)
   End Sub
   Public Sub Export_Patch_to_Excel(ByRef filename As String)
+    Dim xlApp As Excel.Application = Nothing
+    Dim xlWorkSheet As Excel.Worksheet = Nothing
+    Dim xlWorkBook As Excel.Workbook = Nothing
     Try
-      Dim xlApp As Excel.Application
-      Dim xlWorkSheet As Excel.Worksheet
-      Dim xlWorkBook As Excel.Workbook
       Dim misValue As Object = System.Reflection.Missing.Value
       xlApp = New Excel.Application
       xlWorkBook = xlApp.Workbooks.Add(misValue)
@@ -232,13 +232,17 @@ MyError:
       ' release object references.
       xlWorkSheet.SaveAs(filename, misValue, misValue, misValue, misValue, misValue, misValue, misValue, misValue, misValue)
       xlWorkBook.Close(misValue, misValue, misValue)
-      xlApp.Quit()
+    Catch ex As Exception
+      FuOKMsgBox("Oops! Error!" & ex.Message)
+    Finally
+      If xlApp IsNot Nothing Then
+        xlApp.DisplayAlerts = False
+        xlApp.Quit()
+      End If
 
       releaseObject(xlApp)
       releaseObject(xlWorkBook)
       releaseObject(xlWorkSheet)
-    Catch ex As Exception
-      FuOKMsgBox("Oops! Error!" & ex.Message)
     End Try
 
   End Sub
