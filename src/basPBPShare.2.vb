@@ -467,7 +467,7 @@ Partial Module basPBPShare
                                             End If
                                             If Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_AMT_INT3_T" & mint_loop_cnt) & "") > 0 Then
                                                 'within the first 15 days
-                                                If (Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_BGND_INT3_T" & mint_loop_cnt) & "") >= 1 And Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_BGND_INT3_T" & mint_loop_cnt) & "") <= 10) Or (Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_ENDD_INT3_T" & mint_loop_cnt) & "") >= 1 And Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_ENDD_INT3_T" & mint_loop_cnt) & "") <= 10) Then
+                                                If (Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_BGND_INT3_T" & mint_loop_cnt) & "") >= 1 And Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_BGND_INT3_T" & mint_loop_cnt) & "") <= 15) Or (Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_ENDD_INT3_T" & mint_loop_cnt) & "") >= 1 And Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_ENDD_INT3_T" & mint_loop_cnt) & "") <= 15) Then
                                                     If Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_ENDD_INT3_T" & mint_loop_cnt) & "") < 15 Then
                                                         maxdayInPt = Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_ENDD_INT3_T" & mint_loop_cnt) & "") - Val(rstPBPB1.Item("PBP_B1B_COPAY_MCS_BGND_INT3_T" & mint_loop_cnt) & "") + 1
                                                     Else
