@@ -37,8 +37,7 @@ Partial Module basPBPShare
         ' an empty list it holds an empty string, which compares equal to Nothing in the checks
         ' below. A list that starts with ";" is therefore treated as empty too.
         TempArray = Split(inCategoryListValue, ";")
-        ' The Select blocks below branch on this v member rather than on the text of the name. The
-        ' one exception is the PBP_C_ referral block, which tests inFieldname directly.
+        ' The Select blocks below branch on this v member rather than on the text of the name.
         tFieldArrayName = eVar(inFieldname)
         ' Several paths leave the Select blocks without a Return. These include an inBenCov other
         ' than "1" or "2", an unexpected saved value, and an unmatched PBP_C_ referral name. They
@@ -361,13 +360,13 @@ Partial Module basPBPShare
                 Else
                     ' A field name that matches none of these cases leaves the block without a
                     ' Return, so the function gives Nothing.
-                    Select Case inFieldname
-                        Case 4737 : Return "1"
-                        Case 4740 : Return Nothing   'not sure this is what must be done but maybe- put 2 am changing response to blank
+                    Select Case tFieldArrayName
+                        Case v.PBP_C_POS_REFERRAL_YN : Return "1"
+                        Case v.PBP_C_POS_REFER_NMC_SUBCATS : Return Nothing   'not sure this is what must be done but maybe- put 2 am changing response to blank
                         Case 4738 : Return "01"
                         ' Like MC_SUBCATS on the authorization side, this case passes the saved
                         ' list through unchanged.
-                        Case 4739
+                        Case v.PBP_C_POS_REFER_MC_SUBCATS
                             TempListValue = Nothing
                             TempListValue = inCategoryListValue
                             Return TempListValue
