@@ -119,8 +119,8 @@ Partial Module basPBPShare
 
             If NoFileFound = True Then
                 MsgBox("The PBP data from " + pubprior + " can only be copied from one of the following locations: " + vbCrLf + vbCrLf + _
-                                "Location 1: (used first if found)" + vbCrLf + pathP + vbCrLf + "and" + vbCrLf + pathP.Replace("PBP" + pubprior, "VBID_PBP" + pubprior) + vbCrLf + vbCrLf + _
-                                "Location 2: (used if file not found in first folder)" + vbCrLf + pathP2 + vbCrLf + "and" + vbCrLf + pathP2.Replace("PBP" + pubprior, "VBID_PBP" + pubprior) + vbCrLf + vbCrLf + _
+                                "Location 1: (used first if found)" + vbCrLf + QualifyPath(DataPath) + "PBP" + pubprior + ".MDB" + vbCrLf + "and" + vbCrLf + QualifyPath(DataPath) + "VBID_PBP" + pubprior + ".MDB" + vbCrLf + vbCrLf + _
+                                "Location 2: (used if file not found in first folder)" + vbCrLf + QualifyPath(DataPath2) + "PBP" + pubprior + ".MDB" + vbCrLf + "and" + vbCrLf + QualifyPath(DataPath2) + "VBID_PBP" + pubprior + ".MDB" + vbCrLf + vbCrLf + _
                                   "Neither location contains the 2 required files so the copy action cannot continue." + vbCrLf + vbCrLf + _
                                   "Copy PBP" + pubprior + ".MDB and VBID_PBP" + pubprior + ".MDB from last year's PBP software installation (local or network) into one of these folders and try again.")
                 Return False
