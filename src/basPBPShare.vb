@@ -241,7 +241,7 @@ ErrorHandler:
         ' Plan type codes are matched by searching the semicolon-delimited lists, so each list
         ' keeps its leading and trailing semicolons. Any code not in a list, and not "31", leaves
         ' both amounts at 0.
-        If (InStr(";01;42;", inPlanType) > 0) Then ' Remove HMOPOS per REQ-28
+        If (InStr(";01;42;", ";" & inPlanType & ";") > 0) Then ' Remove HMOPOS per REQ-28
             If (inOOPType = "1") Then
                 locMinAmount = 0
                 locMaxAmount = 3450
@@ -252,7 +252,7 @@ ErrorHandler:
                 locMaxAmount = 7550
             End If
 
-        ElseIf (InStr(";02;43;05;45;", inPlanType) > 0) Then
+        ElseIf (InStr(";02;43;05;45;", ";" & inPlanType & ";") > 0) Then
 
             If (inOOPType = "1") Then
                 locMinAmount = 0
@@ -262,7 +262,7 @@ ErrorHandler:
                 locMaxAmount = 7550
             End If
 
-        ElseIf (InStr(";04;44;47;", inPlanType) > 0) Then
+        ElseIf (InStr(";04;44;47;", ";" & inPlanType & ";") > 0) Then
 
             If (inOOPType = "1") Then
                 If (inOOPNetworkType = "1") Then
@@ -319,7 +319,7 @@ ErrorHandler:
 
             End If
 
-        ElseIf (InStr(";08;09;40;", inPlanType) > 0) Then
+        ElseIf (InStr(";08;09;40;", ";" & inPlanType & ";") > 0) Then
 
             'Added as per BPT instruction
             '
