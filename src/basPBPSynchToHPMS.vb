@@ -203,13 +203,16 @@ Module basPBPSynchToHPMS
                                 If RetainDeleteAll = 0 Or RetainDeleteAll = 1 Or RetainDeleteAll = 3 Then RetainDeleteAll = FuCustomMsgBox("The Plan " & Trim(locPlanData.PlanID) & ", Segment " & Trim(locPlanData.SegmentID & "") & " for Contract  " & Trim(locPlanData.ContractID) & " was deleted. Do you wish to delete the corresponding BPT Spreadsheet(s)?")
                                 If RetainDeleteAll = 1 Or RetainDeleteAll = 2 Then
                                     NewBPTDeleteAll = DeleteBPT(locQID, locPlanData.PlanType, locPlanData.PartD_YN)
-                                    If Not NewBPTDeleteAll And Not DidBPTDeleteAdvice Then DidBPTDeleteAdvice = True
-                                    If BPT_Message = "!@#$%FAILED!@#$%" Or BPT_Message = "!@#$%CANCEL!@#$%" Then If Not DidBPTDeleteAdvice Then MsgBox("WARNING!!  One or more BPT Spreadsheets may exist for plans that are no longer recognized by the PBP software.")
+                                    If Not NewBPTDeleteAll Then BPT_Message = "!@#$%FAILED!@#$%"
+                                    If BPT_Message = "!@#$%FAILED!@#$%" Or BPT_Message = "!@#$%CANCEL!@#$%" Then
+                                        If Not DidBPTDeleteAdvice Then MsgBox("WARNING!!  One or more BPT Spreadsheets may exist for plans that are no longer recognized by the PBP software.")
+                                        DidBPTDeleteAdvice = True
+                                    End If
                                 End If
                             End If
                         End If
 
-                    Else 'update data
+                    ElseIf PlanHasDeleted = 1 Then 'update data
                         FailStage = "update data"
 
                         If Not SpecialStartupSAPI Then worker.ReportProgress(Progress, "Looking for plan updates to " & locQID)
@@ -589,6 +592,7 @@ Add_PBPRecord_Err:
                                 Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", "qid = '" & Replace(locQID, "'", "''") & "'", "ISINUSE", "*")
                                 locColFieldData.TryFillStandardBidData()
                                 HPMSSynchPlanTypes(PlanRecset, "UPDATEPLAN", CurrentPlanRow, locPlanData, locColFieldData)
+                                ACFlagOriginal = False
                             End If
 
                             ' A blank listed value is stored as Null, not as an empty string.
@@ -597,8 +601,8 @@ Add_PBPRecord_Err:
                             Else 'update field to current value in HPMS file
                                 locPBPSQL = locPBPSQL & locFieldName & "='" & Replace(Trim(HPMSData(locFieldName) & Nothing), "'", "''") & "',"
                             End If
-                            ' ISINUSE is cleared only once per call, on the first changed PBP
-                            ' field. MRX changes below clear it on every change.
+                            ' ISINUSE is cleared on the first changed PBP field and again after a
+                            ' plan-defining field sets it. MRX changes below clear it on every change.
                             If Not ACFlagOriginal Then
                                 Transaction.SaveSQLToDBRaw(PBPDataConn, "PBP", "qid = '" & Replace(locQID, "'", "''") & "'", "ISINUSE", Nothing)
                                 ACFlagOriginal = True
