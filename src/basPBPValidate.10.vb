@@ -165,8 +165,8 @@ Partial Module basPBPValidate
             If Val(GetValidateValue("PBP_B2_COINS_MCS_PCT_T1")) > 50 Then
                 Fill_Warn_Array(locvars, "PBP_B2_COINS_MCS_PCT_T1", String.Format(MCerrmsgpercent, "Stay", 50), errormsgtype, ErrorCollection)
             End If
-            If Val(GetValidateValue("PBP_B2_COINS_NMCS_PCT")) > 50 Then
-                Fill_Warn_Array(locvars, "PBP_B2_COINS_NMCS_PCT", String.Format(MCerrmsgpercent, "Stay", 50), errormsgtype, ErrorCollection)
+            If Val(GetValidateValue("PBP_B2_COINS_NMCS_PCT")) > 100 Then
+                Fill_Warn_Array(locvars, "PBP_B2_COINS_NMCS_PCT", errmsgpercent, errormsgtype, ErrorCollection)
             End If
 
             ' These values are reset on each call. Because both MOOP flags start False and are set
