@@ -154,7 +154,7 @@ ErrorHandler:
         'when B4A_MAX_VISIT = 1, B4B_MAX_VISIT must equal 1 or blank, when B4A_MAX_VISIT = 1, B4B_MAX_VISIT must equal 1 or blank
         If GetValidateValue(v.PBP_B4A_MAX_VISIT) = "1" Then
             If ("18;19".Contains(locPlanType) = False) Then
-                If GetValidateValue(v.PBP_B4A_MAX_VISIT) = "" Then
+                If GetValidateValue(v.PBP_B4B_MAX_VISIT) <> "1" And GetValidateValue(v.PBP_B4B_MAX_VISIT) <> "" Then
                     Fill_Warn_Array(ScreensetVars, v.PBP_B4A_MAX_VISIT, "Response required.", errormsgtype, ErrorCollection)
                 End If
             End If
@@ -162,7 +162,7 @@ ErrorHandler:
 
         If GetValidateValue(v.PBP_B4B_MAX_VISIT) = "1" Then
             If ("18;19".Contains(locPlanType) = False) Then
-                If GetValidateValue(v.PBP_B4B_MAX_VISIT) = "" Then
+                If GetValidateValue(v.PBP_B4A_MAX_VISIT) = "" Then
                     Fill_Warn_Array(ScreensetVars, v.PBP_B4B_MAX_VISIT, "Response required.", errormsgtype, ErrorCollection)
                 End If
             End If
