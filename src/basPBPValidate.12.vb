@@ -329,7 +329,9 @@ LocalError:
             Dim objB7civ As New clsB07(c.B7c, False)
             objB7civ.ValidateCostSharing(locvars, ErrorCollection, section)
             'Validate Cost Share Limits
-            objB7civ.ValidateLimitCopay(40, locvars, ErrorCollection)
+            If loccoinsyn Then
+                objB7civ.ValidateLimitCopay(40, locvars, ErrorCollection)
+            End If
 
             'Validate Cost Sharing
             Dim objB7cv As New clsB07(c.B7d, False)
