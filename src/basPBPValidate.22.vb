@@ -132,7 +132,7 @@ Partial Module basPBPValidate
                     End If
 
                     'validation 13: Any plan may not have cat 13g in Deductible cats.*/
-                    If Trim(sOptSBCats) <> "" Then
+                    If Trim(sOptDeductCats) <> "" Then
                         If InStr(Trim(sOptDeductCats & vbNullString), "13g") > 0 Then
                             Fill_Warn_Array(locvars, "PBP_D_OPT_DEDUCT_CATS", "Category 13g cannot be selected for non-Dual Eligible SNP plans.", errormsgtype, ErrorCollection, "Optional Supplemental - Service Categories #" & CStr((Val(sIdentifier))))
                         End If
