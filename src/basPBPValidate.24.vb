@@ -192,6 +192,7 @@ L0:
                         BSectionsFound = BSectionsFound.Replace(";B;", "")
                         pzRtn = False
                     Catch ex As Exception
+                        BSectionsFound = ""
                         Call Share.MsgBox("Error ID: VxBDx33")
                     End Try
                 End If
