@@ -135,6 +135,7 @@ Partial Module basPBPValidate
                         ' Single quotes are doubled so the QID stays inside the SQL literal.
                         sSQL = sSQL & " FROM PBPD WHERE QID = '" & Replace(de_public.public_de_qid & "", "'", "''") & "' "
                         dsTemp = Transaction.OpenRecordset(sSQL, PBPDataConn, Nothing)
+                        If dsTemp.Tables("BASE").Rows.Count > 0 Then
                         If Trim(dsTemp.Tables("BASE").Rows(0).Item("PBP_D_INN_DEDUCT_NM_YN") & "" & "") = "1" Then   'a plan level deductible... could be different or the same
                             For Each Key As String In dListD.Keys   'getting the defined ones one at a time
                                 sDeductName = sDeductName & Mid(dListD.Item(Key), 1, InStr(dListD.Item(Key), ":") - 1) & ";" 'grabbing the category which is a string ended by a colon 
@@ -149,6 +150,9 @@ Partial Module basPBPValidate
                         Else
                             sDeductName = sDeductName & ";B" & Trim(dsTemp.Tables("BASE").Rows(0).Item("PBP_D_COMB_DEDUCT_INN_NM_CATS") & "").Replace(";", ";B").ToUpper & ";"
                             sDeductName = sDeductName & ";B" & Trim(dsTemp.Tables("BASE").Rows(0).Item("PBP_D_NON_DEDUCT_NM_CATS") & "").Replace(";", ";B").ToUpper & ";"
+                        End If
+                        Else
+                            sDeductName = ""
                         End If
                         dsTemp = Nothing
                     End If
