@@ -201,8 +201,8 @@ Partial Module basPBPValidate
                         l_result_YN = "YES"
                     End If
                     If l_D_DIFF_DEDUCT_CATS <> "" Then
-                        If l_result_d <> Nothing Then l_result_d = l_result_d & vbCrLf
                         If InStr(";" & l_D_DIFF_DEDUCT_CATS, ";1b;") > 0 Then
+                            If l_result_d <> Nothing Then l_result_d = l_result_d & vbCrLf
                             l_result_d = l_result_d & "Inpatient Hospital Psych"
                             l_result_YN = "YES"
                         End If
