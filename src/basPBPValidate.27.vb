@@ -406,6 +406,10 @@ Partial Module basPBPValidate
                                         End If
 
 
+                                        If Val(dblIv) > 0 And Not PL.Contains(pair.Key) And InStr(strX, varSectionName & "|") = 0 And InStr(strSections, varSectionName & "|") = 0 Then
+                                            strSections = strSections & varSectionName & "|"
+                                        End If
+
                                         'If match between Categories Selection is OK
                                         If PL.Contains(pair.Key) Then
 
@@ -432,10 +436,6 @@ Partial Module basPBPValidate
 
                                                     strError = "YES"
 
-                                                End If
-
-                                                If Val(dblIv) > 0 And Not PL.Contains(pair.Key) And InStr(strX, varSectionName & "|") = 0 Then
-                                                    strSections = strSections & varSectionName & "|"
                                                 End If
 
                                                 ' A category covered by this group is removed from
@@ -472,6 +472,10 @@ Partial Module basPBPValidate
                                         End If
 
 
+                                        If Val(dblIv) > 0 And Not PL.Contains(pair.Key) And InStr(strX, varSectionName & "|") = 0 And InStr(strSections, varSectionName & "|") = 0 Then
+                                            strSections = strSections & varSectionName & "|"
+                                        End If
+
                                         ' In the "No" branch, a category is only checked when it
                                         ' is not listed in varInMaxPlanTemp. The text of its
                                         ' ErrorTitle before the first colon is looked up between
@@ -495,9 +499,6 @@ Partial Module basPBPValidate
 
                                                 strError = "YES"
 
-                                            End If
-                                            If Val(dblIv) > 0 And Not PL.Contains(pair.Key) And InStr(strX, varSectionName & "|") = 0 Then
-                                                strSections = strSections & varSectionName & "|"
                                             End If
                                             If InStr(strSections, varSectionName & "|") > 0 Then
                                                 strSections = Replace(strSections, varSectionName & "|", "")
