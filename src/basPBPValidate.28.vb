@@ -190,6 +190,7 @@ Partial Module basPBPValidate
                         End If
                     End If
                 Next
+                If fldstart <> 0 And fldEnd = 0 Then fldEnd = lstfields.Count - 1
             ElseIf sectionin = "D" Then
                 ' Section D checks every category, so the whole list is used and the placeholder
                 ' is skipped.
