@@ -186,10 +186,10 @@ Partial Module basPBPValidate
                         End If
                         If Trim(GetValidateValue("PBP_A_NETWORK_FLAG")) = "3" Then
                             ' The B7 codes are matched together with their ";" delimiters. A bare
-                            ' "7b" would also be found inside "17b", the code checked in B17. A
-                            ' code is found only when a ";" stands on both sides of it in the list
-                            ' as read.
-                            If (BENRC And InStr(TempBenesNetwork, ";7b;", vbTextCompare) = 0) Or (BENRF And InStr(TempBenesNetwork, ";7f;", vbTextCompare) = 0) Then
+                            ' "7b" would also be found inside "17b", the code checked in B17. The
+                            ' in-network list is wrapped in ";" so its first and last entries
+                            ' match as well.
+                            If (BENRC And InStr(";" & TempBenesNetwork & ";", ";7b;", vbTextCompare) = 0) Or (BENRF And InStr(";" & TempBenesNetwork & ";", ";7f;", vbTextCompare) = 0) Then
                                 tempstring &= "Section C Out-of-Network benefit must be offered for Health Care Prof Services when Mandatory Supplemental Benefits are offered in-network. "
                                 NetworkFlagNo = "YES"
                                 coveredbenerror = False
@@ -214,7 +214,7 @@ Partial Module basPBPValidate
                                 NetworkFlagNo = "YES"
                             End If
                             If Trim(GetValidateValue("PBP_A_NETWORK_FLAG")) = "3" Then
-                                If (BENRC = False And InStr(TempBenesNetwork, ";7b;", vbTextCompare) > 0) Or (BENRF = False And InStr(TempBenesNetwork, ";7f;", vbTextCompare) > 0) Then
+                                If (BENRC = False And InStr(";" & TempBenesNetwork & ";", ";7b;", vbTextCompare) > 0) Or (BENRF = False And InStr(";" & TempBenesNetwork & ";", ";7f;", vbTextCompare) > 0) Then
                                     tempstring &= "Section C Out-of-Network benefits are offered for Health Care Prof Services, so Mandatory Supplemental Benefits must be offered in-network for B7."
                                     NetworkFlagNo = "YES"
                                 End If
