@@ -403,7 +403,7 @@ Partial Module basPBPValidate
 								If screenfound Then Exit For
 							End If
 							If pipevstemp = ScreensetVars.Count And Not screenfound Then
-								firstmultiplescreenctr = firstmultiplescreenctr - 1
+								pipevstemp = firstmultiplescreenctr
 								Exit For
 							End If
 							If screenfound Then
@@ -707,14 +707,14 @@ Partial Module basPBPValidate
 					End If
 				End If
 
-				If NetworkFlag = "3" AndAlso OON_MC_Services = Nothing AndAlso MRXCatList = Nothing Then
+				If MRXCatList = Nothing Then
 				Else
 					' 7j is removed before the comparison, so it is never reported as a missing
 					' Medicare-covered category.
 					Dim OpsSuppAry() As String = Split(MRXCatList.Replace("7j;", ""), ";")
 
 					For PipeInx = 0 To UBound(OpsSuppAry) - 1
-						If InStr(";" & OON_MC_Services, ";" & OpsSuppAry(PipeInx)) = 0 Then
+						If InStr(";" & OON_MC_Services & ";", ";" & OpsSuppAry(PipeInx) & ";") = 0 Then
 							If missingcats <> Nothing Then missingcats = missingcats & ", " & Chr(13) & Chr(10)
 							missingcats = missingcats & PPO_Category_List(OpsSuppAry(PipeInx))
 						End If
@@ -736,7 +736,7 @@ Partial Module basPBPValidate
 					missingcats = Nothing
 					PipeDelimVS = Split(pbpcList, ";")
 					For PipeInx = 0 To UBound(PipeDelimVS) - 1
-						If InStr(";" & OON_NMC_Services, ";" & PipeDelimVS(PipeInx)) = 0 Then
+						If InStr(";" & OON_NMC_Services & ";", ";" & PipeDelimVS(PipeInx) & ";") = 0 Then
 							If missingcats <> Nothing Then missingcats = missingcats & ", " & Chr(13) & Chr(10)
 							missingcats = missingcats & OON_Category_List.Item(PipeDelimVS(PipeInx))
 						End If
