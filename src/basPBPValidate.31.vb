@@ -38,7 +38,7 @@ Partial Module basPBPValidate
 		
 		' Stays Nothing when no entry matches.
 		GetLocCatName = Nothing
-		For i = 0 To UBound(locCatNames) - 1
+		For i = 0 To UBound(locCatNames)
 			' This matches "B" & value & ":" anywhere in the entry. It returns the whole entry,
 			' not just the name, and the first match wins.
 			If InStr(locCatNames(i), "B" & locCatValue & ":") > 0 Then
@@ -380,7 +380,7 @@ GetPPOSectionBInOutMaxPlanError:
 		' comparisons this equals the Nothing returned when no flag is set.
 		GetPPOSectionBInOutMaxPlanEntry = vbNullString
 		
-		Call RS.Dispose
+		If Not RS Is Nothing Then Call RS.Dispose
 		
 		Call Share.MsgBox("An error has occurred in GetPPOSectionBInOutMaxPlanEntry.  Please see your System Administrator for Assistance." & vbCrLf & "Error:" & Err.Description & " (" & Err.Number & ")")
 		
@@ -430,7 +430,7 @@ GetPPOSectionBInOutMaxPlanError:
 HasZeroMOOP_DSNPError: 
 		HasZeroMOOP_DSNP = False
 		
-		Call RS.Dispose
+		If Not RS Is Nothing Then Call RS.Dispose
 		
 		Call Share.MsgBox("An error has occurred in HasZeroMOOP_DSNP.  Please see your System Administrator for Assistance." & vbCrLf & "Error:" & Err.Description & " (" & Err.Number & ")")
 		
