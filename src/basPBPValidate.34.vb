@@ -57,8 +57,9 @@ Partial Module basPBPValidate
 
             End If
         Catch ex As Exception
-            ' The exception is shown, not rethrown, and no entry is added to ErrorCollection.
+            ' The exception is shown, not rethrown, and an entry is added to ErrorCollection.
             MsgBox("An error occurred in ValidateVBIDOffered_B19_and_Rx.")
+            Fill_Warn_Array(locvars, If(section = "RX", "MRX_REDUCT_COST_YN", "PBP_B19A_VBD_YN"), "VBID offered in RX and/or Section B19 could not be validated: " & ex.Message, errormsgtype, ErrorCollection, "")
         End Try
 
     End Sub
@@ -343,6 +344,7 @@ Partial Module basPBPValidate
             ' Errors already recorded for earlier packages stay in ErrorCollection; packages after
             ' the failing one are not checked.
             MsgBox("Error validating VBID 19 Category selections " & Err.Description)
+            Fill_Warn_Array(locvars, "PBP_B19A_RED_MC_BENDESC_CATS", "19a - VBID category selections could not be validated: " & ex.Message, errormsgtype, ErrorCollection, "")
         End Try
 
     End Sub
