@@ -114,6 +114,7 @@ Partial Module basPBPValidate
                                         CostVal1 = Trim(Transaction.GetScalar(strParts(0), PBPDataConn, PublicDeclares.de_public.GenericWhere))
                                         CostVal2 = Trim(Transaction.GetScalar(strParts(1), PBPDataConn, PublicDeclares.de_public.GenericWhere))
                                         CostVal3 = Trim(lCostNCat(iCol).PartCVal)
+                                        strCatValue = Nothing
 
                                         'CHECK VALUES
                                         If CostVal1 <> vbNullString Then
@@ -249,6 +250,7 @@ Partial Module basPBPValidate
                                         CostVal1 = Trim(Transaction.GetScalar(strParts(0), PBPDataConn, PublicDeclares.de_public.GenericWhere))
                                         CostVal2 = Trim(Transaction.GetScalar(strParts(1), PBPDataConn, PublicDeclares.de_public.GenericWhere))
                                         CostVal3 = Trim(lCopayNCat(iCol).PartCVal)
+                                        strCatValue = Nothing
 
                                         'CHECK VALUES
                                         If CostVal1 <> vbNullString Then
