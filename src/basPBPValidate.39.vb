@@ -71,11 +71,11 @@ Partial Module basPBPValidate
             For myloop = 0 To mycatname.Length - 1
                 If myloop > 0 Then
                     svc_query = svc_query & " union "
-                    ' The category list column is matched on the code followed by ';', so this
-                    ' relies on each stored entry ending with ';'.
-                    svc_query = svc_query & "select '" & mycatname(myloop) & "' as catid, count(*)  as Catcount from PBPB19_VBID a where a.QID= '" & Replace(GetValidateValue("QID"), "'", "''") & "' and  PBP_B19A_RED_NMC_BENDESC_CATS like '%" & mycatname(myloop) & ";%' "
+                    ' The category list column, with a leading ';' added, is matched on the code
+                    ' between two ';', so this relies on each stored entry ending with ';'.
+                    svc_query = svc_query & "select '" & mycatname(myloop) & "' as catid, count(*)  as Catcount from PBPB19_VBID a where a.QID= '" & Replace(GetValidateValue("QID"), "'", "''") & "' and  ';' & PBP_B19A_RED_NMC_BENDESC_CATS like '%;" & mycatname(myloop) & ";%' "
                 Else
-                    svc_query = svc_query & "select '" & mycatname(myloop) & "' as catid, count(*)  as Catcount from PBPB19_VBID a where a.QID= '" & Replace(GetValidateValue("QID"), "'", "''") & "' and  PBP_B19A_RED_NMC_BENDESC_CATS like '%" & mycatname(myloop) & ";%' "
+                    svc_query = svc_query & "select '" & mycatname(myloop) & "' as catid, count(*)  as Catcount from PBPB19_VBID a where a.QID= '" & Replace(GetValidateValue("QID"), "'", "''") & "' and  ';' & PBP_B19A_RED_NMC_BENDESC_CATS like '%;" & mycatname(myloop) & ";%' "
                 End If
             Next
             ' Stays "NO" unless some selected category fails its base-field check.
