@@ -126,10 +126,10 @@ Partial Module basPBPValidate
                         For i As Integer = 1 To mmpflags.Length
                             ' Mid is 1-based, so character i of the flag string is service i. For
                             ' "101", services 1 (B13h) and 3 (B7c) are checked. Only positions 1
-                            ' to 6 are acted on; a "1" at 7 or later adds nothing.
+                            ' to 6, 8 and 9 are acted on; a "1" at 7 or after 9 adds nothing.
                             If Mid(mmpflags, i, 1) = "1" Then
                                 Select Case i
-                                    Case 1
+                                    Case 1, 8, 9
                                         'Section 13H
                                         MMP_YN_SectionB_res = Transaction.GetScalar(v.PBP_B13H_ADD_SRVCS_YN, PBPDataConn, de_public.GenericWhere)
                                         ' B13h is kept apart from the other missing sections and
