@@ -57,6 +57,13 @@ Partial Module basPBPValidate
         For c = 1 To 5
             locmrxssmtiersrc = ScreensetRecordSets("PBPMRXSSM").zdatatable.rows(0).item("MRX_SSM_CUI_TIERS_" & c.ToString() & "_CHK") & ""
             If locmrxssmtiersrc <> Nothing Then
+                maxtiers = ""
+                locstdretbytestring = ""
+                locstdprefretbytestring = ""
+                locoonbytestring = ""
+                locstdmobytestring = ""
+                locstdprefmobytestring = ""
+                locltcbytestring = ""
                 ' Position 1 of the cohort string flags tier 7, and positions 2 to 7 flag tiers 1
                 ' to 6. For example, "0010100" gives a highest tier of 4 (position 5), and
                 ' "1000000" gives 7.
@@ -75,7 +82,7 @@ Partial Module basPBPValidate
                 ' A cohort whose highest tier is above the plan's tier count sets the skip flag
                 ' and skips its own location checks. The other cohorts are still checked, but all
                 ' copay checks below are then skipped.
-                If CInt(maxtiers) > CInt(locntiers) Then
+                If maxtiers <> Nothing AndAlso CInt(maxtiers) > CInt(locntiers) Then
                     Fill_Warn_Array(locvars, "MRX_SSM_CUI_TIERS_" & c.ToString() & "_CHK",
                         "The maximum tier (" & maxtiers & ") the RxCUIs are on for cohort (" & c.ToString() & ") cannot be greater than the number of tiers (" & locntiers & ") in your Part D benefit on the Medicare Rx General 3 screen. This must be corrected before any other validations can be done for the cohorts.", errormsgtype, errorcollection, Nothing)
                     locskipvalidationflag = True
