@@ -61,7 +61,7 @@ Partial Module basPBPValidate
         validationDS = Nothing
 
         'LPPO/RPPO plans must select No.
-        If InStr(";04;31;44;47;", PlanTypeB15) > 0 Then
+        If InStr(";04;31;44;47;", ";" & PlanTypeB15 & ";") > 0 Then
             If Trim(GetValidateValue("PBP_C_OON_IHS_DED_YN")) = "1" Then
                 Fill_Warn_Array(locvars, "PBP_C_OON_IHS_DED_YN", "LPPO/RPPO Plans must select No.", errormsgtype, ErrorCollection)
             End If
@@ -152,7 +152,7 @@ Partial Module basPBPValidate
         End If
 
         '6.	Skip the OON Services Benefit Description subsection of the Out-of-Network Services category (PBP_C_OON_BENDESC_BENS) if network question (PBP_A_NETWORK_FLAG) in the Plan section has a value of “1” or plan type (PBP_A_PLAN_TYPE) is "04", “31”, “44 or “47” (LPPO/RPPO plans).
-        If Trim(GetValidateValue("PBP_A_NETWORK_FLAG")) = "1" Or InStr(";04;31;44;47;", Trim(GetValidateValue("PBP_A_PLAN_TYPE"))) > 0 Then
+        If Trim(GetValidateValue("PBP_A_NETWORK_FLAG")) = "1" Or InStr(";04;31;44;47;", ";" & Trim(GetValidateValue("PBP_A_PLAN_TYPE")) & ";") > 0 Then
             ' Padding with "00" lets Mid always return a character. Position 2 is the
             ' Medicare-covered flag. "" becomes "00", and "10" stays "10"; both are flagged. "01"
             ' passes.
@@ -160,7 +160,7 @@ Partial Module basPBPValidate
         End If
 
         'This validation is only run at the general level.
-        If Trim(GetValidateValue("PBP_A_NETWORK_FLAG")) <> "1" And InStr(";04;31;44;47;", Trim(GetValidateValue("PBP_A_PLAN_TYPE"))) = 0 Then
+        If Trim(GetValidateValue("PBP_A_NETWORK_FLAG")) <> "1" And InStr(";04;31;44;47;", ";" & Trim(GetValidateValue("PBP_A_PLAN_TYPE")) & ";") = 0 Then
             'If the OON Inpatient Hospital section(PBP_C_OON_IHS_DED_COST_TYPE) is selected as Combined, then either Acute or Psych must be selected in the appropriate OON Sub-Service question (PBP_C_OON_MC_BENDESC_SUBCATS).
             '        MC_SUBCAT = "1a;1b;", Validate on error or warn as noted:
             '            PBP_C_OON_IHS_DED_COST_TYPE = "1XX" or "XX1", "1X1", "11X"  (PBP_C_OON_IHS_DED_COST_TYPE = 1xx, x1x, xx1, 1x1, 11x, x11, or 111)
