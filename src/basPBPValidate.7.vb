@@ -83,10 +83,8 @@ Partial Module basPBPValidate
             End If
 
             ' And binds tighter than Or, so the network flag limits only the ";09;40;08;" test.
-            ' Plan types 04, 31, 44 and 47 enter whatever the flag holds. PlanType is not wrapped
-            ' in semicolons, and InStr returns 1 for an empty search string, so an empty plan type
-            ' also enters when the flag is 1 or 3.
-            If PlanType = "04" Or PlanType = "31" Or PlanType = "44" Or PlanType = "47" Or InStr(";09;40;08;", PlanType) > 0 And (NetworkFlag = "1" Or NetworkFlag = "3") Then
+            ' Plan types 04, 31, 44 and 47 enter whatever the flag holds.
+            If PlanType = "04" Or PlanType = "31" Or PlanType = "44" Or PlanType = "47" Or InStr(";09;40;08;", ";" & PlanType & ";") > 0 And (NetworkFlag = "1" Or NetworkFlag = "3") Then
                 If Val(GetValidateValue("PBP_C_OON_OUTPT_GROUP_NUM")) > 0 Then
                     ' The QID has its single quotes doubled so it stays inside the SQL literal.
                     ' Ordering by the numeric group id decides which group keeps a shared code.
@@ -211,7 +209,7 @@ Partial Module basPBPValidate
                                     ' benefit only when a maximum plan benefit is offered.
                                     For b = 0 To UBound(DRS) - 1
                                         'Begin changes AHPP-217
-                                        If InStr(";5;6;7c;7d;7e;7g;7h;7i;8a1;8a2;8b1;8b2;8b3;9a1;9a2;9b;9c;10a1;10a2;11a;11b;11c;12;14a;14d;14e1;14e2;14e3;14e4;14e5;15;", DRS(b)) > 0 Then
+                                        If InStr(";5;6;7c;7d;7e;7g;7h;7i;8a1;8a2;8b1;8b2;8b3;9a1;9a2;9b;9c;10a1;10a2;11a;11b;11c;12;14a;14d;14e1;14e2;14e3;14e4;14e5;15;", ";" & DRS(b) & ";") > 0 Then
                                             Fill_Warn_Array(locvars, "PBP_C_OON_OUT_MC_BENDESC_CATS", "If a maximum plan benefit limit is offered, " & CMC_OONCV_Cats(DRS(b)) & " sub-service category cannot be selected in Group " & Trim(.Item("pbp_c_oon_outpt_group_num_id") & vbNullString) & ".  Medicare-covered benefits cannot have a cap.", errormsgtype, ErrorCollection, "Group " & Trim(.Item("pbp_c_oon_outpt_group_num_id") & vbNullString) & " -  OON ")
                                         End If
                                         'End
