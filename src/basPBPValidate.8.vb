@@ -63,13 +63,13 @@ Partial Module basPBPValidate
                     Else
                         x = "select a.fieldtitle, b.view_fieldtitle, b.screenname from master a, views b where a.fieldname = b.fieldname and a.fieldname='" & sql_item_name & "'" & "" & " union select a.fieldtitle, b.view_fieldtitle, b.screenname from master a, views_rx b where a.fieldname = b.fieldname and a.fieldname='" & sql_item_name & "' and PREPOP_READONLY = 0"
                     End If
-                    ' The cache key is the item name alone, so a later call for the same item
-                    ' reuses the first stored result, whichever query this call built.
-                    If publicData.Contains(CacheLookup.FILLWARNARRAY, CStr(item_name)) Then
-                        mydatasetq = publicData(CacheLookup.FILLWARNARRAY)(CStr(item_name))
+                    ' The cache key is the query text, so a later call reuses a stored result
+                    ' only when it built the same query.
+                    If publicData.Contains(CacheLookup.FILLWARNARRAY, x) Then
+                        mydatasetq = publicData(CacheLookup.FILLWARNARRAY)(x)
                     Else
                         mydatasetq = OpenRecordset(x, PBPDictConn, Nothing)
-                        publicData.Add(mydatasetq, CacheLookup.FILLWARNARRAY, CStr(item_name))
+                        publicData.Add(mydatasetq, CacheLookup.FILLWARNARRAY, x)
                     End If
 
 
@@ -142,7 +142,7 @@ Partial Module basPBPValidate
                     If InStr(locquestion, "Medicare-Medicaid") > 0 Or InStr(locquestion, " MMP") > 0 Then
                         rx_addon = rx_addon & "M"
                     End If
-                    If InStr(locquestion, "Package") > 0 Then
+                    If InStr(locquestion, "Package #") > 0 Then
                         ' Val reads the two characters after "Package #", for example "Package #7
                         ' Tier" gives "GROUP7".
                         rx_addon = "GROUP" & Val(Mid(locquestion, InStr(locquestion, "Package #") + 9, 2)).ToString & rx_addon
