@@ -449,8 +449,8 @@ Partial Module basPBPValidate
                     ' coinsurance interval.
                     If Trim(GetValidateValue("PBP_B1A_BENDESC_LIM_AD")) <> vbNullString And Trim(GetValidateValue("PBP_B1A_COINS_AD_INTRVL_NUM_T" & i)) <> vbNullString And Val(Trim(GetValidateValue("PBP_B1A_COINS_AD_INTRVL_NUM_T" & i))) > 1 Then
                         If Val(GetValidateValue("PBP_B1A_COINS_AD_PCT_INT1_T" & i)) > 100 Then Fill_Warn_Array(locvars, "PBP_B1A_COINS_AD_PCT_INT1_T" & i, "Tier " & i & " Percentage must be between 0 and 100 inclusive.", errormsgtype, ErrorCollection)
-                        If Val(GetValidateValue("PBP_B1A_COINS_AD_PCT_INT2_T" & i)) > 100 Then Fill_Warn_Array(locvars, "PBP_B1A_COINS_AD_PCT_INT2_T" & i, errmsgpercent, "Tier " & i & " ERROR", ErrorCollection)
-                        If Val(GetValidateValue("PBP_B1A_COINS_AD_PCT_INT3_T" & i)) > 100 Then Fill_Warn_Array(locvars, "PBP_B1A_COINS_AD_PCT_INT3_T" & i, errmsgpercent, "Tier " & i & " ERROR", ErrorCollection)
+                        If Val(GetValidateValue("PBP_B1A_COINS_AD_PCT_INT2_T" & i)) > 100 Then Fill_Warn_Array(locvars, "PBP_B1A_COINS_AD_PCT_INT2_T" & i, "Tier " & i & " " & errmsgpercent, errormsgtype, ErrorCollection)
+                        If Val(GetValidateValue("PBP_B1A_COINS_AD_PCT_INT3_T" & i)) > 100 Then Fill_Warn_Array(locvars, "PBP_B1A_COINS_AD_PCT_INT3_T" & i, "Tier " & i & " " & errmsgpercent, errormsgtype, ErrorCollection)
                         tempcoll = New Collection
                         Fill_Interval_Collection(tempcoll, "PBP_B1A_COINS_AD_BGND_INT1_T" & i, "PBP_B1A_COINS_AD_ENDD_INT1_T" & i)
                         Fill_Interval_Collection(tempcoll, "PBP_B1A_COINS_AD_BGND_INT2_T" & i, "PBP_B1A_COINS_AD_ENDD_INT2_T" & i)
