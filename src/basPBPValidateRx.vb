@@ -57,6 +57,7 @@ Partial Module basPBPValidate
                     If Mid(EppTierGroupsIcl, 11, 1) = "1" Then Fill_Warn_Array(locvars, v.MRX_TIER_NOTES, "A note is required if ""Other CMS-Approved Disease State"" is selected as an applicable disease state.", errormsgtype, errorcollection, "VBID Package Notes - Package #" & cntRx)
                     If Mid(EppTierGroupsIcl, 8, 1) = "1" Then Fill_Warn_Array(locvars, v.MRX_TIER_NOTES, "A note is required if ""Mood Disorders"" is selected as an applicable disease state.", errormsgtype, errorcollection, "VBID Package Notes - Package #" & cntRx)
                 End If
+                hasPhase2 = False : hasGap = False : hasPhase1 = False
                 TierPhase = CStr(Tiers.Tables(0).Rows(i).Item("MRX_TIER_PHASE") & vbNullString)
                 If TierPhase <> "" Then
                     ' Position 1 of MRX_TIER_PHASE sets hasPhase2, which drives the post-OOP
@@ -77,9 +78,9 @@ Partial Module basPBPValidate
                         hasPhase1 = True
                     End If
                 End If
-                ' Exit Sub ends the whole validation, not just this package, so no later package
-                ' is examined after this point.
-                If hasPhase2 = False And hasGap = False And hasPhase1 = False Then Exit Sub
+                ' Continue For skips only this package, so later packages are still
+                ' examined.
+                If hasPhase2 = False And hasGap = False And hasPhase1 = False Then Continue For
                 ' Only benefit type "4" may keep the Gap phase. For any other type the warning is
                 ' raised and hasPhase1 is cleared, so the Gap tier, location, cost-sharing and
                 ' daily copay checks below are skipped.
@@ -443,7 +444,7 @@ Partial Module basPBPValidate
                                         GapRefBrandPCT = 15
                                     ElseIf InStr(RefGen, "1", CompareMethod.Binary) > 0 Then
                                         GapRefBrandPCT = 50
-                                    Else : Exit For
+                                    Else : Continue For
                                     End If
                                     ' Only the coinsurance fields (costshareArrays(1)) are checked
                                     ' against the derived percentage; copays are not compared in
@@ -465,7 +466,7 @@ Partial Module basPBPValidate
                                                         tiername = "Mail-Order "
                                                 End Select
                                                 tiername = tiername & "Coinsurance"
-                                                Fill_Warn_Array(locvars, costshareArrays(1)(x) & "_MAX", "The maximum cost-sharing amount must be equal to or less than the cost sharing entered in the regular Rx benefit." & NameString & cntTier, errormsgtype, errorcollection, "VBID - " & tiername & " - Gap" & NameString & cntTier)
+                                                Fill_Warn_Array(locvars, costshareArrays(1)(x).replace("OTHNUM", "OTH") & "_MAX", "The maximum cost-sharing amount must be equal to or less than the cost sharing entered in the regular Rx benefit." & NameString & cntTier, errormsgtype, errorcollection, "VBID - " & tiername & " - Gap" & NameString & cntTier)
                                             End If
                                         End If
                                     Next x
