@@ -35,8 +35,8 @@ Partial Module basPBPgroups
         Dim C As Control
         Dim load_tiered_flat As Boolean = False
 
-        ' Any error ends the sub silently at LoadError, so the removal of PBPMRX_T below is not
-        ' reached on that path.
+        ' Any error ends the sub at LoadError, which reports the error and removes PBPMRX_T if
+        ' this sub loaded it.
         On Error GoTo LoadError
 
         ' Row 0 must exist in both recordsets; otherwise control goes to LoadError.
@@ -180,6 +180,10 @@ Partial Module basPBPgroups
         End If
         Exit Sub
 LoadError:
+        MsgBox("Daily copayment amounts could not be calculated: " & Err.Description)
+        If load_tiered_flat Then
+            ScreensetRecordSets.Remove("PBPMRX_T")
+        End If
     End Sub
 
 End Module
