@@ -94,8 +94,9 @@ Partial Module basPBPgroups
                         ElseIf Mid(tempPackTiers, Len(tempPackTiers), 1) = "," Then
                             tempPackTiers = Left(tempPackTiers, Len(tempPackTiers) - 1)
                         End If
-                        If tempPackTiers <> Nothing Then tierRecs = True
                     End If
+                    ' The group value still has to reach the stored tier rows when none are missing.
+                    tierRecs = True
                 End If
 
                 If tierRecs = True Then
@@ -201,9 +202,7 @@ Partial Module basPBPgroups
                                             Else
                                                 outVal = "'" & outVal & "'"
                                             End If
-                                            ' The group id comes from the row position, so the
-                                            ' rows must be groups 1, 2, 3 and so on, in order.
-                                            tempSQL = "UPDATE PBPMRX_VBID set " & dsnGrpCriteria(j) & " = " & outVal & " where qid = '" & safeQID & "' and mrx_tier_group_id = '" & CStr(rowIdx + 1) & "'"
+                                            tempSQL = "UPDATE PBPMRX_VBID set " & dsnGrpCriteria(j) & " = " & outVal & " where qid = '" & safeQID & "' and mrx_tier_group_id = '" & Replace(.Item("MRX_TIER_GROUP_ID") & "", "'", "''") & "'"
                                             Transaction.TransactionExecute(VBIDDataConn, tempSQL)
                                         End If
                                     End If
@@ -232,8 +231,16 @@ Partial Module basPBPgroups
                 If locfieldname = v.MRX_TIER_GROUP_NUM Then grp_SQL = "INSERT INTO PBPMRX_VBID "
 
                 ' Adds the groups above the highest stored one. With k = 2 and GrpCnt = 4, groups
-                ' 3 and 4 are inserted.
-                For idx = k + 1 To GrpCnt
+                ' 3 and 4 are inserted. When the stored ids have gaps, missing lower groups are added too.
+                Dim firstIdx As Short = CShort(k + 1)
+                If m < k Then firstIdx = 1
+                For idx = firstIdx To GrpCnt
+                    If idx <= k Then
+                        Dim gapRs As DataSet = Transaction.OpenRecordset("SELECT QID FROM PBPMRX_VBID WHERE qid = '" & safeQID & "' and MRX_TIER_GROUP_ID = '" & CStr(idx) & "'", de_public.public_de_vbidconn, Nothing)
+                        Dim grpFound As Boolean = gapRs.Tables("BASE").Rows.Count > 0
+                        gapRs.Dispose()
+                        If grpFound Then Continue For
+                    End If
                     tempSQL = grp_SQL
                     SQLField = "QID,"
                     SQLValue = "'" & safeQID & "',"
