@@ -63,8 +63,8 @@ Partial Module basPBPgroups
             TEMPGROUPNUM = Trim(Equation_GetVar_Value(VarCollection, locfieldname, de_public.public_de_overridetable, de_public.public_de_qid, Nothing) & vbNullString)
         End If
 
-        ' The result stays empty except on the optional-package paths, which return "CANCEL"
-        ' to stop the change.
+        ' The result stays empty except on the optional-package paths and on an error, which
+        ' return "CANCEL" to stop the change.
         Equation_Process_Group_Record = vbNullString
         lstrQuery = vbNullString
         lstrQuery2 = vbNullString
@@ -96,9 +96,8 @@ Partial Module basPBPgroups
                 'if group num old to new and previously was 4cs24 then don't update
                 If Trim(ScreensetRecordSets("PBPMRX").zDatatable.rows(0).item("MRX_BENEFIT_TYPE") & vbNullString) <> "4" And Mid(TEMPGROUPNUM, 3, 1) = "1" Then Exit Function
                 If TEMPGROUPNUM.Contains("0") Then
-                    ' gotoid is the one or two characters after "GROUP" in the screen id, with
-                    ' a trailing underscore removed. "GROUP3_" gives 3 and "GROUP12" gives 12.
-                    gotoid = Val(Mid(screens_id, InStr(screens_id, "GROUP") + 5, 2).TrimEnd("_"))
+                    ' gotoid is the group id of the screen's own record, not its list position.
+                    gotoid = Val(tempRS.Item("MRX_TIER_GROUP_ID") & vbNullString)
                     ProcessGroup_VBID_RX_Records(currQID, locVar, TEMPGROUPNUM, gotoid, screens_id, Nothing, Nothing)
                 End If
             ElseIf locfieldname.Contains("MRX_GROUP_TIERS") Then 'process group plan benefit screen
@@ -132,7 +131,7 @@ Partial Module basPBPgroups
                 Else
                     TEMPTIERS = "0"
                 End If
-                gotoid = Val(Mid(screens_id, InStr(screens_id, "GROUP") + 5, 2).TrimEnd("_"))
+                gotoid = Val(tempRS.Item("MRX_TIER_GROUP_ID") & vbNullString)
 
                 ' Out-of-pocket screens keep their groups in PBPMRX_P_VBID, keyed by post id.
                 ' All other screens use PBPMRX_T_VBID, keyed by tier type.
@@ -622,9 +621,9 @@ Partial Module basPBPgroups
             ElseIf locVar = v.PBP_C_OON_MC_BENDESC_CATS Or locVar = v.PBP_C_POS_MC_BENDESC_SUBCATS Then
                 ' Each entry is wrapped in ';' and separators are doubled so the allowed codes
                 ' 1a, 1b and 2 can be removed as whole tokens. Records are processed only when
-                ' nothing else is left: an empty value gives ";" and continues, while "3"
-                ' gives ";3" and returns early.
-                lstrDeleteField_fordelete = Trim(";" & TEMPGROUPNUM.Replace(";", ";;") & vbNullString)
+                ' nothing else is left: an empty value gives ";;" and continues, while "3"
+                ' gives ";3;" and returns early.
+                lstrDeleteField_fordelete = Trim(";" & TEMPGROUPNUM.Replace(";", ";;") & ";")
                 lstrDeleteField_fordelete = lstrDeleteField_fordelete.Replace(";1a;", "").Replace(";1b;", "").Replace(";2;", "") & vbNullString
                 If lstrDeleteField_fordelete.Replace(";;", ";") <> ";" And lstrDeleteField_fordelete <> vbNullString Then
                     System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
@@ -730,7 +729,7 @@ Partial Module basPBPgroups
                 ' without deleting anything.
                 TEMPGROUPNUM = de_public.public_de_OPTID
                 Beep()
-                If Trim(TEMPGROUPNUM & vbNullString) <> vbNullString And
+                If Trim(TEMPGROUPNUM & vbNullString) <> vbNullString AndAlso
                         MsgBoxYN("Are you sure you want to delete Optional Supplemental Benefit Package " &
                                 Trim(TEMPGROUPNUM & vbNullString) & " for Contract " &
                                 de_public.contract_id & ", Plan " & de_public.plan_id & "?") = MsgBoxResult.Yes Then
@@ -870,7 +869,10 @@ Partial Module basPBPgroups
         Exit Function
 ERROR_TRAP:
         MsgBox("Error in Equation_Process_Group_Record:  " & Err.Description)
-        Resume Next
+        Equation_Process_Group_Record = "CANCEL"
+        startDataEntryflag = False
+        System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+        Exit Function
     End Function
 
 End Module
