@@ -253,7 +253,7 @@ Partial Module basPBPgroups
 
                         End If
                     ElseIf TypeCnt = 3 Then
-                        If InStr(SaveTierStr, CStr(z)) > 0 Then
+                        If InStr(GapTierIds, CStr(z)) > 0 And z > dogroups Then
 
                             sfields = sfields & "MRX_TIER_BENEFIT_TYPE,"
                             svalues = svalues & "'" & Trim(Benefit_Type & Nothing) & "',"
@@ -322,6 +322,6 @@ Partial Module basPBPgroups
         Exit Sub
 ErrorHandler:
         MsgBox("Error in ProcessGroupRecords:  " & Err.Description)
-        Resume Next
+        Exit Sub
     End Sub
 End Module
