@@ -77,6 +77,8 @@ Partial Module basPBPgroups
 
         Exit Function
 error_handler:
+        PublicDeclares.startDataEntryflag = False
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         MsgBox("An error has occurred in " & "Equation_Process_Stepup_Record (General) basEquation.  Please contact your System Administrator for assistance." & vbNewLine & vbNewLine & "Error: " & Err.Description & " (" & Err.Number & ")")
 
     End Function
@@ -157,6 +159,7 @@ error_handler:
         System.Windows.Forms.Cursor.Current = Cursors.Default
         Exit Function
 error_handler:
+        PublicDeclares.startDataEntryflag = False
         MsgBox("An error has occurred in " & "Equation_Process_OPTOON_Record (General) basEquation.  Please contact your System Administrator for assistance." & vbNewLine & vbNewLine & "Error: " & Err.Description & " (" & Err.Number & ")")
 
     End Function
