@@ -174,32 +174,31 @@ Partial Module basPBPgroups
 			If MsgBoxYN("Data already exists for the selected Step-Up category.  Are you sure you want to overwrite the existing data?") = MsgBoxResult.No Then
 				System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 				Exit Sub
-			Else
-				' A status flag of "1" for the Section B screen is treated as Section B having no
-				' data, and the copy is cancelled. This check runs only after the user confirms an
-				' overwrite.
-				datarecordset = Transaction.OpenRecordset("SELECT status_" & stepletter & " from pbp WHERE qid = '" & Trim(Replace(CurrQID & "", "'", "''")) & "'", dataconn)
-				If datarecordset.Tables("BASE").Rows.Count > 0 Then
-					''''status flag is carried in qid
-					If Trim(datarecordset.Tables("BASE").Rows(0).Item("status_" & stepletter) & "") = "1" Then
-						Call MsgBox("Currently, no data exists in Section B-" & Mid(stepletter, 2) & ".  Step-up copy cannot be completed.")
-						datarecordset.Dispose()
-						System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-						Exit Sub
-					End If
-				End If
 			End If
-			datarecordset.Dispose()
 		End If
 		
-		' The target status is set to "1" before any field is copied.
-		SaveSQLToDatabase(pcfile, wherestatement, "STATUS", "1")
+		' A status flag of "1" for the Section B screen is treated as Section B having no
+		' data, and the copy is cancelled. This check runs whether or not the target already
+		' has data.
+		datarecordset = Transaction.OpenRecordset("SELECT status_" & stepletter & " from pbp WHERE qid = '" & Trim(Replace(CurrQID & "", "'", "''")) & "'", dataconn)
+		If datarecordset.Tables("BASE").Rows.Count > 0 Then
+			''''status flag is carried in qid
+			If Trim(datarecordset.Tables("BASE").Rows(0).Item("status_" & stepletter) & "") = "1" Then
+				Call MsgBox("Currently, no data exists in Section B-" & Mid(stepletter, 2) & ".  Step-up copy cannot be completed.")
+				datarecordset.Dispose()
+				System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+				Exit Sub
+			End If
+		End If
+		datarecordset.Dispose()
 		
 		datarecordset = Transaction.OpenRecordset(Partfieldnamelist, dataconn)
 		optionsupprecordset = Transaction.OpenRecordset(SQL, dataconn)
 		
 		' With no source row, the sub exits without refreshing or writing history.
 		If datarecordset.Tables("BASE").Rows.Count > 0 Then
+			' The target status is set to "1" before any field is copied.
+			SaveSQLToDatabase(pcfile, wherestatement, "STATUS", "1")
 			Dim I_Fieldname2 As Integer
 			For I_Fieldname2 = 0 To optionsupprecordset.Tables("BASE").Columns.Count - 1
 				iamcolumn = optionsupprecordset.Tables("BASE").Columns(I_Fieldname2).ToString
@@ -218,6 +217,8 @@ Partial Module basPBPgroups
 		Else
 			datarecordset.Dispose()
 			optionsupprecordset.Dispose()
+			Call MsgBox("Currently, no data exists in Section B-" & Mid(stepletter, 2) & ".  Step-up copy cannot be completed.")
+			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 			Exit Sub
 		End If
 		
@@ -270,9 +271,9 @@ crash:
 		If ShowErrors = True Then
 			Call MsgBox("An error has occurred in CopyStepUps.  Please see your System Administrator for assistance." & vbCrLf & vbCrLf & "Error:" & Err.Description & " (" & CStr(Err.Number) & ")")
 		Else
-			' When ShowErrors is off, execution goes on at the line after the one that failed.
+			' When ShowErrors is off, the sub ends without a message.
 			' When it is on, the message is shown and the sub ends.
-			Resume Next
+			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		End If
 		
 	End Sub
