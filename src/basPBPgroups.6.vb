@@ -244,7 +244,7 @@ Partial Module basPBPgroups
                 tstfld = Nothing
                 ' Each And pairs with the benefit-type test just before it, so each benefit type
                 ' is checked only against its own list of accepted values.
-                If benefitype = "2" And (alt_oopt_precicl_cstshare = "2" Or alt_oopt_precicl_cstshare = "1") Or (benefitype = "3" Or benefitype = "4") And (alt_oopt_precicl_cstshare = "1" Or alt_oopt_precicl_cstshare = "2" Or alt_oopt_precicl_cstshare = "3") Or (benefitype = "4" And (altpreiclmmp = "1" Or altpreiclmmp = "2")) Then
+                If benefitype = "2" And (alt_oopt_precicl_cstshare = "2" Or alt_oopt_precicl_cstshare = "1") Or (benefitype = "3" Or benefitype = "4") And (alt_oopt_precicl_cstshare = "1" Or alt_oopt_precicl_cstshare = "2" Or alt_oopt_precicl_cstshare = "3") Or (benefitype = "4" And (altoopptmmp = "1" Or altoopptmmp = "2")) Then
                     For i1 = 1 To CInt(datalogictiercnt)
                         tstfld = CStr(i1)
                         Call CopyTierLabel("ICL", "OOP", CurrQID, tstfld, dataconn)
