@@ -168,10 +168,12 @@ CNL_Err:
         If DestTierType = "GAP" Then
             ' LocCtr is never assigned, so it stays 0 and only the first matching source row is
             ' copied.
-            SaveSQLToDatabaseRaw(LocTable, LocWhere, "MRX_TIER_DRUG_TYPE", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item("MRX_TIER_DRUG_TYPE") & "")
-            SaveSQLToDatabaseRaw(LocTable, LocWhere, "MRX_TIER_INCLUDES", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item("MRX_TIER_INCLUDES") & "")
-            SaveSQLToDatabase(LocTable, LocWhere, "MRX_TIER_LABEL_LIST", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item("MRX_TIER_LABEL_LIST") & "")
-            SaveSQLToDatabase(LocTable, LocWhere, "MRX_TIER_FORM_MODEL_DESC", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item("MRX_TIER_FORM_MODEL_DESC") & "")
+            ' PBPMRX_P (OOP source) uses the POST column names.
+            Dim LocSrcPrefix As String = If(SrcTierType = "OOP", "MRX_TIER_POST_", "MRX_TIER_")
+            SaveSQLToDatabaseRaw(LocTable, LocWhere, "MRX_TIER_DRUG_TYPE", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item(LocSrcPrefix & "DRUG_TYPE") & "")
+            SaveSQLToDatabaseRaw(LocTable, LocWhere, "MRX_TIER_INCLUDES", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item(LocSrcPrefix & "INCLUDES") & "")
+            SaveSQLToDatabase(LocTable, LocWhere, "MRX_TIER_LABEL_LIST", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item(LocSrcPrefix & "LABEL_LIST") & "")
+            SaveSQLToDatabase(LocTable, LocWhere, "MRX_TIER_FORM_MODEL_DESC", SrcRecordSet.Tables("BASE").Rows(LocCtr).Item(LocSrcPrefix & "FORM_MODEL_DESC") & "")
         ElseIf DestTierType = "OOP" Then
             ' Values are read under the PBPMRX_T column names and written under the POST column
             ' names of PBPMRX_P.
