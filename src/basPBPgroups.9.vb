@@ -7,8 +7,8 @@ Partial Module basPBPgroups
     ''' </summary>
     Public Sub Populate_RX_PreICLCostSharing(ByVal sBenefitType As String, ByVal sCurrentFieldName As String, ByVal sCostShareType As String, ByVal locQID As String, ByVal locNumberofTiers As String, ByRef dataconn As String)
         Dim iRow As Integer
-        ' Any runtime error resumes at the statement after the failing one, so a failed update
-        ' does not stop the updates that follow it.
+        ' Any runtime error stops the remaining updates and is passed on to the caller after the
+        ' probe data set is released.
         On Error GoTo errHandler
         Dim SQLStr As String
         Dim Criteria As String
@@ -428,8 +428,9 @@ Partial Module basPBPgroups
         MyData.Dispose()
         Exit Sub
 errHandler:
-        Resume Next
-        MyData.Dispose()
+        Dim errEx As Exception = Err.GetException()
+        If MyData IsNot Nothing Then MyData.Dispose()
+        Throw errEx
     End Sub
 
 End Module
