@@ -281,7 +281,7 @@ Module basPlanCopy
                                 gin_sect = gin_sect & fields_collection.Item(i).fieldname & " = '" & EscapeSqlText(fields_collection.Item(i).value) & "',"
                             End If
                         End If
-                    ElseIf Trim(fields_collection.Item(i).fieldname) = "STATUS_D" AndAlso locCopyPlanArgs.SectsSelected("SECT_D") AndAlso fields_collection.Item(i).value = "3" Then
+                    ElseIf Trim(fields_collection.Item(i).fieldname) = "STATUS_D" AndAlso locCopyPlanArgs.SectsSelected("SECT_D") AndAlso fields_collection.Item(i).value = "3" AndAlso locCopyPlanArgs.FROMPlanInfo.SpecialNeedsType = locCopyPlanArgs.TOPlanSet(sourcenumber).SpecialNeedsType Then
                         o_counter += 1
                         gin_sect = gin_sect & fields_collection.Item(i).fieldname & " = '" & Replace(fields_collection.Item(i).value, "'", "''") & "',"
                     ElseIf Trim(fields_collection.Item(i).fieldname) = "STATUS_D" AndAlso locCopyPlanArgs.SectsSelected("SECT_D") AndAlso locCopyPlanArgs.FROMPlanInfo.SpecialNeedsType <> locCopyPlanArgs.TOPlanSet(sourcenumber).SpecialNeedsType And fields_collection.Item(i).value = "3" Then
@@ -1132,12 +1132,16 @@ L14:
             End If
             last_amo_section = amo_section
         Next
+        If src_v Then
+            If dst_src <> dst_dst Then
+                SectionD_OpSup_Status_Change = True
+            End If
+        End If
 
         Exit Function
 L0:
 
         If basMain.ShowErrors Then
-            Resume Next
             Share.MsgBox("Error in SectionD_OpSup_Status_Change:  " & Err.Description)
 
         Else
@@ -1268,7 +1272,7 @@ L0:
                                     updatesql = updatesql & idtemp _
                                         & " = '" & Replace((VBID_STATE_NEW_VALUE), "'", "''") & "',"
                                 End If
-                            ElseIf fromPlanMA And fromPlanNSS AndAlso idtemp.Contains("STATE") Then
+                            ElseIf fromPlanMA And (toPlan.VBID_Indicator = "3") AndAlso idtemp.Contains("STATE") Then
                                 'assume they may be a state bid sscreen that we want to clear for a NSS toplan because the MA has more than one drug bid
                                 localcounter += 1
                                 updatesql = updatesql & idtemp & " = Null,"
