@@ -207,7 +207,7 @@ ErrorHandler:
         If ShowErrors = True Then
             Share.MsgBox(Err.Description)
         Else
-            Resume Next
+            Exit Function
         End If
 
     End Function
@@ -255,7 +255,7 @@ ErrorHandler:
             If InStr(UCase(Trim(locFile)), "PBP2022IE_") > 0 And InStr(UCase(locFile), ".ZIP") > 0 Then
                 Call basZip.UnzipFile(locFile, False, My.Settings.ImpExpPath)
                 dblProgress = 10
-                strFile = Mid(locFile, InStr(locFile, "PBP2022IE_"), 999)
+                strFile = Mid(locFile, InStr(UCase(locFile), "PBP2022IE_"), 999)
                 Dim blnOK As Boolean = True
                 'SET PLAN SQUISH ID FOR ANY PLANS IMPORTED
                 strSQL = "SELECT qid FROM PBP WHERE qid IN (" & strPlanList & ")"
@@ -390,7 +390,7 @@ ErrorHandler:
         If ShowErrors = True Then
             Share.MsgBox(Err.Description)
         Else
-            Resume Next
+            Exit Function
         End If
 
     End Function
@@ -422,10 +422,11 @@ ErrorHandler:
             If InStr(UCase(Trim(locFile)), "PBP2022IE_") > 0 And InStr(UCase(locFile), ".ZIP") > 0 Then
                 Call basZip.UnzipFile(locFile, path)
 
-                strExportStart = Mid(locFile, InStr(locFile, "PBP2022IE_"), 999)
+                strExportStart = Mid(locFile, InStr(UCase(locFile), "PBP2022IE_"), 999)
                 'FOR ALL PLANS IN THE FILE - UPDATE EACH PLAN, PBP EACH TABLE, THEN VBID EACH TABLE
                 'GET THE QID LIST
 
+                strQuid = Nothing
                 Using dsQIDs As DataSet = Transaction.OpenRecordset("select qid from pbp", strHistoryConn, Nothing)
                     For locCount = 0 To dsQIDs.Tables(0).Rows.Count - 1
                         strQuid = String.Concat(strQuid, "'", Replace(dsQIDs.Tables(0).Rows(locCount).Item("QID").ToString, "'", "''"), "',")
@@ -637,7 +638,10 @@ ErrorHandler:
             locMasterConn = PBPPlansConn
         End If
 
-        Dim strSQL As String = "INSERT INTO " & locTable & " IN '" & My.Settings.DataPath & locDB & "2022.MDB' SELECT * FROM " & locTable & " WHERE " & locKeyField & " IN (" & locQIDstr & ")"
+        Dim strSQL As String = "DELETE FROM " & locTable & " WHERE " & locKeyField & " in (" & locQIDstr & ")"
+        Transaction.TransactionExecute(locMasterConn, strSQL)
+
+        strSQL = "INSERT INTO " & locTable & " IN '" & My.Settings.DataPath & locDB & "2022.MDB' SELECT * FROM " & locTable & " WHERE " & locKeyField & " IN (" & locQIDstr & ")"
         Transaction.TransactionExecute(locIEConn, strSQL)
 
     End Sub
