@@ -1758,13 +1758,9 @@ L0:
 
                     If addon.id = last_selected_screen_id Then 'This is where users enter a screen
 
-                        ' The group number is read back from the selected id. It takes up to two
-                        ' characters after "GROUP", trims a trailing underscore, and applies Val.
-                        ' "s1_GROUP3_ICL" reads "3_" and gives 3. "s1_GROUP12_GAP" gives 12. Only
-                        ' two digits are read. This number is the screen's position grpcnt.
-                        ' screensql below uses the record's own MRX_TIER_GROUP_ID instead. The two
-                        ' pick the same record only when group ids run 1, 2, 3 in load order.
-                        loadpublicSQL = zSQL2 & Val(Mid(last_selected_screen_id, InStr(last_selected_screen_id, "GROUP", CompareMethod.Binary) + 5, 2).TrimEnd("_"c)).ToString & "'"
+                        ' The load query uses the record's own MRX_TIER_GROUP_ID, as screensql
+                        ' below does, so the selected screen loads its own group record.
+                        loadpublicSQL = zSQL2 & recstoload.Tables("BASE").Rows(i).Item(zSQLGROUPNOTES) & "'"
 
                         loadPublicTableName = zReattach1_1
                     End If
