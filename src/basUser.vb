@@ -9,12 +9,14 @@ Module basUser
         On Error Resume Next
 
         Dim planIsInUseStatus As Boolean
-        GetPlanIsInUseStatus(PlanQID, planIsInUseStatus, locCurrentUser)
+        If Not GetPlanIsInUseStatus(PlanQID, planIsInUseStatus, locCurrentUser) Then
+            locMsg = "The plan status could not be read."
+            Return False
+        End If
 
         If Not planIsInUseStatus Then
 
-            SetPlanUser(PlanQID, locSelectedUser, locMsg)
-            AssignPlanToUser = True
+            AssignPlanToUser = SetPlanUser(PlanQID, locSelectedUser, locMsg)
 
         Else
 
@@ -112,7 +114,7 @@ L0:
         Dim locSQL As String
         locSQL = "SELECT * FROM [user] WHERE USERNAME = '" & SqlText(locUser) & "'"
         rs = OpenRecordset(locSQL, PBPDataConn, Nothing)
-        If rs.Tables("BASE").Rows.Count > 0 Then
+        If rs IsNot Nothing AndAlso rs.Tables("BASE").Rows.Count > 0 Then
             'found existing user
             UserExists = True
         Else
