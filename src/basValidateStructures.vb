@@ -102,9 +102,9 @@ Module basValidateStructures
             ''' order. Both pick list names must contain "CATS".
             ''' </summary>
             Friend Sub New(ParamArray vars As basAllVars.v())
-                If Not vars(1).ToString.Contains("CATS") Or
-                    Not vars(3).ToString.Contains("CATS") Or
-                    vars.Count < 4 Then
+                If vars.Count < 4 OrElse
+                    Not vars(1).ToString.Contains("CATS") OrElse
+                    Not vars(3).ToString.Contains("CATS") Then
                     Throw New Exception("Deductible Picklist Validation Error ID: DPlV442x")
                 End If
                 MCList.applyAll = vars(0)
