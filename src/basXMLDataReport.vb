@@ -563,7 +563,7 @@ Hell:
                                     "WHERE a.fieldname = b.fieldname " & _
                                         "AND b.screenname = c.screenname " & _
                                         "AND c.screensetname=d.screensetname " & _
-                                        "AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null " & sqlexclude & splnstr & locstr_nodes & _
+                                        "AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null " & sqlexclude & splnstr & locstr_nodes & _
                                     "ORDER BY d.order, c.order, c.screenlevel, b.order "
                     Else
                         datasql = " SELECT  c.fieldname,c.preventprint,c.pcfile,c.edittype,c.screen_fieldtitle,view_fieldname,fieldtitle,c.view_fieldtitle, " & _
@@ -577,7 +577,7 @@ Hell:
                         datasql += " FROM master a, views b, screenlevel_xwalktest c, screensets d "
 
                         datasql += " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                        datasql = datasql & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null " & sqlexclude & splnstr & locstr_nodes
+                        datasql = datasql & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null " & sqlexclude & splnstr & locstr_nodes
                         datasql += " union"
 
                         datasql += " SELECT distinct a.fieldname,a.preventprint,a.pcfile,a.edittype,a.fieldtitle,b.fieldname as view_fieldname,b.view_fieldtitle, " & _
@@ -587,7 +587,7 @@ Hell:
                         datasql += " FROM master a, views_rx b, screenlevel_xwalktest c, screensets d "
 
                         datasql += " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                        datasql = datasql & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" & sqlexclude & splnstr & locstr_nodes
+                        datasql = datasql & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" & sqlexclude & splnstr & locstr_nodes
                         datasql += " ) c "
                         datasql += " ORDER BY ScreensetOrder, screenOrder, screenlevel,view_order"
                     End If
@@ -903,7 +903,7 @@ ErrHandler:
                                 datasql_vbid += " FROM master a, views b, screenlevel_xwalktest c, screensets d "
 
                                 datasql_vbid += " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                                datasql_vbid = datasql_vbid & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null " & sqlexclude & splnstr & locstr_nodes
+                                datasql_vbid = datasql_vbid & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null " & sqlexclude & splnstr & locstr_nodes
 
                                 datasql_vbid += " union all "
 
@@ -917,7 +917,7 @@ ErrHandler:
                                 datasql_vbid += " FROM master a, views_rx b, screenlevel_xwalktest c, screensets d "
 
                                 datasql_vbid += " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                                datasql_vbid = datasql_vbid & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" & sqlexclude & splnstr & locstr_nodes
+                                datasql_vbid = datasql_vbid & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" & sqlexclude & splnstr & locstr_nodes
 
                                 datasql_vbid += " ) c "
                                 datasql_vbid += " ORDER BY ScreensetOrder, screenOrder, screenlevel,view_order"
@@ -1350,7 +1350,7 @@ ErrHandler:
                 LocTitle1 = Nothing
                 locRptVal = Nothing
                 If Len(Trim(loctitle)) > MAXTITLELEN Then
-                    LocTitle1 = Mid(Trim(loctitle) & Nothing, MAXTITLELEN)
+                    LocTitle1 = Mid(Trim(loctitle) & Nothing, 1, MAXTITLELEN)
                 Else
                     LocTitle1 = Trim(loctitle) & Nothing
                 End If
@@ -1448,9 +1448,9 @@ ErrHandler:
                 For j = 0 To initialpos - 1 Step 1
                     result = ParseChar(valuedata & Nothing, j, ";") & "=" & ParseChar(fieldVal & Nothing, j, ";")
                     If Len(Trim(result)) > MAXRPTLEN Then
-                        locRptVal = locRptVal & PrintJustify(LJust(indent, Space(1)) & ": " & Trim(result), MAXRPTLEN)
+                        locRptVal = locRptVal & PrintJustify(LJust(Space(1), indent) & ": " & Trim(result), MAXRPTLEN)
                     Else
-                        locRptVal = locRptVal & LJust(indent, Space(1)) & ": " & Trim(result)
+                        locRptVal = locRptVal & LJust(Space(1), indent) & ": " & Trim(result)
                     End If
                 Next
                 If Trim(locRptVal) & Nothing <> Nothing Then
@@ -1522,9 +1522,9 @@ ErrHandler:
                     End If
                     newRecSet.Dispose()
                     If Len(Trim(result)) > MAXRPTLEN Then
-                        locRptVal = locRptVal & PrintJustify(LJust(indent, Space(1)) & ": " & Trim(result), MAXRPTLEN) & vbCrLf
+                        locRptVal = locRptVal & PrintJustify(LJust(Space(1), indent) & ": " & Trim(result), MAXRPTLEN) & vbCrLf
                     Else
-                        locRptVal = locRptVal & LJust(indent, Space(1)) & ": " & Trim(result) & vbCrLf
+                        locRptVal = locRptVal & LJust(Space(1), indent) & ": " & Trim(result) & vbCrLf
                     End If
                 Next
                 If Trim(locRptVal) & Nothing <> Nothing Then
@@ -1620,9 +1620,9 @@ ErrHandler:
                 rstemp = ParseChar(valuedata & Nothing, 0, ";")       ''  dictionary lookup, no stepup.
                 ' The title carries the first fielddata part in parentheses and is padded to 41
                 ' characters before the ": ".
-                LocTitle1 = LJust(Str(Space(1)) & loctitle & "(" & rstemp & ")", 41) & ": "
+                LocTitle1 = LJust(Space(1) & loctitle & "(" & rstemp & ")", 41) & ": "
                 If Not (Len(Trim(fieldVal)) > MAXRPTLEN) Then
-                    locRptVal = LJust(indent, "  ") & fieldVal
+                    locRptVal = LJust("  ", indent) & fieldVal
                 Else
                     locRptVal = PrintJustify(fieldVal & Nothing, MAXRPTLEN)
                 End If
@@ -2013,7 +2013,6 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         If ShowErrors Then
-            Resume Next
             MsgBox("Error occurred in ProcessOptSupBens.  See your system administrator." & vbCrLf _
               & "Error: " & Err.Description & " (" & Trim(Str(Err.Number)) & ")" & vbCrLf & vbCrLf & " Debugstr = " & debugstr)
         Else
@@ -2112,6 +2111,7 @@ ErrHandler:
         locRptData.FieldValues = Nothing
         locRptData.FieldData = Nothing
 
+        RptCollection.Add(locRptData, locRptData.OrderID & "", , )
         locRptData = Nothing
 
         GeneratePlanHeader = True
@@ -2188,7 +2188,7 @@ Hell:
                 ' Of the fields kept out of print, only these notes fields set the step-up screen
                 ' header.
                 If InStr(listTitle, ";" & UCase(Trim(row("fieldname") & ";"))) > 0 Then
-                    NoStepUpVars = GetScreenName(newHeadrStr, stepupinfo_rs, locrptorder, i, 0)
+                    NoStepUpVars = GetScreenName(screentitle, stepupinfo_rs, locrptorder, i, 0)
                     If NoStepUpVars Then
                         prnheadrflg = True
                         newHeadrStr = locScreenTitle & UCase(screentitle)
@@ -2276,7 +2276,6 @@ Hell:
 
 ErrHandler:
         If ShowErrors Then
-            Resume Next
             MsgBox("An error has occurred in ProcessStepUps:  " & Err.Description & " (" & Trim(Str(Err.Number)) & ")")
         Else
             Resume Next
@@ -2454,7 +2453,7 @@ Hell:
                     End If
 
                     If IsNothing(inRptcollection(i).ReptRawData) Then
-                        outPutstring += vbTab & vbTab & "<ReptRawData></ReptData>"
+                        outPutstring += vbTab & vbTab & "<ReptRawData></ReptRawData>"
                     Else
                         rptValue = ReplaceXMLCharacters(inRptcollection(i).ReptRawData.ToString)
                         outPutstring = outPutstring & vbTab & vbTab & "<ReptRawData>" & rptValue & "</ReptRawData>"
@@ -2466,9 +2465,9 @@ Hell:
                 Next i
                 outPutstring = "</PBPReportData>"
                 sw.WriteLine(outPutstring)
-                sw.Close()
-                fs.Close()
             End If
+            sw.Close()
+            fs.Close()
 
             ' inRptcollection is ByRef, so the caller's rows are replaced by a two-item message:
             ' the saved text and the full file path.
@@ -2483,6 +2482,8 @@ Hell:
         Exit Sub
 Hell:
         MsgBox("An error has occurred while writing the XML PBP Data Report File.  Error = " & Err.Description & " (" & Err.Number & ")")
+        If Not sw Is Nothing Then sw.Close()
+        If Not fs Is Nothing Then fs.Close()
         sw = Nothing
         fs = Nothing
         Exit Sub
