@@ -9,7 +9,7 @@ Module basZip
         Dim FilesToZipItem As clsFilesToZip
         Dim strZipEntryName As String
         Dim crcCalculator As New Crc32
-        Dim fsInFile As FileStream
+        Dim fsInFile As FileStream = Nothing
         Dim bytBuffer() As Byte
         Dim entry As ZipEntry
         Dim s As New ZipOutputStream(File.Create(strZippedFile)) 'Write to zip file
@@ -17,6 +17,7 @@ Module basZip
         ' Level range is 0 (store) to 9 (best).
         s.SetLevel(6)
 
+        Try
         'Loop through files to zip
         For Each FilesToZipItem In FilesToZip
 
@@ -54,7 +55,10 @@ Module basZip
 
         ' Finish writes the zip central directory; Close also closes the underlying file.
         s.Finish()
-        s.Close()
+        Finally
+            If fsInFile IsNot Nothing Then fsInFile.Close()
+            s.Close()
+        End Try
 
     End Sub
 
@@ -78,8 +82,9 @@ Module basZip
                 strDir = System.IO.Path.GetDirectoryName(e.Name)
                 strFileName = System.IO.Path.GetFileName(e.Name)
 
-                ' Also true for an empty string. After the first entry ZipPath holds that entry's
-                ' folder, so later entries skip this block and are written to that same folder.
+                ' Also true for an empty string. When UseZipDirectory is set, after the first entry
+                ' ZipPath holds that entry's folder, so later entries skip this block and are written
+                ' to that same folder.
                 If ZipPath = Nothing Then
                     If Not IsInsideCurrentDirectory(strDir) Then
                         Throw New InvalidDataException("Zip entry '" & e.Name & "' points outside the extraction folder.")
@@ -88,15 +93,17 @@ Module basZip
                     If UseZipDirectory = True Then
                         'Make directory
                         System.IO.Directory.CreateDirectory(strDir)
+                        ZipPath = strDir
+                    Else
+                        ZipPath = String.Empty
                     End If
-
-                    ZipPath = strDir
                 End If
 
                 'If the Entry is a file (not a directory) then write the contents to disk
                 If strFileName <> String.Empty Then
                     'Open the output file
                     fsOutFile = File.Create(System.IO.Path.Combine(ZipPath, strFileName))
+                    Try
 
                     'Write the contents
                     size = 2048
@@ -111,8 +118,9 @@ Module basZip
                             Exit Do
                         End If
                     Loop
-
-                    fsOutFile.Close()
+                    Finally
+                        fsOutFile.Close()
+                    End Try
                 End If
 
                 'Get the next entry on in the zip file
@@ -123,6 +131,8 @@ Module basZip
 
         Catch ex As Exception
             Throw
+        Finally
+            s.Close()
         End Try
     End Sub
 
