@@ -149,9 +149,10 @@ If_Match_Window_State:
 
             rvalue = Load_One_To_One_PublicRecordsets(manual, screenset_name)
 
-            ' A failed load ends the call here, before validation and the release of cached data.
+            ' A failed load ends the call here, before validation.
             If rvalue = False Then
                 MsgBox("Data entry screens could not be loaded, data is in use by another user, try again later.")
+                ReleaseDataEntryResources()
                 Exit Sub
             End If
 
@@ -220,16 +221,19 @@ If_Match_Window_State:
                     rvalue = Load_One_To_Many_PublicRecordsets("PBPB19_VBID", Replace(UCase(PrevRecordset), UCase(prompt_id), "PBPB19_VBID"))
                     If rvalue = False Then
                         MsgBox("Data entry screens could not be loaded, data is in use by another user, try again later.")
+                        ReleaseDataEntryResources()
                         Exit Sub
                     End If
                     rvalue = Load_One_To_Many_PublicRecordsets("PBPB19_2_VBID", Replace(UCase(PrevRecordset), UCase(prompt_id), "PBPB19_2_VBID"))
                     If rvalue = False Then
                         MsgBox("Data entry screens could not be loaded, data is in use by another user, try again later.")
+                        ReleaseDataEntryResources()
                         Exit Sub
                     End If
                     rvalue = Load_One_To_Many_PublicRecordsets("PBPB19_3_VBID", Replace(UCase(PrevRecordset), UCase(prompt_id), "PBPB19_3_VBID"))
                     If rvalue = False Then
                         MsgBox("Data entry screens could not be loaded, data is in use by another user, try again later.")
+                        ReleaseDataEntryResources()
                         Exit Sub
                     End If
 
@@ -237,6 +241,7 @@ If_Match_Window_State:
                     rvalue = Load_One_To_Many_PublicRecordsets(prompt_id, PrevRecordset)
                     If rvalue = False Then
                         MsgBox("Data entry screens could not be loaded, data is in use by another user, try again later.")
+                        ReleaseDataEntryResources()
                         Exit Sub
                     End If
                 End If
@@ -312,11 +317,33 @@ If_Match_Window_State:
         backgroundWindow.Close()
         Exit Sub
 
-' Any error outside the Resume Next block lands here, so the validation and release steps above do
+' Any error outside the Resume Next block lands here, so the validation steps above do
 ' not run on this path.
 L3:
         MsgBox("Begin Data Entry:" & Err.Description)
+        ReleaseDataEntryResources()
 
+    End Sub
+
+    Private Sub ReleaseDataEntryResources()
+        Dim I As Integer
+        On Error Resume Next
+        If Not ScreensetRecordSets Is Nothing Then
+            For I = 1 To ScreensetRecordSets.Count
+                With ScreensetRecordSets(I)
+                    CloseAdapter(.zobjConn, .zobjAdapter, .zSQLCommand, .zDataTable)
+                End With
+            Next
+            ScreensetRecordSets = Nothing
+        End If
+        Screens = Nothing
+        If Not publicData Is Nothing Then
+            CloseCache(publicData)
+            publicData.Clear()
+        End If
+        If Not backgroundWindow Is Nothing Then
+            backgroundWindow.Close()
+        End If
     End Sub
 
     Private Sub CloseCacheDict(ByVal zdata As Dictionary(Of String, Object))
