@@ -24,6 +24,7 @@ Public Class clsDataCache
                             Contains = True
                         Else
                             Contains = False
+                            Exit Function
                         End If
                     Else
                         Contains = True 'if we've made it this far then we've reached the end and return true
