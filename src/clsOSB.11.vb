@@ -410,7 +410,7 @@ ErrHand:
       ' The original value was "2" and has changed. The out-of-network deductible and maximum
       ' fields are cleared unless status_d is 1.
       If wkdwork = "2" And wkdwork <> wkcwork Then
-        If status_d <> 1 Then
+        If status_d <> "1" Then
           Call Clear_wkd_OON_MAXENR_DEDUCT_fields(locqid)
         End If
       End If
@@ -470,10 +470,10 @@ ErrHand:
     Next i
     OpTrans.Dispose()
     updatetable = Nothing
-    ' This relies on the ORDER BY pcfile. The qid WHERE clause is built only when pcfile differs
-    ' from the previous row.
+    ' This relies on the ORDER BY pcfile. The table name is set only when pcfile differs from the
+    ' previous row, and the qid WHERE clause is used for every field.
     For i = 1 To valid_collection.Count
-      updatefield = Nothing
+      updatefield = " WHERE qid = '" & Replace(Trim(locqid), "'", "''") & "'"
       If previousprevpcfile <> valid_collection.Item(i).pcfile.ToString() Then
         updatefield = " WHERE qid = '" & Replace(Trim(locqid), "'", "''") & "'"
         updatetable = valid_collection.Item(i).pcfile.ToString()
