@@ -21,7 +21,7 @@ Dim ix As Integer = 0
 
   If wkarxno <> "1" Then 'not markedd as no rx, check if have adequate mrx
     rstmrx = OpenRecordset("SELECT * FROM pbpmrx WHERE qid = '" & Replace(Trim(locqid), "'", "''") & "'", PublicDeclares.de_public.public_de_dataconn, Nothing)
-  If wkapbpplatinoyn = "1" And Trim(rstmrx.Tables("BASE").Rows(0).Item("MRX_BENEFIT_TYPE") & Nothing) = "4" Then
+  If wkapbpplatinoyn = "1" AndAlso rstmrx.Tables("BASE").Rows.Count > 0 AndAlso Trim(rstmrx.Tables("BASE").Rows(0).Item("MRX_BENEFIT_TYPE") & Nothing) = "4" Then
     locmrnstd = True
   End If
     rstmrx.Dispose()
