@@ -80,7 +80,7 @@ Partial Public Class clsOSB
             Case ";B13E;" : inTestStrArray.Add("_B13E_")
             Case ";B13F;" : inTestStrArray.Add("_B13F_")
             Case ";B13G;" : inTestStrArray.Add("_B13G_")
-            Case ";B14;" : inTestStrArray.Add("_B14B_") : inTestStrArray.Add("_B14C_") : inTestStrArray.Add("_B14D_") : inTestStrArray.Add("_B14E_")
+            Case ";B14;" : inTestStrArray.Add("_B14A_") : inTestStrArray.Add("_B14B_") : inTestStrArray.Add("_B14C_") : inTestStrArray.Add("_B14D_") : inTestStrArray.Add("_B14E_")
             Case ";B14A;" : inTestStrArray.Add("_B14A_")
             Case ";B14B;" : inTestStrArray.Add("_B14B_")
             Case ";B14C;" : inTestStrArray.Add("_B14C_")
