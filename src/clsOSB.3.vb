@@ -100,8 +100,8 @@ Partial Public Class clsOSB
             ' listed it.
             If (Sect_B_OSB_Flags(loccnt).Value = True And (locubound <= 0 Or (locubound > 0 And loccatflag(loccnt) = False))) Then
                 locwarn_osb_section(loccnt) = Trim(locest_warning) & Space(1) & Trim(loccatnames(loccnt)) & " is required."
+                Validate_OSP_data = False   'is OSP data in compliance
             End If
-            Validate_OSP_data = False   'is OSP data in compliance
         Next loccnt
 
         If Validate_OSP_data = False Then
@@ -298,6 +298,7 @@ PROC_ERR:
                             'Strip off first character if it is a ';'
                             SectD_OSB = Mid(SectD_OSB, 2, Len(SectD_OSB))
                             SaveSQLToDatabase(pbpAMOTable, SectD_Condition & " AND PBP_D_OPT_IDENTIFIER='" & (.Item("PBP_D_OPT_IDENTIFIER") & Nothing) & "'", "PBP_D_OPT_SECB_CATS", SectD_OSB)
+                            SectD_OSB = ";" & SectD_OSB
                         End If
                     End If
 
