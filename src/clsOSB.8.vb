@@ -34,6 +34,7 @@ Partial Public Class clsOSB
         locSaid_d = vbNullString
         Validate_wka_wkd_Amts = False
 
+        On Error GoTo ErrorHandler
         locrowpbp = ScreensetRecordSets.Item("PBP").zDataTable.rows(0)
         locSaid_d = Trim(locrowpbp("status_d") & vbNullString)
         locPBP_A_FFS_BID_D_YN = Trim(locrowpbp("PBP_A_FFS_BID_D_YN") & vbNullString)
