@@ -180,7 +180,7 @@ ErrorHandler:
         Next
 
 
-        atableStr = String.Join(", ", aTableArr.TakeWhile(Function(x) x <> "PBPC" And x <> "PBPB20").ToArray)
+        atableStr = String.Join(", ", aTableArr.Where(Function(x) x <> "PBPC" And x <> "PBPB20").ToArray)
 
         aEqualStr = String.Join("AND ", aTableList.ToArray)
         For Each aKey As String In InFieldCol.Keys
