@@ -50,7 +50,7 @@ Public Class clsRule
             If IsNumeric(Mid(key, key.Length, 1)) Then
                 tier_sender = True
                 tier_sender_id = CInt(Val(Mid(key, key.Length, 1)))
-                If tier_sender_id > CDbl(tiernum) Then
+                If tiernum <> "" AndAlso tier_sender_id > CDbl(tiernum) Then
                     tier_Ok = False
                 End If
             End If
@@ -114,18 +114,18 @@ Public Class clsRule
         End Set
     End Property
     ''' <summary>
-    ''' expression is ByRef, so the caller's string changes too. A placeholder at position 1 is not
-    ''' replaced, because the tests need InStr &gt; 1.
+    ''' expression is ByRef, so the caller's string changes too. A placeholder at any position,
+    ''' including position 1, is replaced.
     ''' </summary>
     Public Function Equation_Fixer(ByRef expression As String, ByVal token As String) As String
 
-        If InStr(expression, "@TIERNUM") > 1 Then
+        If InStr(expression, "@TIERNUM") > 0 Then
             expression = expression.Replace("@TIERNUM", "_" & token)
         End If
-        If InStr(expression, "@TIERID") > 1 Then
+        If InStr(expression, "@TIERID") > 0 Then
             expression = expression.Replace("@TIERID", token)
         End If
-        If InStr(expression, "@TIERBTSTR") > 1 Then
+        If InStr(expression, "@TIERBTSTR") > 0 Then
             Dim s As String = Nothing
             Select Case token
                 ' A token outside 1-7 leaves s as Nothing, and Replace then removes the
