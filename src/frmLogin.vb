@@ -54,7 +54,9 @@ Public Class frmLogin
             Exit Sub
         End If
 
-        If ValidateUserLogin(CBUsers.SelectedItem.ToString, CurrentUserAccessLevel, locpwd) Then
+        Dim locValid As Boolean = False
+        locValid = ValidateUserLogin(CBUsers.SelectedItem.ToString, CurrentUserAccessLevel, locpwd)
+        If locValid Then
             CurrentUser = Trim(CBUsers.SelectedItem.ToString)
             If PlanSynchEnabled Then
                 ' Supervisors ("S") sync before continuing, but only once per form. AlreadyDoneIt
@@ -109,6 +111,11 @@ Public Class frmLogin
 
         On Error Resume Next
         If e.Cancelled Then
+        ElseIf e.Error IsNot Nothing Then
+            StatusStrip1.Visible = False
+            LoginGB.Enabled = True
+            LogInButton.Enabled = True
+            Share.MsgBox(e.Error.Message)
         Else
             StatusStrip1.Visible = False
             Dim locrecset As DataSet = Nothing
