@@ -18,7 +18,11 @@ Public Class frmOptions
         ' The voice is created only when speech is chosen. A failed creation unchecks the box
         ' before the settings below are written, so SAPI is saved as False.
         If chkSAPI.Checked = True Then
-            Voice = CreateObject("SAPI.SpVoice")
+            Try
+                Voice = CreateObject("SAPI.SpVoice")
+            Catch ex As Exception
+                Voice = Nothing
+            End Try
             If Voice Is Nothing = True Then
                 Share.MsgBox("Voice SAPI is not installed")
                 chkSAPI.Checked = False
