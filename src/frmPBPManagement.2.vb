@@ -86,7 +86,7 @@ Partial Public Class frmPBPManagement
         Dim RecordValue As DataSet
         Dim indexcount3 As Integer, recordcount3 As Integer
 
-        Dim indexKeep As Integer = 1
+        Dim indexKeep As Integer = 0
         indexcount3 = 0
 
 
@@ -110,16 +110,16 @@ Partial Public Class frmPBPManagement
             For recordcount3 = 0 To RecordValue.Tables("BASE").Rows.Count - 1
                 With RecordValue.Tables("BASE").Rows.Item(recordcount3)
                     cbContract.Items.Add(.Item("pbp_a_contract_number") & " - " & .Item("pbp_a_org_name"))
-                    ' The match is against the upper-cased contract number, so a selection is kept
-                    ' only when locSelContract is upper case. With no match, indexKeep stays at
-                    ' its initial 1.
-                    If UCase(.Item("pbp_a_contract_number") & vbNullString) = locSelContract Then
+                    ' The match ignores case. With no match, indexKeep stays at its initial 0,
+                    ' the first contract, and the caller gets that contract's number.
+                    If UCase(.Item("pbp_a_contract_number") & vbNullString) = UCase(locSelContract) Then
                         indexKeep = indexcount3
                     End If
                     indexcount3 = indexcount3 + 1
                 End With
             Next
 
+            locSelContract = RecordValue.Tables("BASE").Rows.Item(indexKeep).Item("pbp_a_contract_number")
             cbContract.SelectedIndex = indexKeep
         End If
 
@@ -141,7 +141,7 @@ ProcError:
         Dim RecordValue As DataSet
         Dim indexcount3 As Integer
 
-        Dim indexKeep As Integer = 1
+        Dim indexKeep As Integer = -1
         Dim indexcount2 As Integer = 0
 
         If locSelContract = Nothing Then
@@ -177,7 +177,7 @@ ProcError:
                     PlanDataGridView.Rows(indexcount2).Cells(4).Value = .Item("isinuse") & vbNullString
                     PlanDataGridView.Rows(indexcount2).Cells(5).Value = Get_Status_A(.Item("status_a") & vbNullString)
 
-                    ' With no matching qid, indexKeep stays at its initial 1.
+                    ' A matching qid marks the row to focus.
                     If .Item("qid") = locSelPlan Then
                         indexKeep = indexcount2
                     End If
@@ -185,6 +185,11 @@ ProcError:
                 End With
 
             Next
+            ' With no matching qid, the first plan is focused and its qid is written back.
+            If indexKeep = -1 Then
+                indexKeep = 0
+                locSelPlan = RecordValue.Tables("BASE").Rows.Item(0).Item("qid")
+            End If
         End If
 
         RecordValue.Dispose()
@@ -212,7 +217,7 @@ ProcError:
 
             ' This flag must be set before LoadPlans. Clearing and refilling the plan grid raises
             ' SelectionChanged, and the handler skips its own reload while the flag is on. It is
-            ' cleared only after the flags and buttons are loaded.
+            ' cleared after the flags and buttons are loaded, or when an error occurs.
             PerformingContractLoad = True
 
             ' Items are added as "contract - org name", so the first five characters are the
@@ -243,6 +248,7 @@ ProcError:
         Exit Sub
 
 ProcError:
+        PerformingContractLoad = False
         MsgBox(Err.Description)
         Exit Sub
 
@@ -379,13 +385,13 @@ ProcError:
 
             PerformingPlanLoad = True
 
-            ' When several plans are selected there is no single current plan, so the grids and
-            ' edit buttons are disabled.
+            ' When several plans are selected there is no single current plan, so the category
+            ' grid and edit buttons are disabled.
             If PlanDataGridView.SelectedRows.Count > 1 Then
 
                 CurrentPlan = vbNullString
 
-                PlanDataGridView.Enabled = False
+                PlanDataGridView.Enabled = True
                 ServiceCategoryDataGridView.Enabled = False
                 CEditButton.Enabled = False
                 DEditButton.Enabled = False
