@@ -57,6 +57,7 @@ Public Class frmPaths
         Dim rebooted As Boolean = False
         Dim msg As String = Nothing
         Dim msg2 As String = Nothing
+        Dim loggedOut As Boolean = False
 
         ' The text of Now follows the current culture. Slashes and colons are replaced because
         ' Windows file names cannot contain them, so the value can go into the zip name.
@@ -128,7 +129,7 @@ Public Class frmPaths
 
         ' This is a data folder change only if the qualified, upper-cased paths differ, so a
         ' change in letter case alone is ignored.
-        If UCase(Trim(QualifyPath(My.MySettings.Default.DataPath))) <> UCase(Trim(QualifyPath(txtMDBPath.Text))) Then
+        If Trim(txtMDBPath.Text) <> Nothing AndAlso UCase(Trim(QualifyPath(My.MySettings.Default.DataPath))) <> UCase(Trim(QualifyPath(txtMDBPath.Text))) Then
 
             ' Single quotes in the user name are doubled so it stays one SQL string literal. Rows
             ' other than the current user with isinuse = '*' block the change.
@@ -193,6 +194,7 @@ Public Class frmPaths
                     End If
                     ' The current user is logged out before the files move.
                     SetLogIn(CurrentUser, False)
+                    loggedOut = True
                     'backup current data
                     My.MySettings.Default.BackupPath = QualifyPath(Trim(txtBackupPath.Text))
                     ' If the backup folder is missing, the backup is skipped but the move below
@@ -248,6 +250,7 @@ Public Class frmPaths
                         End If
                     End If
 
+                    loggedOut = False
                     ' The moves come after the backup. MoveFile throws if the target exists, which
                     ' the check above has already ruled out.
                     My.Computer.FileSystem.MoveFile(QualifyPath(My.MySettings.Default.DataPath) + "PBPPLANS" + "2022.MDB", QualifyPath(txtMDBPath.Text) + "PBPPLANS" + "2022.MDB")
@@ -296,6 +299,9 @@ Public Class frmPaths
         Exit Sub
 
 errHandler:
+        If loggedOut = True Then
+            SetLogIn(CurrentUser, True)
+        End If
         MsgBox(Err.Description)
     End Sub
 
@@ -385,6 +391,7 @@ errHandler:
     Private Sub frmPaths_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If DoNotClose = True Then
             e.Cancel = True
+            DoNotClose = False
         End If
     End Sub
 
