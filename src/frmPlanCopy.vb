@@ -675,6 +675,10 @@ errhand:
                 .KeepSourceUser = True
                 .TargetUser = Nothing
             ElseIf rbSpecificUser.Checked Then
+                If cbUsers.SelectedItem Is Nothing Then
+                    MsgBox("A user must be selected in Step 3.")
+                    Exit Sub
+                End If
                 .KeepSourceUser = False
                 .TargetUser = Trim(cbUsers.SelectedItem.ToString)
             Else
@@ -1059,6 +1063,7 @@ errhand:
                 End If
 
                 'CR12007 Code
+                ISD = False
                 If chkSectionC_POS.Checked = True And chkSectionD.Checked = False Then
                     ' ISD is set when POS is copied without D, or D without POS while both plans
                     ' have POS enabled. In either case the POS benefit-type value must agree
@@ -1087,6 +1092,8 @@ errhand:
                 'End of code for SPR 12007
 
                 If chkSectionD.Checked = True Then
+                    ISD_SRC = False
+                    ISD_DST = False
 
                     ' A plan counts as possibly having D OON data when its type is in this list
                     ' and NetworkFlag is not "2". Only a source without such data going to a
@@ -1201,11 +1208,11 @@ errhand:
     End Sub
 
     Private Sub lstTo_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstTo.SelectedValueChanged
-        ' LastDestIndex is only ever set to -1 outside this handler. So every destination change
-        ' calls EnableDisableCopy(True), which rebuilds the Section B list and clears its selected
-        ' categories.
+        ' While LastDestIndex is -1, a destination change calls EnableDisableCopy(True), which
+        ' rebuilds the Section B list and clears its selected categories; later changes keep them.
         If LastDestIndex = -1 Then
             EnableDisableCopy(True)
+            LastDestIndex = lstTo.SelectedIndex
         Else
             EnableDisableCopy(False)
             LastDestIndex = lstTo.SelectedIndex
@@ -1221,9 +1228,9 @@ errhand:
         Dim a As Integer
         Dim l As Integer = e.Argument.TOPlanSet.Count
         For a = 1 To l
-            ' Each target's PlanID is quoted with embedded quotes doubled, then the trailing comma
+            ' Each target's QID is quoted with embedded quotes doubled, then the trailing comma
             ' is cut, e.g. 'a','b', becomes 'a','b'.
-            qidstr = qidstr & "'" & Replace(CStr(e.Argument.TOPlanSet(a).PlanID), "'", "''") & "',"
+            qidstr = qidstr & "'" & Replace(CStr(e.Argument.TOPlanSet(a).QID), "'", "''") & "',"
         Next
         If qidstr <> "" Then
             qidstr = Mid$(qidstr, 1, Len(qidstr) - 1)
