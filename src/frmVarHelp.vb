@@ -1,4 +1,5 @@
 Imports System.Drawing.Printing
+Imports System.Text.RegularExpressions
 Partial Public Class frmVarHelp
     Dim dataloading As Boolean
     ''' <summary>
@@ -29,7 +30,7 @@ Partial Public Class frmVarHelp
     End Sub
     Private Sub cmdPrint_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPrint.Click
 
-        ' Any print error only restores the cursor; no message is shown.
+        ' Any print error restores the cursor, resets the page offset and shows the message.
         On Error GoTo ErrorHandler
 
         'use standard windows print'
@@ -45,6 +46,8 @@ Partial Public Class frmVarHelp
         Exit Sub
 ErrorHandler:
         Cursor.Current = Cursors.Default
+        aq = 0
+        MsgBox(Err.Description)
 
     End Sub
 
@@ -251,9 +254,9 @@ SkipAllOtherStuff:
             locstr = Replace(locstr, "On-Screen Label:", "On-Screen Label:<BR>")
             ' Line breaks become <BR> last, after the heading tags are in place.
             locstr = Replace(locstr, vbNewLine, "<BR>")
-            ' The print copy turns <BR> back into line breaks but keeps every other tag as literal
-            ' text; six blank lines separate the field name.
-            RichTextBox1.Text = Replace(locstr, "<BR>", vbNewLine) & vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & keepstr
+            ' The print copy turns <BR> and table rows back into line breaks and drops other tags;
+            ' six blank lines separate the field name.
+            RichTextBox1.Text = PlainPrintText(locstr) & vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & keepstr
             WebBrowser1.DocumentText = locstr & "<BR><BR><BR><BR><BR><BR>" & keepstr
         Else
             locstr = Replace(locstr, "Question:", "Question:<BR>")
@@ -347,8 +350,16 @@ SkipAllOtherStuff:
             e.HasMorePages = False
             aq = 0
         End If
+        sf.Dispose()
+        doBody.Dispose()
 
     End Sub
+
+    Private Function PlainPrintText(ByVal html As String) As String
+        Dim txt As String = Regex.Replace(html, "<BR>|</tr>", vbNewLine, RegexOptions.IgnoreCase)
+        txt = Regex.Replace(txt, "<[/a-zA-Z][^>]*>", "")
+        Return Replace(txt, "&nbsp;", " ")
+    End Function
     ''' <summary>
     ''' Builds the HTML table of out-of-pocket limits per plan type; whole-dollar amounts go through
     ''' FormatLimit.
