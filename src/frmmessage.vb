@@ -107,6 +107,8 @@ Public Class frmmessage
 		
 ErrorHandler: 
 		Cursor.Current = Cursors.Default
+		ap = 0
+		MsgBox("Printing failed: " & Err.Description)
 	End Sub
 	
 	Private Sub _cmd_0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmd_0.Click
@@ -183,10 +185,12 @@ ErrorHandler:
 			' Reset so the next print starts from the beginning.
 			ap = 0
 		End If
+		PrintFont.Dispose()
+		fmt.Dispose()
 	End Sub
 	
 	Private Sub frmMessage_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
-		GoToScreenWithError()
+		If Button1.Enabled Then GoToScreenWithError()
 	End Sub
 	
 	
