@@ -250,6 +250,16 @@ Public Class DataEntryTests
         Assert.Equal("Package #1 successfully copied to Package #2", dialogs.Last())
     End Sub
 
+    ' A SAVE rule "END-START" on two date-and-time fields (edit type 11) saves the hours between them.
+    <Fact>
+    Public Sub ASaveRuleGivesTheHoursBetweenTwoDateTimes()
+        Dim vars As New Collection
+        vars.Add(New clsSuperVar With {.fieldname = "START", .edittype = "11", .value = "2022-01-03 08:00:00"}, "START")
+        vars.Add(New clsSuperVar With {.fieldname = "END", .edittype = "11", .value = "2022-01-03 20:00:00"}, "END")
+        vars.Add(New clsSuperVar With {.fieldname = "HOURS", .edittype = "7", .length = "5"}, "HOURS")
+        Assert.Equal("12", Inference.Save_Item("END-START", vars, "HOURS"))
+    End Sub
+
     <Theory>
     <InlineData("(-1=-1)&(6>=3)", -1)>
     <InlineData("(-1=-1)&(2>=3)", 0)>
