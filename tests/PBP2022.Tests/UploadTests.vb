@@ -115,6 +115,19 @@ Public Class UploadTests
         Assert.NotEqual("", Transaction.GetScalarViaQuery("SELECT UPLOAD_DT FROM pbp WHERE qid = '" & QID & "'", basPBPShare.PBPDataConn))
     End Sub
 
+    <Fact>
+    Public Sub ComponentCheckReportsAnUnsavedSectionCStatus()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE pbp SET PBP_A_PLAN_TYPE = '02' WHERE qid = '" & QID & "'")
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "INSERT INTO pbpc(QID, PBP_C_POS_YN) VALUES ('" & QID & "', '1')")
+        Dim options As New Collection
+        options.Add(basPBPDataIntegrity.GetandLoad_PlanOptions(QID), QID)
+        basBPT.BidErrorMsg = Nothing
+        Dim passed As Boolean
+        Assert.Empty(ImportExportTests.Answered(Sub() passed = basBPT.ValidatePBPComponents(QID, options)))
+        Assert.True(passed)
+        Assert.Contains("PBP Section C POS is required and PBP Section C status is not 'Completed'.", basBPT.BidErrorMsg)
+    End Sub
+
     ''' <summary>The confirmation dialog is answered by a timer on this thread.</summary>
     <Fact>
     Public Sub UploadConfirmSavesTheConfirmationNumberAndAHistoryRow()
