@@ -96,6 +96,18 @@ Public Class StartupJobTests
         Exec(basPBPShare.PBPPlansConn, "DELETE FROM pbpplans WHERE PBP_A_SQUISH_ID='" & Silver & "'")
     End Sub
 
+    ''' <summary>A plan update file that lists one plan twice cannot be read into the plan list: the update is refused, not accepted unasked.</summary>
+    <Fact>
+    Public Sub UpdateFileThatListsAPlanTwiceIsNotAccepted()
+        Dim data As String = NewInstallation()
+        Dim newPlans As String = data & "/NEWPLANS2022.MDB"
+        File.Copy(data & "/PBPPLANS2022.MDB", newPlans)
+        For n As Integer = 1 To 2
+            Exec("Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & newPlans, "INSERT INTO pbpplans(PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_SQUISH_ID,PBP_A_PLAN_NAME,PBP_A_PLAN_TYPE) VALUES('H1234','001','000','" & Gold & "','Gold','01')")
+        Next
+        Assert.False(basMain.ConfirmUpload(newPlans, "UPDATPBP2022.ZIP", True))
+    End Sub
+
     ''' <summary>Login marks the user in use; a second login of a user who is not the Super User is refused.</summary>
     <Fact>
     Public Sub LoginMarksTheUserInUseAndRefusesASecondLogin()
