@@ -104,6 +104,20 @@ Public Class CopyPlanTests
         Assert.Equal("", Value(conn, "SELECT PBP_B4A_MAX_VISIT FROM PBPB4"))
     End Sub
 
+    ''' <summary>The standard-bid fill of section C after a plan-type change answers the POS authorization question from the plan's section C categories.</summary>
+    <Fact>
+    Public Sub SectionCStandardBidTakesThePlansSectionCAuthorization()
+        Dim conn As String = basPBPShare.PBPDataConn
+        AddPlan(conn, "H1234002000", "01", "1", "3")
+        Exec(conn, "UPDATE PBP SET PBP_A_FFS_BID_C_AUTH_CATS='1;' WHERE QID='H1234002000'")
+        Exec(basPBPShare.PBPDictConn, "UPDATE views SET standard_bid_flag=-1 WHERE fieldname='PBP_C_POS_AUTH_YN'")
+        PublicDeclares.publicData = New clsDataCache
+
+        basPBPDataIntegrity.StandaardBid_Populate("H1234002000", "01", "C", "1")
+
+        Assert.Equal("1", Value(conn, "SELECT PBP_C_POS_AUTH_YN FROM PBPC WHERE QID='H1234002000'"))
+    End Sub
+
     <Fact>
     Public Sub PriorYearCopyFillsThePlanKeepsNewFieldsAndMarksTheSectionIncomplete()
         Dim conn As String = basPBPShare.PBPDataConn
