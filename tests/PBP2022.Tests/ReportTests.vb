@@ -138,6 +138,20 @@ Public Class ReportTests
         Assert.Empty(Dialogs)
     End Sub
 
+    ''' <summary>An answer written on two lines goes to Excel one line a row, each line whole.</summary>
+    <Fact>
+    Public Sub ExcelDataExportKeepsEveryLineOfAnAnswerWhole()
+        Dim folder As String = NewPlan()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBP SET PBP_A_CONTINUE_COSTSHARE_DESC='Kept from" & vbCrLf & "last year' WHERE QID='H1234001000'")
+        basPBPDataReport.GeneratePBPDataReports(ReportArgs(False, "Section A"), Worker, New DoWorkEventArgs(Nothing))
+        basPBPDataReport.Export_Data_to_Excel(Path.Combine(folder, "data.xlsx"))
+
+        Dim data As List(Of String) = SheetRows(Path.Combine(folder, "data.xlsx"))
+        Assert.Contains("Description=Kept from;", data)
+        Assert.Contains("=last year", data)
+        Assert.Empty(Dialogs)
+    End Sub
+
     <Fact>
     Public Sub PatchReportOpensInTheViewerAndExportsToExcel()
         Dim folder As String = NewPlan()

@@ -86,6 +86,20 @@ Public Class StartupJobTests
         Assert.False(File.Exists(folder & "/" & Silver & "_MA.XLSM"))
     End Sub
 
+    ''' <summary>
+    ''' A plan whose name and then a plan-defining answer (employer group) change in the plan list is
+    ''' updated and left free: a plan marked in use is passed over by every later synch.
+    ''' </summary>
+    <Fact>
+    Public Sub SynchLeavesAPlanFreeAfterAPlanDefiningChange()
+        NewInstallation()
+        SynchBothThenDropSilver("48")
+        Exec(basPBPShare.PBPPlansConn, "UPDATE pbpplans SET PBP_A_PLAN_NAME='New', PBP_A_EGHP_YN='1'")
+        Synch()
+        Assert.Equal(Gold & " New", Value("SELECT qid & ' ' & pbp_a_plan_name FROM pbp", basPBPShare.PBPDataConn))
+        Assert.Equal("", Value("SELECT isinuse FROM pbp WHERE qid='" & Gold & "'", basPBPShare.PBPDataConn))
+    End Sub
+
     ''' <summary>The Super User's synch adds Gold and Silver (named Old) of the plan type given; Silver is then dropped from the plan list.</summary>
     Private Sub SynchBothThenDropSilver(planType As String)
         Exec(basPBPShare.PBPPlansConn, "INSERT INTO [user](username,access) VALUES('SUPERUSER1','S')")
