@@ -31,6 +31,17 @@ Public Class ImportExportTests
     End Sub
 
     <Fact>
+    Public Sub APackageWithALowerCaseNameIsImported()
+        Dim source As String = Installation({"H1234001000", "H1234002000"}, "entered")
+        Export()
+        Dim zip As String = Directory.GetFiles(source & "/ie").Single()
+        Dim target As String = Installation({"H1234001000"}, "stale")
+        File.Copy(zip, target & "/ie/" & Path.GetFileName(zip).ToLower())
+        Assert.Equal({"Import processing completed. 1 files imported."}, Import())
+        Assert.Equal("entered H1234001000,entered H1234002000", Rows(target & "/PBP2022.MDB", "PBPB1", "PBP_B1A_NOTES & ' ' & QID"))
+    End Sub
+
+    <Fact>
     Public Sub APackageOfAnotherVersionIsRefused()
         Dim source As String = Installation({"H1234001000"}, "entered")
         Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE version SET pbpversion='2021.T1'")
