@@ -92,6 +92,19 @@ Public Class CopyPlanTests
     End Sub
 
     <Fact>
+    Public Sub CopyPlanIntoAPlanOfAnotherSpecialNeedsTypeMarksACompletedSectionDIncomplete()
+        Dim conn As String = basPBPShare.PBPDataConn
+        AddPlan(conn, "H1234001000", "01", "1", "3")
+        AddPlan(conn, "H1234002000", "01", "1", "1")
+        Exec(conn, "UPDATE PBP SET STATUS_D='3',PBP_A_SPECIAL_NEED_PLAN_TYPE='1' WHERE QID='H1234001000'")
+        Exec(conn, "UPDATE PBP SET PBP_A_SPECIAL_NEED_PLAN_TYPE='2' WHERE QID='H1234002000'")
+
+        CopyPlan("H1234001000", "H1234002000", "", "SECT_D")
+
+        Assert.Equal("2", Value(conn, "SELECT STATUS_D FROM PBP WHERE QID='H1234002000'"))
+    End Sub
+
+    <Fact>
     Public Sub B4UrgentVisitsGoWithTheNetworkAndBothVisitQuestionsWithACostPlan()
         Dim conn As String = basPBPShare.PBPDataConn
         AddPlan(conn, "H1234002000", "01", "1", "3")
