@@ -571,7 +571,7 @@ NextVar:
                         & "c.fieldtitle as screen_fieldtitle,d.screensetname as screenset_screensetname," _
                         & "d.order FROM master a, views b, screenlevel_xwalktest c, screensets d " _
                         & "WHERE a.fieldname = b.fieldname AND b.screenname = c.screenname AND c.screensetname=d.screensetname" _
-                        & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null " _
+                        & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null " _
                         & AcrValNoCond _
                         & GrpByScreen _
                         & AddCondWhere _
@@ -585,7 +585,7 @@ NextVar:
                         & "c.screenname,c.title as screentitle,c.fieldtitle as screen_fieldtitle,d.[order] as ScreensetOrder "
                         Runsql2 = Runsql2 & " FROM master a, views b, screenlevel_xwalktest c, screensets d "
                         Runsql2 = Runsql2 & " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                        Runsql2 = Runsql2 & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null " _
+                        Runsql2 = Runsql2 & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null " _
                         & AcrValNoCond _
                         & GrpByScreen _
                         & AddCondWhere
@@ -595,7 +595,7 @@ NextVar:
                         & "c.screenname,c.title as screentitle,c.fieldtitle as screen_fieldtitle, d.[order] as ScreensetOrder "
                         Runsql2 = Runsql2 & " FROM master a, views_rx b, screenlevel_xwalktest c, screensets d "
                         Runsql2 = Runsql2 & " WHERE(a.fieldname = b.fieldname And b.screenname = c.screenname And c.screensetname = d.screensetname)"
-                        Runsql2 = Runsql2 & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname <> null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" _
+                        Runsql2 = Runsql2 & " AND a.edittype <> 4 AND a.edittype <> 21 and c.group_screenname is not null and PREPOP_READONLY = 0 and b.fieldname_display like '%_1'" _
                         & AcrValNoCond _
                         & GrpByScreen _
                         & AddCondWhere
