@@ -236,4 +236,21 @@ Public Class ValidationTests
         Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
     End Sub
 
+    ''' <summary>Section C's POS benefit changed from "2" and kept (Yes): Section D's combined and out-of-network deductible and maximum fields are cleared for this plan only.</summary>
+    <Fact>
+    Public Sub ChangingThePosBenefitClearsSectionDOutOfNetworkFieldsOfThisPlanOnly()
+        NewPlan()
+        Const OtherQID As String = "H1234002000"
+        Exec("UPDATE PBP SET PBP_A_PLAN_TYPE='05' WHERE QID='" & QID & "'")
+        Exec("INSERT INTO PBPD(QID) VALUES('" & OtherQID & "')")
+        Exec("UPDATE PBPD SET PBP_D_COMB_DEDUCT_YN='1',PBP_D_OON_DEDUCT_M_YN='1'")
+        SetField("PBP_C_POS_BENDESC_AMO", "1")
+        Open("WKSHTC")
+        de_public.Original_PBP_C_POS_BENDESC_AMO = "2"
+        PBPValidate_CaseSaves("C", False, "C", "", "2", "3", QID)
+        Dim d As DataTable = OpenRecordset("SELECT QID,PBP_D_COMB_DEDUCT_YN,PBP_D_OON_DEDUCT_M_YN FROM PBPD ORDER BY QID", basPBPShare.PBPDataConn).Tables("BASE")
+        Assert.Equal({QID & "||", OtherQID & "|1|1"}, d.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)).ToArray())
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
+    End Sub
+
 End Class
