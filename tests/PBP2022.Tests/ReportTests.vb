@@ -122,6 +122,21 @@ Public Class ReportTests
         Assert.Empty(Dialogs)
     End Sub
 
+    ''' <summary>The XML report's plan system information holds the plan's software version.</summary>
+    <Fact>
+    Public Sub XmlReportHoldsThePlansSoftwareVersion()
+        Dim folder As String = NewPlan()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBP SET PBPVER='2022.T1' WHERE QID='" & QID & "'")
+        Global.PBP2022.My.Settings.ReportPath = folder & "\"
+        basXMLDataReport.GenerateXMLDataReport(New clsXMLReportArgs With {.SelectedQID = QID}, Worker, New DoWorkEventArgs(Nothing))
+        Dim doc As New XmlDocument With {.XmlResolver = Nothing}
+        doc.Load(Path.Combine(folder, "PBPXMLData_" & QID & ".xml"))
+        Dim row As XmlNode = doc.SelectSingleNode("//PBPReptRow[FieldName='pbpver']")
+        Assert.NotNull(row)
+        Assert.Equal("2022.T1", row("ReptRawData").InnerText.Trim())
+        Assert.Empty(Dialogs)
+    End Sub
+
     <Fact>
     Public Sub ExcelExportsHoldTheReports()
         Dim folder As String = NewPlan()
