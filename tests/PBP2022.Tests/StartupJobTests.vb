@@ -158,6 +158,28 @@ Public Class StartupJobTests
         Assert.Equal("", Value("SELECT isinuse FROM [user]", basPBPShare.PBPDataConn) & "")
     End Sub
 
+    ''' <summary>
+    ''' The management screen remembers a contract that is gone (its plans deleted): the refresh
+    ''' selects the one contract left and its plan, without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ManagementScreenFallsBackToTheFirstContractWhenTheRememberedOneIsGone()
+        NewInstallation()
+        Exec(basPBPShare.PBPDataConn, "INSERT INTO PBP(QID,PBP_A_CONTRACT_NUMBER,PBP_A_ORG_NAME,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,STATUS_A) VALUES('" & Gold & "','H1234','Org','001','000','1')")
+        basPBPShare.gaSectBCatNames = Enumerable.Repeat("", 21).ToList()
+        basMain.AccessOptions = New clsAccessibility()
+        basPBPShare.CurrentContract = "H9999"
+        basPBPShare.CurrentQID = "H9999001000"
+        Dim dialogs As New List(Of String)
+        Using closer As Windows.Forms.Timer = TestData.DialogCloser(dialogs), management As New frmPBPManagement
+            closer.Start()
+            GetType(frmPBPManagement).GetMethod("RefreshScreen", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(management, Nothing)
+            Assert.True(dialogs.Count = 0, String.Join(vbLf, dialogs))
+            Assert.Equal(0, management.cbContract.SelectedIndex)
+        End Using
+        Assert.Equal("H1234 " & Gold, basPBPShare.CurrentContract & " " & basPBPShare.CurrentQID)
+    End Sub
+
     ''' <summary>A fresh data folder with the dictionary's variables and plan options loaded, as Main loads them.</summary>
     Private Shared Function NewInstallation() As String
         Dim folder As String = TestData.NewDataFolder()
