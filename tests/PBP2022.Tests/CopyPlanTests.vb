@@ -78,6 +78,30 @@ Public Class CopyPlanTests
         Assert.Equal("B01 copied from H1234001000 ();Rx copied from H1234001000 ()", Value(conn, "SELECT event FROM history WHERE QID='H1234002000' ORDER BY section"))
     End Sub
 
+    ''' <summary>Copy Plan's worker marks the destination plan in use while it copies into it.</summary>
+    <Fact>
+    Public Sub CopyPlanMarksTheDestinationPlanInUseWhileCopying()
+        Dim conn As String = basPBPShare.PBPDataConn
+        AddPlan(conn, "H1234001000", "01", "1", "3")
+        AddPlan(conn, "H1234002000", "01", "1", "1")
+        Dim args As New clsPlanCopyArgs With {.SectsSelected = New Collection, .SectsAvailable = New Collection, .BCatsSelected = "01;", .TOPlanSet = New Collection, .TargetUser = "tester", .FROMPlanInfo = Plan("H1234001000")}
+        For Each s As String In {"SECT_A", "SECT_B", "SECT_C_OON", "SECT_C_POS", "SECT_C_VT_US", "SECT_D", "SECT_RX", "SECT_RX_VBID"}
+            args.SectsSelected.Add(s = "SECT_B", s)
+            args.SectsAvailable.Add(s = "SECT_B", s)
+        Next
+        args.FROMPlanOptions = basPBPDataIntegrity.LoadPlanOptions(args.FROMPlanInfo)
+        args.TOPlanSet.Add(Plan("H1234002000"), "H1234002000")
+        Dim inUse As New List(Of String)
+        Dim worker As New BackgroundWorker With {.WorkerReportsProgress = True}
+        AddHandler worker.ProgressChanged, Sub(sender, e) If e.UserState & "" = "Copying source plan data to H1234002000" Then inUse.Add(Value(conn, "SELECT isinuse FROM PBP WHERE QID='H1234002000'"))
+
+        Using copy As New frmPlanCopy
+            GetType(frmPlanCopy).GetMethod("BackgroundWorker1_DoWork", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance).Invoke(copy, {worker, New DoWorkEventArgs(args)})
+        End Using
+
+        Assert.Equal({"*"}, inUse.Distinct())
+    End Sub
+
     <Fact>
     Public Sub CopyPlanIntoAPFFSPlanClearsTheSectionsAuthorizationAndReopensIt()
         Dim conn As String = basPBPShare.PBPDataConn
