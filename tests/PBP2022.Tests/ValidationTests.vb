@@ -225,6 +225,17 @@ Public Class ValidationTests
     End Sub
 
     <Fact>
+    Public Sub ValidateB2AcceptsANonMedicareStayCoinsuranceUpTo100()
+        NewPlan()
+        SetField("PBP_A_BEN_COV", "1")
+        SetField("PBP_B2_COINS_NMCS_PCT", "60")
+        Assert.DoesNotContain(Validate("WKSHTB2"), Function(x) x.Contains("Stay coinsurance greater than 50%") Or x.Contains("between 0 and 100"))
+        SetField("PBP_B2_COINS_NMCS_PCT", "101")
+        Assert.Contains(Validate("WKSHTB2"), Function(x) x.Contains("Percentage must be between 0 and 100 inclusive."))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
     Public Sub ValidateRxChecksTheVbidDSDeductible()
         NewPlan()
         SetField("PBP_A_VBID_INDICATOR", "1")
