@@ -236,6 +236,21 @@ Public Class ValidationTests
     End Sub
 
     <Fact>
+    Public Sub ValidateB7FindsACategoryFirstInTheInNetworkOutOfNetworkList()
+        NewPlan()
+        SetField("PBP_A_NETWORK_FLAG", "3")
+        Exec("UPDATE PBP SET STATUS_C='3' WHERE QID='" & QID & "'")
+        SetField("PBP_C_OON_NMC_BENDESC_CATS", "7b;13a;")
+        Exec("INSERT INTO PBPC_OON(QID,PBP_C_OON_OUTPT_GROUP_NUM_ID,PBP_C_OON_OUT_NMC_BENDESC_CATS) VALUES('" & QID & "','1','7b;')")
+        SetField("PBP_B7B_BENDESC_YN", "1")
+        SetField("PBP_B7B_BENDESC_AMO_RC", "2")
+        Assert.DoesNotContain(Validate("WKSHTB7"), Function(x) x.Contains("must be offered for Health Care Prof Services"))
+        SetField("PBP_C_OON_NMC_BENDESC_CATS", "13a;")
+        Assert.Contains(Validate("WKSHTB7"), Function(x) x.Contains("must be offered for Health Care Prof Services"))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
     Public Sub ValidateRxChecksTheVbidDSDeductible()
         NewPlan()
         SetField("PBP_A_VBID_INDICATOR", "1")
