@@ -78,6 +78,30 @@ Public Class CopyPlanTests
         Assert.Equal("B01 copied from H1234001000 ();Rx copied from H1234001000 ()", Value(conn, "SELECT event FROM history WHERE QID='H1234002000' ORDER BY section"))
     End Sub
 
+    ''' <summary>Copy Plan's worker marks the destination plan in use while it copies into it.</summary>
+    <Fact>
+    Public Sub CopyPlanMarksTheDestinationPlanInUseWhileCopying()
+        Dim conn As String = basPBPShare.PBPDataConn
+        AddPlan(conn, "H1234001000", "01", "1", "3")
+        AddPlan(conn, "H1234002000", "01", "1", "1")
+        Dim args As New clsPlanCopyArgs With {.SectsSelected = New Collection, .SectsAvailable = New Collection, .BCatsSelected = "01;", .TOPlanSet = New Collection, .TargetUser = "tester", .FROMPlanInfo = Plan("H1234001000")}
+        For Each s As String In {"SECT_A", "SECT_B", "SECT_C_OON", "SECT_C_POS", "SECT_C_VT_US", "SECT_D", "SECT_RX", "SECT_RX_VBID"}
+            args.SectsSelected.Add(s = "SECT_B", s)
+            args.SectsAvailable.Add(s = "SECT_B", s)
+        Next
+        args.FROMPlanOptions = basPBPDataIntegrity.LoadPlanOptions(args.FROMPlanInfo)
+        args.TOPlanSet.Add(Plan("H1234002000"), "H1234002000")
+        Dim inUse As New List(Of String)
+        Dim worker As New BackgroundWorker With {.WorkerReportsProgress = True}
+        AddHandler worker.ProgressChanged, Sub(sender, e) If e.UserState & "" = "Copying source plan data to H1234002000" Then inUse.Add(Value(conn, "SELECT isinuse FROM PBP WHERE QID='H1234002000'"))
+
+        Using copy As New frmPlanCopy
+            GetType(frmPlanCopy).GetMethod("BackgroundWorker1_DoWork", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance).Invoke(copy, {worker, New DoWorkEventArgs(args)})
+        End Using
+
+        Assert.Equal({"*"}, inUse.Distinct())
+    End Sub
+
     <Fact>
     Public Sub CopyPlanIntoAPFFSPlanClearsTheSectionsAuthorizationAndReopensIt()
         Dim conn As String = basPBPShare.PBPDataConn
@@ -92,6 +116,19 @@ Public Class CopyPlanTests
     End Sub
 
     <Fact>
+    Public Sub CopyPlanIntoAPlanOfAnotherSpecialNeedsTypeMarksACompletedSectionDIncomplete()
+        Dim conn As String = basPBPShare.PBPDataConn
+        AddPlan(conn, "H1234001000", "01", "1", "3")
+        AddPlan(conn, "H1234002000", "01", "1", "1")
+        Exec(conn, "UPDATE PBP SET STATUS_D='3',PBP_A_SPECIAL_NEED_PLAN_TYPE='1' WHERE QID='H1234001000'")
+        Exec(conn, "UPDATE PBP SET PBP_A_SPECIAL_NEED_PLAN_TYPE='2' WHERE QID='H1234002000'")
+
+        CopyPlan("H1234001000", "H1234002000", "", "SECT_D")
+
+        Assert.Equal("2", Value(conn, "SELECT STATUS_D FROM PBP WHERE QID='H1234002000'"))
+    End Sub
+
+    <Fact>
     Public Sub B4UrgentVisitsGoWithTheNetworkAndBothVisitQuestionsWithACostPlan()
         Dim conn As String = basPBPShare.PBPDataConn
         AddPlan(conn, "H1234002000", "01", "1", "3")
@@ -102,6 +139,20 @@ Public Class CopyPlanTests
 
         basPBPDataIntegrity.Clear_WKB4_Urgent_Fields("H1234002000", "01", "18", "4", "2", "2")
         Assert.Equal("", Value(conn, "SELECT PBP_B4A_MAX_VISIT FROM PBPB4"))
+    End Sub
+
+    ''' <summary>The standard-bid fill of section C after a plan-type change answers the POS authorization question from the plan's section C categories.</summary>
+    <Fact>
+    Public Sub SectionCStandardBidTakesThePlansSectionCAuthorization()
+        Dim conn As String = basPBPShare.PBPDataConn
+        AddPlan(conn, "H1234002000", "01", "1", "3")
+        Exec(conn, "UPDATE PBP SET PBP_A_FFS_BID_C_AUTH_CATS='1;' WHERE QID='H1234002000'")
+        Exec(basPBPShare.PBPDictConn, "UPDATE views SET standard_bid_flag=-1 WHERE fieldname='PBP_C_POS_AUTH_YN'")
+        PublicDeclares.publicData = New clsDataCache
+
+        basPBPDataIntegrity.StandaardBid_Populate("H1234002000", "01", "C", "1")
+
+        Assert.Equal("1", Value(conn, "SELECT PBP_C_POS_AUTH_YN FROM PBPC WHERE QID='H1234002000'"))
     End Sub
 
     <Fact>

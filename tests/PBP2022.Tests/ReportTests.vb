@@ -122,6 +122,21 @@ Public Class ReportTests
         Assert.Empty(Dialogs)
     End Sub
 
+    ''' <summary>The XML report's plan system information holds the plan's software version.</summary>
+    <Fact>
+    Public Sub XmlReportHoldsThePlansSoftwareVersion()
+        Dim folder As String = NewPlan()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBP SET PBPVER='2022.T1' WHERE QID='" & QID & "'")
+        Global.PBP2022.My.Settings.ReportPath = folder & "\"
+        basXMLDataReport.GenerateXMLDataReport(New clsXMLReportArgs With {.SelectedQID = QID}, Worker, New DoWorkEventArgs(Nothing))
+        Dim doc As New XmlDocument With {.XmlResolver = Nothing}
+        doc.Load(Path.Combine(folder, "PBPXMLData_" & QID & ".xml"))
+        Dim row As XmlNode = doc.SelectSingleNode("//PBPReptRow[FieldName='pbpver']")
+        Assert.NotNull(row)
+        Assert.Equal("2022.T1", row("ReptRawData").InnerText.Trim())
+        Assert.Empty(Dialogs)
+    End Sub
+
     <Fact>
     Public Sub ExcelExportsHoldTheReports()
         Dim folder As String = NewPlan()
@@ -135,6 +150,20 @@ Public Class ReportTests
         Assert.Contains("Description=Kept from last year", data)
         Assert.Contains("Notes=Inpatient note", data)
         Assert.Contains(SheetRows(Path.Combine(folder, "history.xlsx")), Function(r) r.StartsWith("EXPORT=Plans exported by BOB"))
+        Assert.Empty(Dialogs)
+    End Sub
+
+    ''' <summary>An answer written on two lines goes to Excel one line a row, each line whole.</summary>
+    <Fact>
+    Public Sub ExcelDataExportKeepsEveryLineOfAnAnswerWhole()
+        Dim folder As String = NewPlan()
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBP SET PBP_A_CONTINUE_COSTSHARE_DESC='Kept from" & vbCrLf & "last year' WHERE QID='H1234001000'")
+        basPBPDataReport.GeneratePBPDataReports(ReportArgs(False, "Section A"), Worker, New DoWorkEventArgs(Nothing))
+        basPBPDataReport.Export_Data_to_Excel(Path.Combine(folder, "data.xlsx"))
+
+        Dim data As List(Of String) = SheetRows(Path.Combine(folder, "data.xlsx"))
+        Assert.Contains("Description=Kept from;", data)
+        Assert.Contains("=last year", data)
         Assert.Empty(Dialogs)
     End Sub
 

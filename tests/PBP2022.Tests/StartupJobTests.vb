@@ -86,6 +86,20 @@ Public Class StartupJobTests
         Assert.False(File.Exists(folder & "/" & Silver & "_MA.XLSM"))
     End Sub
 
+    ''' <summary>
+    ''' A plan whose name and then a plan-defining answer (employer group) change in the plan list is
+    ''' updated and left free: a plan marked in use is passed over by every later synch.
+    ''' </summary>
+    <Fact>
+    Public Sub SynchLeavesAPlanFreeAfterAPlanDefiningChange()
+        NewInstallation()
+        SynchBothThenDropSilver("48")
+        Exec(basPBPShare.PBPPlansConn, "UPDATE pbpplans SET PBP_A_PLAN_NAME='New', PBP_A_EGHP_YN='1'")
+        Synch()
+        Assert.Equal(Gold & " New", Value("SELECT qid & ' ' & pbp_a_plan_name FROM pbp", basPBPShare.PBPDataConn))
+        Assert.Equal("", Value("SELECT isinuse FROM pbp WHERE qid='" & Gold & "'", basPBPShare.PBPDataConn))
+    End Sub
+
     ''' <summary>The Super User's synch adds Gold and Silver (named Old) of the plan type given; Silver is then dropped from the plan list.</summary>
     Private Sub SynchBothThenDropSilver(planType As String)
         Exec(basPBPShare.PBPPlansConn, "INSERT INTO [user](username,access) VALUES('SUPERUSER1','S')")
@@ -94,6 +108,18 @@ Public Class StartupJobTests
         Next
         Synch()
         Exec(basPBPShare.PBPPlansConn, "DELETE FROM pbpplans WHERE PBP_A_SQUISH_ID='" & Silver & "'")
+    End Sub
+
+    ''' <summary>A plan update file that lists one plan twice cannot be read into the plan list: the update is refused, not accepted unasked.</summary>
+    <Fact>
+    Public Sub UpdateFileThatListsAPlanTwiceIsNotAccepted()
+        Dim data As String = NewInstallation()
+        Dim newPlans As String = data & "/NEWPLANS2022.MDB"
+        File.Copy(data & "/PBPPLANS2022.MDB", newPlans)
+        For n As Integer = 1 To 2
+            Exec("Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & newPlans, "INSERT INTO pbpplans(PBP_A_CONTRACT_NUMBER,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,PBP_A_SQUISH_ID,PBP_A_PLAN_NAME,PBP_A_PLAN_TYPE) VALUES('H1234','001','000','" & Gold & "','Gold','01')")
+        Next
+        Assert.False(basMain.ConfirmUpload(newPlans, "UPDATPBP2022.ZIP", True))
     End Sub
 
     ''' <summary>Login marks the user in use; a second login of a user who is not the Super User is refused.</summary>
@@ -130,6 +156,28 @@ Public Class StartupJobTests
             Assert.Equal({"PBP2022.MDB", "PBPPLANS2022.MDB", "VBID_PBP2022.MDB"}, zip.Cast(Of ZipEntry).Select(Function(z) z.Name).OrderBy(Function(z) z).ToArray())
         End Using
         Assert.Equal("", Value("SELECT isinuse FROM [user]", basPBPShare.PBPDataConn) & "")
+    End Sub
+
+    ''' <summary>
+    ''' The management screen remembers a contract that is gone (its plans deleted): the refresh
+    ''' selects the one contract left and its plan, without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ManagementScreenFallsBackToTheFirstContractWhenTheRememberedOneIsGone()
+        NewInstallation()
+        Exec(basPBPShare.PBPDataConn, "INSERT INTO PBP(QID,PBP_A_CONTRACT_NUMBER,PBP_A_ORG_NAME,PBP_A_PLAN_IDENTIFIER,PBP_A_SEGMENT_ID,STATUS_A) VALUES('" & Gold & "','H1234','Org','001','000','1')")
+        basPBPShare.gaSectBCatNames = Enumerable.Repeat("", 21).ToList()
+        basMain.AccessOptions = New clsAccessibility()
+        basPBPShare.CurrentContract = "H9999"
+        basPBPShare.CurrentQID = "H9999001000"
+        Dim dialogs As New List(Of String)
+        Using closer As Windows.Forms.Timer = TestData.DialogCloser(dialogs), management As New frmPBPManagement
+            closer.Start()
+            GetType(frmPBPManagement).GetMethod("RefreshScreen", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(management, Nothing)
+            Assert.True(dialogs.Count = 0, String.Join(vbLf, dialogs))
+            Assert.Equal(0, management.cbContract.SelectedIndex)
+        End Using
+        Assert.Equal("H1234 " & Gold, basPBPShare.CurrentContract & " " & basPBPShare.CurrentQID)
     End Sub
 
     ''' <summary>A fresh data folder with the dictionary's variables and plan options loaded, as Main loads them.</summary>

@@ -225,6 +225,32 @@ Public Class ValidationTests
     End Sub
 
     <Fact>
+    Public Sub ValidateB2AcceptsANonMedicareStayCoinsuranceUpTo100()
+        NewPlan()
+        SetField("PBP_A_BEN_COV", "1")
+        SetField("PBP_B2_COINS_NMCS_PCT", "60")
+        Assert.DoesNotContain(Validate("WKSHTB2"), Function(x) x.Contains("Stay coinsurance greater than 50%") Or x.Contains("between 0 and 100"))
+        SetField("PBP_B2_COINS_NMCS_PCT", "101")
+        Assert.Contains(Validate("WKSHTB2"), Function(x) x.Contains("Percentage must be between 0 and 100 inclusive."))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
+    Public Sub ValidateB7FindsACategoryFirstInTheInNetworkOutOfNetworkList()
+        NewPlan()
+        SetField("PBP_A_NETWORK_FLAG", "3")
+        Exec("UPDATE PBP SET STATUS_C='3' WHERE QID='" & QID & "'")
+        SetField("PBP_C_OON_NMC_BENDESC_CATS", "7b;13a;")
+        Exec("INSERT INTO PBPC_OON(QID,PBP_C_OON_OUTPT_GROUP_NUM_ID,PBP_C_OON_OUT_NMC_BENDESC_CATS) VALUES('" & QID & "','1','7b;')")
+        SetField("PBP_B7B_BENDESC_YN", "1")
+        SetField("PBP_B7B_BENDESC_AMO_RC", "2")
+        Assert.DoesNotContain(Validate("WKSHTB7"), Function(x) x.Contains("must be offered for Health Care Prof Services"))
+        SetField("PBP_C_OON_NMC_BENDESC_CATS", "13a;")
+        Assert.Contains(Validate("WKSHTB7"), Function(x) x.Contains("must be offered for Health Care Prof Services"))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    <Fact>
     Public Sub ValidateRxChecksTheVbidDSDeductible()
         NewPlan()
         SetField("PBP_A_VBID_INDICATOR", "1")
@@ -234,6 +260,23 @@ Public Class ValidationTests
         SetField("MRX_VBD_DS_TIER_MOD_DED_AMT", "500")
         Assert.Contains(Validate("MRXSS000"), Function(x) x.Contains("DS VBID modified deductible"))
         Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
+    ''' <summary>Section C's POS benefit changed from "2" and kept (Yes): Section D's combined and out-of-network deductible and maximum fields are cleared for this plan only.</summary>
+    <Fact>
+    Public Sub ChangingThePosBenefitClearsSectionDOutOfNetworkFieldsOfThisPlanOnly()
+        NewPlan()
+        Const OtherQID As String = "H1234002000"
+        Exec("UPDATE PBP SET PBP_A_PLAN_TYPE='05' WHERE QID='" & QID & "'")
+        Exec("INSERT INTO PBPD(QID) VALUES('" & OtherQID & "')")
+        Exec("UPDATE PBPD SET PBP_D_COMB_DEDUCT_YN='1',PBP_D_OON_DEDUCT_M_YN='1'")
+        SetField("PBP_C_POS_BENDESC_AMO", "1")
+        Open("WKSHTC")
+        de_public.Original_PBP_C_POS_BENDESC_AMO = "2"
+        PBPValidate_CaseSaves("C", False, "C", "", "2", "3", QID)
+        Dim d As DataTable = OpenRecordset("SELECT QID,PBP_D_COMB_DEDUCT_YN,PBP_D_OON_DEDUCT_M_YN FROM PBPD ORDER BY QID", basPBPShare.PBPDataConn).Tables("BASE")
+        Assert.Equal({QID & "||", OtherQID & "|1|1"}, d.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)).ToArray())
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
 End Class
