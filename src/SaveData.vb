@@ -13,7 +13,7 @@ Module SaveData
 
         Dim keysCode As String
 
-        'Added per issue SOC-33. CustomRx Screens have dataset named MRXSS000
+        'CustomRx Screens have dataset named MRXSS000
         If de_public.public_de_screensetname = "MRXSS000" Then
             Save_Item_To_Database_CustomRx(item_value, dataconn, item_name, Varcollection, overridetable, qid)
             Return
@@ -25,7 +25,7 @@ Module SaveData
             Return
         End If
 
-        'Check for a null variable value per issue SOC-763
+        'Check for a null variable value
         Dim tableName As String = GetTableName(overridetable, item_name)
         If tableName = Nothing Then
             Return
@@ -219,7 +219,7 @@ Error_Handler:
 
         Dim keysCode As String
 
-        'Check for a null variable value per issue SOC-763
+        'Check for a null variable value
         Dim tableName As String = GetTableName(overridetable, item_name)
         If tableName = Nothing Then
             Exit Sub
@@ -327,7 +327,7 @@ Error_Handler:
         key4 = Nothing
         WhereField = Nothing
 
-        'Check for a null variable value per issue SOC-763
+        'Check for a null variable value
         maintable = GetTableName(overridetable, item_name)
         If maintable = Nothing Then
             Exit Sub

@@ -50,7 +50,7 @@ Module ValidateFire
                         End If
                     End If
 
-                    '--- JIRA 1376 Task 349 - In-Network ---
+                    '--- In-Network ---
                     Dim innetMax As String = Varcollection(item_name).medicare_covered_innetwork_max
                     If innetMax <> Nothing And IsNumeric(innetMax) Then
                         If CDbl(v_answer) > CDbl(innetMax) Then
@@ -61,7 +61,7 @@ Module ValidateFire
                         End If
                     End If
 
-                    '--- JIRA 1376 Task 349 - Out-of-Network ---
+                    '--- Out-of-Network ---
                     Dim outnetMax As String = Varcollection(item_name).medicare_covered_outnetwork_max
                     If outnetMax <> Nothing And IsNumeric(outnetMax) Then
                         If CDbl(v_answer) > CDbl(outnetMax) Then
@@ -179,7 +179,6 @@ Module ValidateFire
                     ' and MIN/MAX) or (a PBP_B19A_ item with edittype 7), and the second clause
                     ' needs no MIN or MAX in the name.
                     If this_number_item Is Nothing Then
-                        '--- JIRA 1376 Task 349 ---
                         If (item_name.Contains("COPAY") Or item_name.Contains("COINS")) And _
                                 (item_name.Contains("AMT") Or item_name.Contains("PCT")) And _
                                 (item_name.Contains("MIN") Or item_name.Contains("MAX")) Or _
@@ -392,7 +391,7 @@ Module ValidateFire
             PBPValidate(de_public.public_de_qid, de_public.public_de_screensetname, et_errors)
         End If
 
-        'JIRA 1244 Task 319 - Engine should not report how many times the condition was met only report once
+        'Engine should not report how many times the condition was met only report once
         Dim errors As New List(Of clserror)
         ' Keys on ToString, so entries with identical text are reported once. The first occurrence
         ' and the original order are kept.
