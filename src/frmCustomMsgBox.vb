@@ -1,5 +1,5 @@
 Public Class frmCustomMsgBox
-    ' 1 Yes, 2 Yes to All, 3 No, 4 No to All (FuCustomMsgBox callers in basBPT.2.vb and
+    ' 1 Yes, 2 Yes to All, 3 No, 4 No to All (FuCustomMsgBox callers in basBPT.CreateAndDelete.vb and
     ' basPBPSynchToHPMS.vb).
     Dim answer As Integer = 0
 
