@@ -94,11 +94,13 @@ Partial Module basPBPDataReport
                 ' text goes in just before the last ':' or '?' in the title. A title with neither
                 ' gets the text at its end.
                 If InStr(fieldname, "_T2") > 0 Or InStr(fieldname, "_T3") > 0 Then
+                    Dim tierAt As Integer = printtitle.LastIndexOfAny(":?".ToCharArray)
+                    If tierAt < 0 Then tierAt = printtitle.Length
                     Select Case Val(Mid(fieldname, fieldname.Length, 1))
                         Case 2
-                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 2)")
+                            printtitle = printtitle.Insert(tierAt, " (for Tier 2)")
                         Case 3
-                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 3)")
+                            printtitle = printtitle.Insert(tierAt, " (for Tier 3)")
                     End Select
                 End If
 
@@ -464,11 +466,13 @@ Partial Module basPBPDataReport
                 End If
 
                 If InStr(fieldname, "_T2") > 0 Or InStr(fieldname, "_T3") > 0 Then
+                    Dim tierAt As Integer = printtitle.LastIndexOfAny(":?".ToCharArray)
+                    If tierAt < 0 Then tierAt = printtitle.Length
                     Select Case Val(Mid(fieldname, fieldname.Length, 1))
                         Case 2
-                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 2)")
+                            printtitle = printtitle.Insert(tierAt, " (for Tier 2)")
                         Case 3
-                            printtitle = printtitle.Insert(If(printtitle.LastIndexOfAny(":?".ToCharArray) < 0, printtitle.Length, printtitle.LastIndexOfAny(":?".ToCharArray)), " (for Tier 3)")
+                            printtitle = printtitle.Insert(tierAt, " (for Tier 3)")
                     End Select
                 End If
 
