@@ -168,7 +168,6 @@ Err_Sub:
         Dim selected_number As Integer
         On Error Resume Next
         radioLookup = Nothing
-        selected_number = 0
         selected_number = CInt(item_number)
         For i = 1 To Varcollection.Item(item_name).lookup.Count
             ' item_number is a 1-based index into lookup; a non-numeric or out-of-range number

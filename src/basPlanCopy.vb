@@ -1132,10 +1132,8 @@ L14:
             End If
             last_amo_section = amo_section
         Next
-        If src_v Then
-            If dst_src <> dst_dst Then
-                SectionD_OpSup_Status_Change = True
-            End If
+        If src_v AndAlso dst_src <> dst_dst Then
+            SectionD_OpSup_Status_Change = True
         End If
 
         Exit Function
