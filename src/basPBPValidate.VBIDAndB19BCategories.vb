@@ -441,10 +441,10 @@ Public Sub ValidateB19BCategorySections(ByVal locvars As Collection, ByRef Error
                 ' ";1a;2;". This relies on each stored entry ending with ';'.
                 AGN = ";" & Trim(ListDataObj.Tables("BASE").Rows(myloop)("PBP_B19B_ADD_NMC_BENDESC_CATS") & vbNullString)
                 AGEX = ";" & Trim(ListDataObj.Tables("BASE").Rows(myloop)("PBP_B19B_ADD_EXEMPT_NMC_CATS") & vbNullString)
-                ' A package is checked only when both lists hold at least one entry. A blank
-                ' column becomes just ";" after the prefix. A package with exempt categories but
-                ' an empty additional list is skipped.
-                If AGN <> vbNullString And AGN <> ";" And AGEX <> vbNullString And AGEX <> ";" Then
+                ' A package is checked only when its exempt list holds at least one entry. A blank
+                ' column becomes just ";" after the prefix. With an empty additional list, every
+                ' exempt category is reported.
+                If AGEX <> vbNullString And AGEX <> ";" Then
                     'Check all group Add NMC Categories
                     For i = 1 To numAGNCats
                         ' AGroupName is read at i - 1 while AGroup is read at i. The name list is

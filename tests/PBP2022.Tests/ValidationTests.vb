@@ -279,4 +279,20 @@ Public Class ValidationTests
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
+    ''' <summary>A B19B package's exempt category must also be an additional category, also when the additional list is empty.</summary>
+    <Fact>
+    Public Sub ValidateB19BReportsAnExemptCategoryThatIsNoAdditionalCategory()
+        NewPlan()
+        For Each cat As String In {"13a", "13b"}
+            Transaction.TransactionExecute(basPBPShare.PBPDictConn, "INSERT INTO picklist_lookup(fieldname,category_id,nmc_display,custom_display) VALUES('PBP_B19B_ADD_NMC_BENDESC_CATS','" & cat & "',-1,'')")
+        Next
+        Transaction.TransactionExecute(basPBPShare.VBIDDataConn, "INSERT INTO PBPB19_4_VBID(QID,PBP_VBID_GROUP_ID,PBP_B19B_ADD_NMC_BENDESC_CATS,PBP_B19B_ADD_EXEMPT_NMC_CATS) VALUES('" & QID & "','1','13a;','13a;13b;')")
+        Dim errors As List(Of String) = Validate("WKSHTB19")
+        Assert.Contains(errors, Function(x) x.Contains("Package 1 - 13b: "))
+        Assert.DoesNotContain(errors, Function(x) x.Contains("Package 1 - 13a: "))
+        Transaction.TransactionExecute(basPBPShare.VBIDDataConn, "UPDATE PBPB19_4_VBID SET PBP_B19B_ADD_NMC_BENDESC_CATS=NULL")
+        Assert.Contains(Validate("WKSHTB19"), Function(x) x.Contains("Package 1 - 13a: "))
+        Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
+    End Sub
+
 End Class
