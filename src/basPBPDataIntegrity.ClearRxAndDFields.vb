@@ -66,9 +66,8 @@ Error_Handler:
         If ShowErrors = True Then
             MsgBox("An error has occurred in Clear_wkmrx_fields.  Please see your System Administrator for assistance." & vbCrLf & vbCrLf & "Error: " & Err.Description & " (" & Err.Number & ")")
         Else
-            ' When ShowErrors is False, execution continues after the failing statement, so the
-            ' function can still reach the end and return True.
-            Resume Next
+            ' When ShowErrors is False, the function ends without a message and returns False.
+            Exit Function
         End If
         Clear_WKMRX_Fields = False
         rs = Nothing

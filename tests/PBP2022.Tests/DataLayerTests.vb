@@ -91,4 +91,16 @@ Public Class DataLayerTests
         Return String.Join(",", ds.Tables("BASE").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString()))
     End Function
 
+    <Fact>
+    Public Sub ClearingRxWhoseQueryFailsWithErrorsHiddenReportsFalse()
+        Setup()
+        Execute("INSERT INTO PBPMRX_T (QID, MRX_TIER_ID) VALUES ('H1234001000', '1')")
+        Execute("DROP TABLE PBPMRX")
+        basMain.ShowErrors = False
+        Dim cleared As Object = Nothing
+        ImportExportTests.Answered(Sub() cleared = GetType(basPBPDataIntegrity).GetMethod("Clear_WKMRX_Fields", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Static).Invoke(Nothing, {"H1234001000"}))
+        Assert.False(CBool(cleared))
+        Assert.Equal("1", Scalar("SELECT count(*) FROM PBPMRX_T"))
+    End Sub
+
 End Class
