@@ -228,6 +228,18 @@ Public Class DataEntryTests
         Assert.Equal("3.33", Transaction.GetScalar("SELECT MRX_TIER_RSTD_COPAY_DAILY FROM PBPMRX_T WHERE QID='" & QID & "' AND MRX_TIER_ID='2'", basPBPShare.PBPDataConn))
     End Sub
 
+    ' Gap screen with gap coverage on tiers 3 and 4 ("0001100": tier N at position N + 1): each
+    ' tier's days supply is checked against its own position, so only tiers 3 and 4 lock.
+    <Fact>
+    Public Sub TheGapScreenLocksTheFieldsOfTheGapCoveredTiersOnly()
+        OpenScreenSet("MRXSS000", "rx1")
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "UPDATE PBPMRX SET MRX_ALT_PRE_ICL_COST_SHARE='1', MRX_ALT_COV_LMT_YN='1', MRX_ALT_GAP_COVG_YN='1', MRX_ALT_GAP_COVG_TIER='0001100' WHERE QID='" & QID & "'")
+        PublicDeclares.de_public.tier = True
+        ManageVars.Load_Dictionary_Variables(PublicDeclares.ScreenVars, "rxgap")
+        ManageVars.SwitchToReadOnlyVars(PublicDeclares.ScreenVars, "rxgap__GAP")
+        Assert.Equal({False, True, True, False}, {2, 3, 4, 5}.Select(Function(t) CBool(PublicDeclares.ScreenVars("MRX_TIER_RSTD_1M_NUM_" & t).disabled)).ToArray())
+    End Sub
+
     ' Packages > Copy Package on a VBID package screen: after both questions are answered (closing a
     ' question counts as Yes, as MsgBoxYN reads it), package 2 holds package 1's answers.
     <Fact>
