@@ -701,16 +701,16 @@ Cleanup:
 
 
                     If Trim(Varcollection(i).fieldname_DISPLAY & "") <> vbNullString Then
-                        ' Names ending in a digit are also added in template form, with "_<digit>"
-                        ' replaced by "@TIERNUM". Example: "MRX_TIER_INCLUDES_3" adds
+                        ' Names ending in a digit are also added in template form, with the final
+                        ' "_<digit>" replaced by "@TIERNUM". Example: "MRX_TIER_INCLUDES_3" adds
                         ' "'MRX_TIER_INCLUDES@TIERNUM'", and the template is added once however
                         ' many tiers share it.
                         If IsNumeric(Mid(Varcollection(i).fieldname_DISPLAY, Varcollection(i).fieldname_DISPLAY.length, 1)) Then
                             'need to make a change here for year rollover - issue #PBPV10-218
 
-                            If InStr(fieldnames & "',", "'" & Varcollection(i).fieldname_DISPLAY.Replace("_" & Mid(Varcollection(i).fieldname_DISPLAY, Varcollection(i).fieldname_DISPLAY.length, 1), "@TIERNUM") & "',") = 0 Then
+                            If InStr(fieldnames & "',", "'" & Mid(Varcollection(i).fieldname_DISPLAY, 1, Varcollection(i).fieldname_DISPLAY.length - 2) & Replace(Right(Varcollection(i).fieldname_DISPLAY, 2), "_" & Right(Varcollection(i).fieldname_DISPLAY, 1), "@TIERNUM") & "',") = 0 Then
 
-                                fieldnames = fieldnames & "'" & Varcollection(i).fieldname_DISPLAY.Replace("_" & Mid(Varcollection(i).fieldname_DISPLAY, Varcollection(i).fieldname_DISPLAY.length, 1), "@TIERNUM") & "',"
+                                fieldnames = fieldnames & "'" & Mid(Varcollection(i).fieldname_DISPLAY, 1, Varcollection(i).fieldname_DISPLAY.length - 2) & Replace(Right(Varcollection(i).fieldname_DISPLAY, 2), "_" & Right(Varcollection(i).fieldname_DISPLAY, 1), "@TIERNUM") & "',"
 
                             End If
                         End If

@@ -240,6 +240,18 @@ Public Class DataEntryTests
         Assert.Equal({False, True, True, False}, {2, 3, 4, 5}.Select(Function(t) CBool(PublicDeclares.ScreenVars("MRX_TIER_RSTD_1M_NUM_" & t).disabled)).ToArray())
     End Sub
 
+    ' Tier 1's days supply, MRX_TIER_RSTD_1M_NUM_1, finds the rules of its template
+    ' MRX_TIER_RSTD_1M_NUM@TIERNUM: the gap screen's rule that enables the tiers with gap coverage.
+    <Fact>
+    Public Sub ATierOneFieldLoadsTheRulesOfItsTierTemplate()
+        OpenScreenSet("MRXSS000", "rxgap")
+        Dim vars As New Collection
+        vars.Add(New clsSuperVar With {.fieldname = "MRX_TIER_RSTD_1M_NUM", .fieldname_display = "MRX_TIER_RSTD_1M_NUM_1", .edittype = "7"}, "MRX_TIER_RSTD_1M_NUM_1")
+        Dim rules As New PublicDeclares.RuleCollection
+        ManageVars.Load_Dictionary_Rules_Medquest(rules, vars)
+        Assert.True(rules.ContainsKey("MRX_ALT_GAP_COVG_TIER"))
+    End Sub
+
     ' Packages > Copy Package on a VBID package screen: after both questions are answered (closing a
     ' question counts as Yes, as MsgBoxYN reads it), package 2 holds package 1's answers.
     <Fact>
