@@ -100,7 +100,8 @@ Public Class frmUserMaintenance
 
                 dbSoft.runNoQuerySQL(sSQL, connStr)
 #Else
-                ' A row with no saved name is a new user; a renamed Super User is renamed everywhere.
+                ' A row with no saved name is a new user; a renamed Super User is renamed everywhere,
+                ' unless another user has that name.
                 If sActionName = "" Then
                     If UserExists(sUID) Then
                         MyErrorBox("User " & sUID & " already exists.")
@@ -108,7 +109,11 @@ Public Class frmUserMaintenance
                         AddNewUser(sUID, "U")
                     End If
                 ElseIf sActionName <> sUID And bIsAdmin Then
-                    UpdateSuperUser(sActionName, sUID)
+                    If UserExists(sUID) And UCase(sUID) <> UCase(sActionName) Then
+                        MyErrorBox("User " & sUID & " already exists.")
+                    Else
+                        UpdateSuperUser(sActionName, sUID)
+                    End If
                 End If
 #End If
             Next

@@ -75,6 +75,25 @@ Public Class MaintenanceTests
         End Using
     End Sub
 
+    ''' <summary>Save refuses to rename the Super User to another user's name, which would leave two users of that name.</summary>
+    <Fact>
+    Public Sub SuperUserIsNotRenamedToAnExistingUsersName()
+        Exec(basPBPShare.PBPDataConn, "INSERT INTO [user](username,access) VALUES('JSMITH','U')")
+        Using closer As Windows.Forms.Timer = TestData.DialogCloser(New List(Of String)), form As New frmUserMaintenance
+            closer.Start()
+            form.Show()
+            With form.dgvUsers
+                .CurrentCell = .Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Cells("UID").Value = "ADMIN").Cells("UID")
+                .BeginEdit(True)
+                .EditingControl.Text = "jsmith"
+                .EndEdit()
+            End With
+            form.btnSave.PerformClick()
+        End Using
+        Assert.Equal("S", Value(basPBPShare.PBPDataConn, "SELECT access FROM [user] WHERE username='ADMIN'"))
+        Assert.Equal("1", Value(basPBPShare.PBPDataConn, "SELECT COUNT(*) FROM [user] WHERE username='JSMITH'"))
+    End Sub
+
     <Fact>
     Public Sub AssignIsRefusedForAnOpenPlanUntilItsOpenFlagIsReset()
         Dim cur As String = Nothing, msg As String = Nothing
