@@ -1058,7 +1058,6 @@ Exit0:
                                 updatestr = Replace(Replace(updatestr, "-", ""), ",", "")
                                 updatestr = Replace(Replace(updatestr, "$", ""), "%", "")
                                 Share.MsgBox("Invalid Numeric Value for " & updatestr & ". The invalid dash (-) and comma (,) and dollar sign ($) and percent (%) will be removed from the numeric value.")
-                                GoTo Exit0
                             End If
                         End If
 
@@ -1338,7 +1337,6 @@ Exit0:
                             If IsNumeric(updatestr) And (InStr(1, updatestr, "-") > 0 Or InStr(1, updatestr, ",") > 0) Then
                                 updatestr = Replace(Replace(updatestr, "-", ""), ",", "")
                                 Share.MsgBox("Invalid Numeric Value for " & updatestr & ". The invalid dash (-) and comma (,) will be removed from the numeric value.")
-                                GoTo Exit0
                             End If
                         End If
 

@@ -160,7 +160,7 @@ Public Class CopyPlanTests
         Dim conn As String = basPBPShare.PBPDataConn
         AddPlan(PriorConn, "H1234007000", "01", "1", "4")
         AddPlan(conn, "H1234002000", "01", "1", "1")
-        Exec(PriorConn, "UPDATE PBPB1 SET PBP_B1A_AUTH_YN='2',PBP_B1A_NOTES='2021 notes' WHERE QID='H1234007000'")
+        Exec(PriorConn, "UPDATE PBPB1 SET PBP_B1A_AUTH_YN='2',PBP_B1A_BENDESC_AMT_AD='1,000',PBP_B1A_NOTES='2021 notes' WHERE QID='H1234007000'")
         Exec(conn, "UPDATE PBPB1 SET PBP_B1A_AUTH_YN='1' WHERE QID='H1234002000'")
         Exec(PriorConn, "INSERT INTO PBPC_OON(QID,PBP_C_OON_OUTPT_GROUP_NUM_ID,PBP_C_OON_OUTPT_COPAY_YN) VALUES('H1234007000','1','1'),('H1234007000','2','2')")
         basCopyPriorYear.vbidArr = New Dictionary(Of String, Boolean) From {{"isToVbid", False}, {"isFromVbid", False}, {"do19a", False}, {"do19b", False}, {"doRx", False}}
@@ -171,10 +171,14 @@ Public Class CopyPlanTests
         Dim newFields As New Collection
         newFields.Add(New clsFieldsReplace With {.fieldname = "PBP_B1A_AUTH_YN"}, "PBP_B1A_AUTH_YN")
 
-        Assert.True(basCopyPriorYear.UpdateTable(PriorConn, "H1234007000", "H1234002000", "PBPB1", {New KeyValuePair(Of String, String)("STATUS_B1", "1"), New KeyValuePair(Of String, String)("STATUS_B1", "4")}, newFields, Nothing, Nothing, "I", "", "", Nothing))
+        ' A prior amount written "1,000" is cleaned to 1000, and the rest of the row is still copied.
+        Using closer As System.Windows.Forms.Timer = TestData.DialogCloser(New List(Of String))
+            closer.Start()
+            Assert.True(basCopyPriorYear.UpdateTable(PriorConn, "H1234007000", "H1234002000", "PBPB1", {New KeyValuePair(Of String, String)("STATUS_B1", "1"), New KeyValuePair(Of String, String)("STATUS_B1", "4")}, newFields, Nothing, Nothing, "I", "", "", Nothing))
+        End Using
         Assert.True(basCopyPriorYear.DropInsertTable(PriorConn, "H1234007000", "H1234002000", "PBPC_OON", {"PBP_C_OON_OUTPT_GROUP_NUM_ID", "", ""}, False, Nothing, Nothing, Nothing, Nothing, False, False))
 
-        Assert.Equal("1|2021 notes|2", Value(conn, "SELECT PBP_B1A_AUTH_YN, PBP_B1A_NOTES, STATUS_B1 FROM PBPB1, PBP WHERE PBPB1.QID=PBP.QID AND PBP.QID='H1234002000'"))
+        Assert.Equal("1|1000|2021 notes|2", Value(conn, "SELECT PBP_B1A_AUTH_YN, PBP_B1A_BENDESC_AMT_AD, PBP_B1A_NOTES, STATUS_B1 FROM PBPB1, PBP WHERE PBPB1.QID=PBP.QID AND PBP.QID='H1234002000'"))
         Assert.Equal("1|1;2|2", Value(conn, "SELECT PBP_C_OON_OUTPT_GROUP_NUM_ID, PBP_C_OON_OUTPT_COPAY_YN FROM PBPC_OON WHERE QID='H1234002000' ORDER BY PBP_C_OON_OUTPT_GROUP_NUM_ID"))
     End Sub
 
