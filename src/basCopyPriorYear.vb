@@ -1811,7 +1811,7 @@ updateerror:
                 Case 2
                     If locField.fieldname = "MRX_D_PMM_FLEX_CHK" Then
                         ' convert Sun, Mon, Tue , Wed, Thur, Fri, Sat to Mon, Tue, Wed, Thur, Fri, Sat and Sun
-                        Return "0" & Mid(oldvalue, 2, 1) & Mid(oldvalue, 3, 1) & Mid(oldvalue, 4, 1) & Mid(oldvalue, 5, 1) & Mid(oldvalue, 6, 1) & Mid(oldvalue, 1, 1)
+                        Return Mid(oldvalue, 2, 1) & Mid(oldvalue, 3, 1) & Mid(oldvalue, 4, 1) & Mid(oldvalue, 5, 1) & Mid(oldvalue, 6, 1) & Mid(oldvalue, 7, 1) & Mid(oldvalue, 1, 1)
                     ElseIf locField.fieldname = "PBP_B14E_MAXENR_EHC" Then
                         ' Example: "ABCDEF" becomes "FBCDE".
                         Return Mid(oldvalue, 6, 1) & Mid(oldvalue, 2, 1) & Mid(oldvalue, 3, 1) & Mid(oldvalue, 4, 1) & Mid(oldvalue, 5, 1)

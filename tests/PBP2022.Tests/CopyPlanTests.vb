@@ -182,4 +182,11 @@ Public Class CopyPlanTests
         Assert.Equal("1|1;2|2", Value(conn, "SELECT PBP_C_OON_OUTPT_GROUP_NUM_ID, PBP_C_OON_OUTPT_COPAY_YN FROM PBPC_OON WHERE QID='H1234002000' ORDER BY PBP_C_OON_OUTPT_GROUP_NUM_ID"))
     End Sub
 
+    ''' <summary>The prior Sunday-first weekday flags come over Monday-first, Saturday kept.</summary>
+    <Fact>
+    Public Sub PriorYearCopyMovesSundayToTheEndOfTheWeekdayFlags()
+        Dim flex As New clsFieldsReplace With {.fieldname = "MRX_D_PMM_FLEX_CHK", .edittype = 2}
+        Assert.Equal("0000011", basCopyPriorYear.Convert_Old_Fieldvalue("1000001", flex))
+    End Sub
+
 End Class
