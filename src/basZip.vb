@@ -71,6 +71,8 @@ Module basZip
         ' The VB upper bound makes this 2049 bytes.
         Dim buffer As Byte() = New Byte(2048) {}
         Dim e As ZipEntry
+        ' With no ZipPath (Nothing or empty), the folder is worked out again for every entry.
+        Dim blnEntryFolder As Boolean = (ZipPath = Nothing)
 
         Try
             'Get the first entry in the zip file
@@ -82,17 +84,16 @@ Module basZip
                 strDir = System.IO.Path.GetDirectoryName(e.Name)
                 strFileName = System.IO.Path.GetFileName(e.Name)
 
-                ' Also true for an empty string. When UseZipDirectory is set, after the first entry
-                ' ZipPath holds that entry's folder, so later entries skip this block and are written
-                ' to that same folder.
-                If ZipPath = Nothing Then
+                ' When UseZipDirectory is set, each entry is written to its own folder, which must lie
+                ' inside the current directory; a file at the archive's root stays in that directory.
+                If blnEntryFolder Then
                     If Not IsInsideCurrentDirectory(strDir) Then
                         Throw New InvalidDataException("Zip entry '" & e.Name & "' points outside the extraction folder.")
                     End If
 
                     If UseZipDirectory = True Then
                         'Make directory
-                        System.IO.Directory.CreateDirectory(strDir)
+                        If strDir <> String.Empty Then System.IO.Directory.CreateDirectory(strDir)
                         ZipPath = strDir
                     Else
                         ZipPath = String.Empty

@@ -55,6 +55,30 @@ Public Class ImportExportTests
         Assert.Equal("stale H1234001000", Rows(target & "/PBP2022.MDB", "PBPB1", "PBP_B1A_NOTES & ' ' & QID"))
     End Sub
 
+    ' Unzipped with its own folders, an archive's entries each land in their folder, so files of
+    ' one name in two folders are both kept, and a file at its root stays at the top.
+    <Fact>
+    Public Sub UnzippingWithTheZipFoldersKeepsEachEntryInItsFolder()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(folder & "/out")
+        Using zip As New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(folder & "/folders.zip"))
+            For Each entry As String In {"top.txt", "a/x.txt", "b/x.txt"}
+                zip.PutNextEntry(New ICSharpCode.SharpZipLib.Zip.ZipEntry(entry))
+                zip.Write(Text.Encoding.ASCII.GetBytes(entry), 0, entry.Length)
+            Next
+        End Using
+        Dim current As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(folder & "/out")
+        Try
+            basZip.UnzipFile(folder & "/folders.zip", True)
+        Finally
+            Directory.SetCurrentDirectory(current)
+        End Try
+        For Each entry As String In {"top.txt", "a/x.txt", "b/x.txt"}
+            Assert.Equal(entry, File.ReadAllText(folder & "/out/" & entry))
+        Next
+    End Sub
+
     ''' <summary>
     ''' A data folder holding the plans given, each with a row in PBP, PBPB1 (its notes set to
     ''' value), PBPB10_VBID and pbpplans, and an empty import/export folder "ie".
