@@ -1312,6 +1312,7 @@ EXIT_SUB:
                         Cursor.Current = Cursors.Default
                         Share.FuOKMsgBox("Package #" & from & " successfully copied to Package #" & toPackage)
                     Catch r As Exception
+                        PublicDeclares.startDataEntryflag = False
                         Share.MsgBox(r.Message + "Error Copying VBID Package data")
 
                     End Try

@@ -307,4 +307,24 @@ Public Class DataEntryTests
         Assert.Equal(0.0, result)
     End Sub
 
+    ' Copy Package whose screen reload fails (here the goto list is emptied): the error is
+    ' shown, and the loader's flag is lowered again so that later edits are saved.
+    <Fact>
+    Public Sub AFailedReloadAfterCopyPackageLeavesEditsSaved()
+        TheVbidPackageCountCreatesThePackages()
+        Dim toPackage As System.Windows.Forms.MenuItem = New System.Windows.Forms.MenuItem("From Package #1").MenuItems.Add("To Package #2")
+        Dim dialogs As List(Of String)
+        Using entry As New frmdataentry
+            PublicDeclares.de_public.currentform = entry
+            PublicDeclares.startDataEntryflag = True
+            basSilverPlatter.SilverLoadAllScreens(Nothing, Nothing, Nothing, False, "WKSHTB19", PublicDeclares.Screens)
+            basSilverPlatter.LoadScreenCombo(entry.cmbgoto, "", False, "b19_a_b1_GROUP1")
+            entry.cmbgoto.Items.Clear()
+            PublicDeclares.startDataEntryflag = False
+            dialogs = ImportExportTests.Answered(Sub() entry.CopyVBIDPackage(toPackage, EventArgs.Empty))
+        End Using
+        Assert.EndsWith("Error Copying VBID Package data", dialogs.Last())
+        Assert.False(PublicDeclares.startDataEntryflag)
+    End Sub
+
 End Class
