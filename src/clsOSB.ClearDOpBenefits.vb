@@ -72,7 +72,7 @@ Partial Public Class clsOSB
                     gothit = 1 ' reset to start at first sub
                     ' compare to values on main page
                     If InStr(";" & Codes, "VT") > 0 And OSB_Collection("PBP_C_VT_US_MO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "VT;", "")
+                        Codes = Replace(Codes, "VT;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";CVT;", local_click_gothit)
                     End If
                     gothit = gothit + 1
@@ -84,24 +84,24 @@ Partial Public Class clsOSB
                         ' For this category all three fields must be something other than "3"
                         ' before it is flagged.
                         If InStr(";" & Codes, "1a") > 0 And OSB_Collection("PBP_B1A_BENDESC_AMO_UP").Value & vbNullString <> "3" And OSB_Collection("PBP_B1A_BENDESC_AMO_AD").Value & vbNullString <> "3" And OSB_Collection("PBP_B1A_BENDESC_AMO_NMCS").Value & vbNullString <> "3" Then
-                            Replace(Codes, "1a;", "")
+                            Codes = Replace(Codes, "1a;", "")
                             UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B1A;", local_click_gothit)
                         End If
                     Else
                         If InStr(";" & Codes, "1a") > 0 And OSB_Collection("PBP_B1A_BENDESC_AMO_IACT_BONLY").Value & vbNullString <> "3" Then
-                            Replace(Codes, "1a;", "")
+                            Codes = Replace(Codes, "1a;", "")
                             UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B1AB;", local_click_gothit)
                         End If
                     End If
                     gothit = gothit + 1
                     If basic_version = "1" Then
                         If InStr(";" & Codes, "1b") > 0 And OSB_Collection("PBP_B1B_BENDESC_AMO_AD").Value & vbNullString <> "3" And OSB_Collection("PBP_B1B_BENDESC_AMO_NMCS").Value & vbNullString <> "3" Then
-                            Replace(Codes, "1b;", "")
+                            Codes = Replace(Codes, "1b;", "")
                             UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B1B;", local_click_gothit)
                         End If
                     Else
                         If InStr(";" & Codes, "1b") > 0 And OSB_Collection("PBP_B1B_BENDESC_AMO_BONLY").Value & vbNullString <> "3" Then
-                            Replace(Codes, "1b;", "")
+                            Codes = Replace(Codes, "1b;", "")
                             UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B1BB;", local_click_gothit)
                         End If
                     End If
@@ -109,12 +109,12 @@ Partial Public Class clsOSB
                     gothit = gothit + 1
                     If basic_version = "1" Then
                         If InStr(";" & Codes, "2") > 0 And OSB_Collection("PBP_B2_BENDESC_AMO_NMCS").Value & vbNullString <> "3" And OSB_Collection("PBP_B2_BENDESC_AMO_AD").Value & vbNullString <> "3" Then
-                            Replace(Codes, "2;", "")
+                            Codes = Replace(Codes, "2;", "")
                             UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B2;", local_click_gothit)
                         End If
                     Else
                         If InStr(";" & Codes, "2") > 0 And OSB_Collection("PBP_B2_BENDESC_AMO_BONLY").Value & vbNullString <> "3" Then
-                            Replace(Codes, "2;", "")
+                            Codes = Replace(Codes, "2;", "")
                             UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B2B;", local_click_gothit)
                         End If
                     End If
@@ -123,25 +123,25 @@ Partial Public Class clsOSB
                     ' The checks for 3-1 through 3-4 each test their own field, all report B3, and
                     ' each takes its own position.
                     If InStr(";" & Codes, "3-1") > 0 And OSB_Collection("PBP_B3_BENDESC_AMO_CRS").Value & vbNullString <> "3" Then
-                        Replace(Codes, "3-1;", "")
+                        Codes = Replace(Codes, "3-1;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B3;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "3-2") > 0 And OSB_Collection("PBP_B3_BENDESC_AMO_ICRS").Value & vbNullString <> "3" Then
-                        Replace(Codes, "3-2;", "")
+                        Codes = Replace(Codes, "3-2;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B3;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "3-3") > 0 And OSB_Collection("PBP_B3_BENDESC_AMO_PRS").Value & vbNullString <> "3" Then
-                        Replace(Codes, "3-3;", "")
+                        Codes = Replace(Codes, "3-3;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B3;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "3-4") > 0 And OSB_Collection("PBP_B3_BENDESC_AMO_SETPAD").Value & vbNullString <> "3" Then
-                        Replace(Codes, "3-4;", "")
+                        Codes = Replace(Codes, "3-4;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B3;", local_click_gothit)
                     End If
 
@@ -149,33 +149,33 @@ Partial Public Class clsOSB
                     ' No main-page field is tested here, so 4a is flagged whenever it is found in
                     ' Codes.
                     If InStr(";" & Codes, "4a") > 0 Then
-                        Replace(Codes, "4a;", "")
+                        Codes = Replace(Codes, "4a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B4A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "4b") > 0 Then
-                        Replace(Codes, "4b;", "")
+                        Codes = Replace(Codes, "4b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B4B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     ' All three 4c fields must be something other than "3" before 4c is flagged.
                     If InStr(";" & Codes, "4c") > 0 And OSB_Collection("PBP_B4C_BENDESC_AMO_WEC").Value & vbNullString <> "3" And OSB_Collection("PBP_B4C_BENDESC_AMO_WUC").Value & vbNullString <> "3" And OSB_Collection("PBP_B4C_BENDESC_AMO_WET").Value & vbNullString <> "3" Then
-                        Replace(Codes, "4c;", "")
+                        Codes = Replace(Codes, "4c;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B4C;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     ' 5 and 6 test no main-page field, so they are flagged whenever found.
                     If InStr(";" & Codes, "5") > 0 Then
-                        Replace(Codes, "5;", "")
+                        Codes = Replace(Codes, "5;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B5;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "6") > 0 Then
-                        Replace(Codes, "6;", "")
+                        Codes = Replace(Codes, "6;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B6;", local_click_gothit)
                     End If
 
@@ -183,67 +183,67 @@ Partial Public Class clsOSB
                     ' 7a, 7c, 7d, 7e and 7g through 7k test no main-page field, so they are
                     ' flagged whenever found. 7b and 7f each depend on their own fields.
                     If InStr(";" & Codes, "7a") > 0 Then
-                        Replace(Codes, "7a;", "")
+                        Codes = Replace(Codes, "7a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7b") > 0 And OSB_Collection("PBP_B7B_BENDESC_AMO_RC").Value & vbNullString <> "3" And OSB_Collection("PBP_B7B_BENDESC_AMO_OTHER").Value & vbNullString <> "3" Then
-                        Replace(Codes, "7b;", "")
+                        Codes = Replace(Codes, "7b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7c") > 0 Then
-                        Replace(Codes, "7c;", "")
+                        Codes = Replace(Codes, "7c;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7C;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7d") > 0 Then
-                        Replace(Codes, "7d;", "")
+                        Codes = Replace(Codes, "7d;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7D;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7e") > 0 Then
-                        Replace(Codes, "7e;", "")
+                        Codes = Replace(Codes, "7e;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7E;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7f") > 0 And OSB_Collection("PBP_B7F_BENDESC_AMO_RF").Value & vbNullString <> "3" Then
-                        Replace(Codes, "7f;", "")
+                        Codes = Replace(Codes, "7f;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7F;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7g") > 0 Then
-                        Replace(Codes, "7g;", "")
+                        Codes = Replace(Codes, "7g;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7G;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7h") > 0 Then
-                        Replace(Codes, "7h;", "")
+                        Codes = Replace(Codes, "7h;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7H;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7i") > 0 Then
-                        Replace(Codes, "7i;", "")
+                        Codes = Replace(Codes, "7i;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7I;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7j") > 0 Then
-                        Replace(Codes, "7j;", "")
+                        Codes = Replace(Codes, "7j;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7J;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "7k") > 0 Then
-                        Replace(Codes, "7k;", "")
+                        Codes = Replace(Codes, "7k;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B7K;", local_click_gothit)
                     End If
 
@@ -251,117 +251,117 @@ Partial Public Class clsOSB
                     ' 8a through 9c test no main-page field. 9d is the only one in this group that
                     ' depends on a main-page value.
                     If InStr(";" & Codes, "8a") > 0 Then
-                        Replace(Codes, "8a;", "")
+                        Codes = Replace(Codes, "8a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B8A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "8b") > 0 Then
-                        Replace(Codes, "8b;", "")
+                        Codes = Replace(Codes, "8b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B8B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "9a") > 0 Then
-                        Replace(Codes, "9a;", "")
+                        Codes = Replace(Codes, "9a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B9A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "9b") > 0 Then
-                        Replace(Codes, "9b;", "")
+                        Codes = Replace(Codes, "9b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B9B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "9c") > 0 Then
-                        Replace(Codes, "9c;", "")
+                        Codes = Replace(Codes, "9c;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B9C;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "9d") > 0 And OSB_Collection("PBP_B9D_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "9d;", "")
+                        Codes = Replace(Codes, "9d;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B9D;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "10a") > 0 Then
-                        Replace(Codes, "10a;", "")
+                        Codes = Replace(Codes, "10a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B10A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(Codes, "10b") > 0 And OSB_Collection("PBP_B10B_BENDESC_AMO_PAL").Value & vbNullString <> "3" And OSB_Collection("PBP_B10B_BENDESC_AMO_AL").Value & vbNullString <> "3" Then
-                        Replace(Codes, "10b;", "")
+                        Codes = Replace(Codes, "10b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B10B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "11a") > 0 Then
-                        Replace(Codes, "11a;", "")
+                        Codes = Replace(Codes, "11a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B11A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "11b") > 0 Then
-                        Replace(Codes, "11b;", "")
+                        Codes = Replace(Codes, "11b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B11B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "11c") > 0 Then
-                        Replace(Codes, "11c;", "")
+                        Codes = Replace(Codes, "11c;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B11C;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "12") > 0 Then
-                        Replace(Codes, "12;", "")
+                        Codes = Replace(Codes, "12;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B12;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     ' Each of 13a through 13g depends on its own single field.
                     If InStr(";" & Codes, "13a") > 0 And OSB_Collection("PBP_B13A_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13a;", "")
+                        Codes = Replace(Codes, "13a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "13b") > 0 And OSB_Collection("PBP_B13B_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13b;", "")
+                        Codes = Replace(Codes, "13b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "13c") > 0 And OSB_Collection("PBP_B13C_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13c;", "")
+                        Codes = Replace(Codes, "13c;", "")
                         Mid(Codes, gothit, 1) = "0"
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13C;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "13d") > 0 And OSB_Collection("PBP_B13D_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13d;", "")
+                        Codes = Replace(Codes, "13d;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13D;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "13e") > 0 And OSB_Collection("PBP_B13E_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13e;", "")
+                        Codes = Replace(Codes, "13e;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13E;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "13f") > 0 And OSB_Collection("PBP_B13F_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13f;", "")
+                        Codes = Replace(Codes, "13f;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13F;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "13g") > 0 And OSB_Collection("PBP_B13G_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "13g;", "")
+                        Codes = Replace(Codes, "13g;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13G;", local_click_gothit)
                     End If
 
@@ -371,7 +371,7 @@ Partial Public Class clsOSB
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "14b") > 0 And OSB_Collection("PBP_B14B_BENDESC_RPE_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "14c;", "")
+                        Codes = Replace(Codes, "14c;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B14B;", local_click_gothit)
                     End If
 
@@ -379,7 +379,7 @@ Partial Public Class clsOSB
                     ' 14c is flagged only when none of these fields is "3". One "3" among them
                     ' keeps it.
                     If InStr(";" & Codes, "14c") > 0 And OSB_Collection("PBP_B14C_BENDESC_AMO_HEC").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_NTB").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_SC").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_MHC").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_EDM").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_TM").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_RAT").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_BSD").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_CS").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_ISA").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_PRS").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_MNT").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_IMR").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_RP").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_WIG").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_WM").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_AMO_AT").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_THP_MSG").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_ADCS").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_HBPC").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_IHSS").Value & vbNullString <> "3" And OSB_Collection("PBP_B14C_BENDESC_SCE").Value & vbNullString <> "3" Then
-                        Replace(Codes, "14c;", "")
+                        Codes = Replace(Codes, "14c;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B14C;", local_click_gothit)
                     End If
 
@@ -387,19 +387,19 @@ Partial Public Class clsOSB
                     ' 14d, 14e, 15 and 20 test no main-page field, so they are flagged whenever
                     ' found.
                     If InStr(";" & Codes, "14d") > 0 Then
-                        Replace(Codes, "14d;", "")
+                        Codes = Replace(Codes, "14d;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B14D;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "14e") > 0 Then
-                        Replace(Codes, "14e;", "")
+                        Codes = Replace(Codes, "14e;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B14E;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "15") > 0 Then
-                        Replace(Codes, "15;", "")
+                        Codes = Replace(Codes, "15;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B15;", local_click_gothit)
                     End If
 
@@ -407,43 +407,43 @@ Partial Public Class clsOSB
                     ' 16a, 16b, 17a, 17b, 18a and 18b are flagged only when all of their listed
                     ' fields are something other than "3".
                     If InStr(";" & Codes, "16a") > 0 And OSB_Collection("PBP_B16A_BENDESC_AMO_PC").Value & vbNullString <> "3" And OSB_Collection("PBP_B16A_BENDESC_AMO_FT").Value & vbNullString <> "3" And OSB_Collection("PBP_B16A_BENDESC_AMO_DX").Value & vbNullString <> "3" And OSB_Collection("PBP_B16A_BENDESC_AMO_OE").Value & vbNullString <> "3" Then
-                        Replace(Codes, "16a;", "")
+                        Codes = Replace(Codes, "16a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B16A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "16b") > 0 And OSB_Collection("PBP_B16B_BENDESC_AMO_ES").Value & vbNullString <> "3" And OSB_Collection("PBP_B16B_BENDESC_AMO_DS").Value & vbNullString <> "3" And OSB_Collection("PBP_B16B_BENDESC_AMO_RS").Value & vbNullString <> "3" And OSB_Collection("PBP_B16B_BENDESC_AMO_END").Value & vbNullString <> "3" And OSB_Collection("PBP_B16B_BENDESC_AMO_PERI").Value & vbNullString <> "3" And OSB_Collection("PBP_B16B_BENDESC_AMO_EXT").Value & vbNullString <> "3" And OSB_Collection("PBP_B16B_BENDESC_AMO_POO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "16b;", "")
+                        Codes = Replace(Codes, "16b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B16B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "17a") > 0 And OSB_Collection("PBP_B17A_BENDESC_AMO_REX").Value & vbNullString <> "3" And OSB_Collection("PBP_B17A_BENDESC_AMO_OTHER").Value & vbNullString <> "3" Then
-                        Replace(Codes, "17a;", "")
+                        Codes = Replace(Codes, "17a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B17A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "17b") > 0 And OSB_Collection("PBP_B17B_BENDESC_AMO_CL").Value & vbNullString <> "3" And OSB_Collection("PBP_B17B_BENDESC_AMO_EGI").Value & vbNullString <> "3" And OSB_Collection("PBP_B17B_BENDESC_AMO_EGS").Value & vbNullString <> "3" And OSB_Collection("PBP_B17B_BENDESC_AMO_EGF").Value & vbNullString <> "3" And OSB_Collection("PBP_B17B_BENDESC_AMO_UPG").Value & vbNullString <> "3" Then
-                        Replace(Codes, "17b;", "")
+                        Codes = Replace(Codes, "17b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B17B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "18a") > 0 And OSB_Collection("PBP_B18A_BENDESC_AMO_RHT").Value & vbNullString <> "3" And OSB_Collection("PBP_B18A_BENDESC_AMO_FHA").Value & vbNullString <> "3" Then
-                        Replace(Codes, "18a;", "")
+                        Codes = Replace(Codes, "18a;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B18A;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "18b") > 0 And OSB_Collection("PBP_B18B_BENDESC_AMO_IE").Value & vbNullString <> "3" And OSB_Collection("PBP_B18B_BENDESC_AMO_OE").Value & vbNullString <> "3" And OSB_Collection("PBP_B18B_BENDESC_AMO_OTE").Value & vbNullString <> "3" And OSB_Collection("PBP_B18B_BENDESC_AMO_AT").Value & vbNullString <> "3" Then
-                        Replace(Codes, "18b;", "")
+                        Codes = Replace(Codes, "18b;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B18B;", local_click_gothit)
                     End If
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, "20") > 0 Then
-                        Replace(Codes, "20;", "")
+                        Codes = Replace(Codes, "20;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B20;", local_click_gothit)
                     End If
 
@@ -451,7 +451,7 @@ Partial Public Class clsOSB
                     ' POS is the last position in the sequence. A new check added after it gets
                     ' the next number.
                     If InStr(";" & Codes, "POS") > 0 And OSB_Collection("PBP_C_POS_BENDESC_AMO").Value & vbNullString <> "3" Then
-                        Replace(Codes, "POS;", "")
+                        Codes = Replace(Codes, "POS;", "")
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";CPOS;", local_click_gothit)
                     End If
 

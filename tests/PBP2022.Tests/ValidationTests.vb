@@ -295,4 +295,28 @@ Public Class ValidationTests
         Assert.True(Dialogs.Count = 0, String.Join(vbLf, Dialogs))
     End Sub
 
+    ''' <summary>
+    ''' Clears the Section D packages as a change of the Section A enrollee type does
+    ''' (Clear_wkd_Op_Benefits): packages given as "identifier|categories|other benefits"; gives
+    ''' "identifier|categories" for each package left.
+    ''' </summary>
+    Private Function ClearPackages(ParamArray packages As String()) As String()
+        For Each p As String In packages
+            Dim f As String() = p.Split("|"c)
+            Exec("INSERT INTO PBPD_OPT(QID,PBP_D_OPT_IDENTIFIER,PBP_D_OPT_SECB_CATS,PBP_D_OPT_OTHER_BENEFITS) VALUES('" & QID & "','" & f(0) & "','" & f(1) & "','" & f(2) & "')")
+        Next
+        Open("WKSHTA")
+        DataEntryOSBObject.Clear_wkd_Op_Benefits(QID, "PARTABOPT")
+        Dim d As DataTable = OpenRecordset("SELECT PBP_D_OPT_IDENTIFIER,PBP_D_OPT_SECB_CATS FROM PBPD_OPT WHERE QID='" & QID & "' ORDER BY PBP_D_OPT_IDENTIFIER", basPBPShare.PBPDataConn).Tables("BASE")
+        Return d.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0) & "|" & r(1))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ClearingOptionalPackagesRemovesCategoriesSectionBDoesNotOfferAsOptional()
+        NewPlan()
+        SetField("PBP_B7B_BENDESC_AMO_RC", "3")
+        Assert.Equal({"001|7b;"}, ClearPackages("001|7b;13a;|"))
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
+    End Sub
+
 End Class
