@@ -319,4 +319,14 @@ Public Class ValidationTests
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
+    ''' <summary>3-2 and 17a, optional in Section B, stay: they are not taken for 2 and 7a, which are not.</summary>
+    <Fact>
+    Public Sub ClearingOptionalPackagesKeepsCategoriesWhoseCodesContainAnother()
+        NewPlan()
+        SetField("PBP_B3_BENDESC_AMO_ICRS", "3")
+        SetField("PBP_B17A_BENDESC_AMO_REX", "3")
+        Assert.Equal({"001|3-2;17a;"}, ClearPackages("001|3-2;17a;|"))
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
+    End Sub
+
 End Class
