@@ -337,7 +337,6 @@ Partial Public Class clsOSB
                     gothit = gothit + 1
                     If InStr(";" & Codes, ";13c;") > 0 And OSB_Collection("PBP_B13C_BENDESC_AMO").Value & vbNullString <> "3" Then
                         Codes = Mid(Replace(";" & Codes, ";13c;", ";"), 2)
-                        Mid(Codes, gothit, 1) = "0"
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B13C;", local_click_gothit)
                     End If
 

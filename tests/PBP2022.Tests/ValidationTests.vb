@@ -329,4 +329,13 @@ Public Class ValidationTests
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
+    ''' <summary>13c, not optional in Section B, goes from a package and leaves the rest of its list as it was.</summary>
+    <Fact>
+    Public Sub ClearingOptionalPackagesRemoves13cAlone()
+        NewPlan()
+        SetField("PBP_B13A_BENDESC_AMO", "3")
+        Assert.Equal({"001|13a;"}, ClearPackages("001|13a;13c;|"))
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
+    End Sub
+
 End Class
