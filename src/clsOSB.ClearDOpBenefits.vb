@@ -466,9 +466,9 @@ Partial Public Class clsOSB
                     ' Only this row is updated, matched by qid and by its PBP_D_OPT_IDENTIFIER
                     ' with quotes doubled.
                     Call basSilverPlatter.SaveSQLToDatabase(tabname, SQLString & " AND PBP_D_OPT_IDENTIFIER='" & Replace(data_row("PBP_D_OPT_IDENTIFIER") & vbNullString, "'", "''") & "'", "PBP_D_OPT_SECB_CATS", Codes)
-                    ' The row is deleted only after its emptied list has been saved. Each deletion
-                    ' is counted for the warning.
-                    If Codes = vbNullString And data_row("PBP_D_OPT_SECB_CATS") = Nothing Then
+                    ' A row left with no categories and no step-up benefits is deleted after its
+                    ' emptied list has been saved. Each deletion is counted for the warning.
+                    If Codes = vbNullString And data_row("PBP_D_OPT_OTHER_BENEFITS") & vbNullString = vbNullString Then
                         click_gothit = click_gothit + 1
                         Call Transaction.TransactionExecute(PublicDeclares.de_public.public_de_dataconn, "DELETE FROM " & tabname & SQLString & " AND PBP_D_OPT_IDENTIFIER='" & Replace(data_row("PBP_D_OPT_IDENTIFIER") & vbNullString, "'", "''") & "'")
                     End If

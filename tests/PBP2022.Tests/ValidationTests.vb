@@ -338,4 +338,13 @@ Public Class ValidationTests
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
+    ''' <summary>A package left with no categories is deleted, with a warning, unless it has step-up benefits.</summary>
+    <Fact>
+    Public Sub ClearingOptionalPackagesDeletesAPackageLeftEmpty()
+        NewPlan()
+        Assert.Equal({"002|"}, ClearPackages("001|13a;|", "002|13a;|16a;"))
+        Assert.Contains(Dialogs, Function(x) x.Contains("One Section D Optional Supplemental Benefit Package was deleted"))
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
+    End Sub
+
 End Class
