@@ -370,7 +370,7 @@ Partial Public Class clsOSB
 
                     gothit = gothit + 1
                     If InStr(";" & Codes, ";14b;") > 0 And OSB_Collection("PBP_B14B_BENDESC_RPE_AMO").Value & vbNullString <> "3" Then
-                        Codes = Mid(Replace(";" & Codes, ";14c;", ";"), 2)
+                        Codes = Mid(Replace(";" & Codes, ";14b;", ";"), 2)
                         UpdateWkbWkdArray(BW_Names, OSP_update_codes, gothit, local_update_array(0), ";B14B;", local_click_gothit)
                     End If
 

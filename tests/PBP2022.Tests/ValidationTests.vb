@@ -347,4 +347,13 @@ Public Class ValidationTests
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
+    ''' <summary>14b, not optional in Section B, goes; 14c, optional, stays.</summary>
+    <Fact>
+    Public Sub ClearingOptionalPackagesRemoves14bNot14c()
+        NewPlan()
+        SetField("PBP_B14C_BENDESC_AMO_HEC", "3")
+        Assert.Equal({"001|14c;"}, ClearPackages("001|14b;14c;|"))
+        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
+    End Sub
+
 End Class
