@@ -311,30 +311,18 @@ Public Class ValidationTests
         Return d.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0) & "|" & r(1))).ToArray()
     End Function
 
+    ''' <summary>
+    ''' Each package loses just the categories Section B does not offer as optional, matched whole:
+    ''' 13a, 13c and 14b go; 7b, 3-2, 17a and 14c, optional, stay (3-2 and 17a are not taken for
+    ''' 2 and 7a).
+    ''' </summary>
     <Fact>
-    Public Sub ClearingOptionalPackagesRemovesCategoriesSectionBDoesNotOfferAsOptional()
+    Public Sub ClearingOptionalPackagesRemovesTheCategoriesSectionBDoesNotOfferAsOptional()
         NewPlan()
-        SetField("PBP_B7B_BENDESC_AMO_RC", "3")
-        Assert.Equal({"001|7b;"}, ClearPackages("001|7b;13a;|"))
-        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
-    End Sub
-
-    ''' <summary>3-2 and 17a, optional in Section B, stay: they are not taken for 2 and 7a, which are not.</summary>
-    <Fact>
-    Public Sub ClearingOptionalPackagesKeepsCategoriesWhoseCodesContainAnother()
-        NewPlan()
-        SetField("PBP_B3_BENDESC_AMO_ICRS", "3")
-        SetField("PBP_B17A_BENDESC_AMO_REX", "3")
-        Assert.Equal({"001|3-2;17a;"}, ClearPackages("001|3-2;17a;|"))
-        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
-    End Sub
-
-    ''' <summary>13c, not optional in Section B, goes from a package and leaves the rest of its list as it was.</summary>
-    <Fact>
-    Public Sub ClearingOptionalPackagesRemoves13cAlone()
-        NewPlan()
-        SetField("PBP_B13A_BENDESC_AMO", "3")
-        Assert.Equal({"001|13a;"}, ClearPackages("001|13a;13c;|"))
+        For Each field As String In {"PBP_B7B_BENDESC_AMO_RC", "PBP_B3_BENDESC_AMO_ICRS", "PBP_B17A_BENDESC_AMO_REX", "PBP_B14C_BENDESC_AMO_HEC"}
+            SetField(field, "3")
+        Next
+        Assert.Equal({"001|7b;", "002|3-2;17a;", "003|14c;7b;"}, ClearPackages("001|7b;13a;|", "002|3-2;17a;|", "003|13c;14b;14c;7b;|"))
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
@@ -344,15 +332,6 @@ Public Class ValidationTests
         NewPlan()
         Assert.Equal({"002|"}, ClearPackages("001|13a;|", "002|13a;|16a;"))
         Assert.Contains(Dialogs, Function(x) x.Contains("One Section D Optional Supplemental Benefit Package was deleted"))
-        Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
-    End Sub
-
-    ''' <summary>14b, not optional in Section B, goes; 14c, optional, stays.</summary>
-    <Fact>
-    Public Sub ClearingOptionalPackagesRemoves14bNot14c()
-        NewPlan()
-        SetField("PBP_B14C_BENDESC_AMO_HEC", "3")
-        Assert.Equal({"001|14c;"}, ClearPackages("001|14b;14c;|"))
         Assert.DoesNotContain(Dialogs, Function(x) x.Contains("error"))
     End Sub
 
