@@ -169,6 +169,7 @@ ERROR_HANDLER:
         Dim sBPTSpreadsheet As String
         Dim sBPTOLDSpreadsheet As String
         Dim sReturnCode As String = Nothing
+        Dim sMAReturnCode As String = Nothing
         Dim sBPTSheetsVer As Integer
         Dim mySet As DataSet = Nothing
         Dim needMABPT As Boolean
@@ -267,6 +268,7 @@ ERROR_HANDLER:
                 End If
             End If
         End If
+        sMAReturnCode = sReturnCode
 
         sBPTTemplate = Nothing
         sBPTSpreadsheet = Nothing
@@ -319,6 +321,8 @@ ERROR_HANDLER:
         sBPTTemplate = Nothing
         sBPTSpreadsheet = Nothing
 
+        ' A failed MA spreadsheet is reported even when the PD one after it succeeded.
+        If sReturnCode = "!@#$%SUCCESSFUL!@#$%" Then sReturnCode = sMAReturnCode
         If sReturnCode <> "!@#$%INVALIDWORKBOOK!@#$%" And
            sReturnCode <> "!@#$%BADERROR!@#$%" And
            sReturnCode <> "!@#$%NO_HPMS_DATA!@#$%" And

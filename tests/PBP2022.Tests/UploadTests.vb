@@ -55,6 +55,29 @@ Public Class UploadTests
         File.WriteAllText(Folder & QID & "MA.XML", "<bpt/>")
     End Sub
 
+    ''' <summary>
+    ''' CreateBPT itself for a plan of type 01 with Part D, the MA and PD templates in the startup
+    ''' folder (the test host's) for the call only; a broken MA template is plain text. noForAll
+    ''' stands for an earlier plan's answer "No, don't ask again" to both overwrite questions.
+    ''' </summary>
+    Private Function CreateBPTFromTemplates(ByVal brokenMA As Boolean, ByVal noForAll As Boolean) As String
+        basPBPShare.DontAskAgainMA = noForAll : basPBPShare.OverWriteMABPT = Not noForAll
+        basPBPShare.DontAskAgainPD = noForAll : basPBPShare.OverWritePDBPT = Not noForAll
+        Dim startup As String = Share.QualifyPath(Windows.Forms.Application.StartupPath)
+        File.Copy(Path.Combine(TestData.SourceFolder(), "BPT2022PD.XLSM"), startup & "BPT2022PD.XLSM", True)
+        File.Copy(Path.Combine(TestData.SourceFolder(), "BPT2022MA.XLSM"), startup & "BPT2022MA.XLSM", True)
+        If brokenMA Then File.WriteAllText(startup & "BPT2022MA.XLSM", "not a workbook")
+        Dim create = GetType(basBPT).GetMethod("CreateBPT", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Static)
+        Dim result As String = Nothing
+        Try
+            ImportExportTests.Answered(Sub() result = create.Invoke(Nothing, {Folder, QID, "01", "1", "2"}))
+            Return result
+        Finally
+            File.Delete(startup & "BPT2022MA.XLSM")
+            File.Delete(startup & "BPT2022PD.XLSM")
+        End Try
+    End Function
+
     Private Function Validate() As Boolean
         Dim options As New Collection
         options.Add(basPBPDataIntegrity.GetandLoad_PlanOptions(QID), QID)
@@ -74,6 +97,13 @@ Public Class UploadTests
             Assert.Equal(True, p.Workbook.Worksheets("BPT Information").Cells("B4").Value)
             Assert.NotNull(p.Workbook.VbaProject)
         End Using
+    End Sub
+
+    ''' <summary>The MA workbook fails in Excel and is removed; the PD one made after it does not turn that into success.</summary>
+    <Fact>
+    Public Sub AFailedMABPTIsReportedThoughThePDBPTIsMade()
+        Assert.Equal("!@#$%EXCELERROR!@#$%", CreateBPTFromTemplates(True, False))
+        Assert.Equal({False, True}, {File.Exists(Folder & QID & "_MA.XLSM"), File.Exists(Folder & QID & "_PD.XLSM")})
     End Sub
 
     <Fact>
