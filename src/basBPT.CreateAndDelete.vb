@@ -250,7 +250,7 @@ ERROR_HANDLER:
                     My.Computer.FileSystem.CopyFile(sBPTSpreadsheet, sBPTOLDSpreadsheet, True)
                 End If
             End If
-            If sBPTSheetsVer = 6 And OverWriteMABPT Then
+            If sBPTSheetsVer = 6 And (OverWriteMABPT Or Not My.Computer.FileSystem.FileExists(sBPTSpreadsheet)) Then
                 'TFS 226 use SNP eligibility sheet for Chronic conditions SNP plans
                 CreateBPT = "!@#$%CREATE_MA_SPREADSHEET!@#$%"
                 My.Computer.FileSystem.CopyFile(sBPTTemplate, sBPTSpreadsheet, True)
@@ -304,7 +304,7 @@ ERROR_HANDLER:
                     My.Computer.FileSystem.CopyFile(sBPTSpreadsheet, sBPTOLDSpreadsheet, True)
                 End If
             End If
-            If sBPTSheetsVer = 6 And OverWritePDBPT Then
+            If sBPTSheetsVer = 6 And (OverWritePDBPT Or Not My.Computer.FileSystem.FileExists(sBPTSpreadsheet)) Then
                 CreateBPT = "!@#$%CREATE_PD_SPREADSHEET!@#$%"
                 My.Computer.FileSystem.CopyFile(sBPTTemplate, sBPTSpreadsheet, True)
                 sReturnCode = PopulateBPTData(sBPTSpreadsheet, inQID, "PD")

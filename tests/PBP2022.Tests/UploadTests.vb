@@ -99,6 +99,14 @@ Public Class UploadTests
         End Using
     End Sub
 
+    ''' <summary>An earlier plan's "No, don't ask again" keeps existing BPTs; a plan without them still gets both.</summary>
+    <Fact>
+    Public Sub ANoForAllStillCreatesTheBPTsAPlanLacks()
+        Assert.Equal("!@#$%SUCCESSFUL!@#$%", CreateBPTFromTemplates(False, True))
+        Assert.True(File.Exists(Folder & QID & "_MA.XLSM"))
+        Assert.True(File.Exists(Folder & QID & "_PD.XLSM"))
+    End Sub
+
     ''' <summary>The MA workbook fails in Excel and is removed; the PD one made after it does not turn that into success.</summary>
     <Fact>
     Public Sub AFailedMABPTIsReportedThoughThePDBPTIsMade()
