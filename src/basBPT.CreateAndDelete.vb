@@ -440,7 +440,9 @@ ERROR_HANDLER:
         End If
 
         'TFS 226
-        If isEsrdChronicSNP Then
+        ' The synch has deleted the plan's rows by now, so the flag can read False; a plan type
+        ' given an MA workbook (sFile set above) may have had the ESRD-SNP one instead.
+        If isEsrdChronicSNP Or sFile <> Nothing Then
             sFile = My.Settings.UploadPath & UCase(inQID) & "_ESRD-SNP.XLSM"
             If My.Computer.FileSystem.FileExists(sFile) Then
                 My.Computer.FileSystem.DeleteFile(sFile)

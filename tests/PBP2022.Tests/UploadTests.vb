@@ -114,6 +114,18 @@ Public Class UploadTests
         Assert.Equal({False, True}, {File.Exists(Folder & QID & "_MA.XLSM"), File.Exists(Folder & QID & "_PD.XLSM")})
     End Sub
 
+    ''' <summary>
+    ''' The synch removes a dropped plan's rows before it deletes its BPTs; the ESRD-SNP workbook
+    ''' CreateBPT gave it, as a chronic-condition SNP plan of type 01, is still found.
+    ''' </summary>
+    <Fact>
+    Public Sub DeleteBPTFindsTheESRDSNPWorkbookOfADroppedPlan()
+        File.WriteAllText(Folder & QID & "_ESRD-SNP.XLSM", "")
+        Transaction.TransactionExecute(basPBPShare.PBPDataConn, "DELETE FROM pbp WHERE qid = '" & QID & "'")
+        Assert.True(basBPT.DeleteBPT(QID, "01", "2"))
+        Assert.False(File.Exists(Folder & QID & "_ESRD-SNP.XLSM"))
+    End Sub
+
     <Fact>
     Public Sub ValidationAcceptsAFinalizedBPTThatAgreesWithThePlan()
         CreateBPT()
