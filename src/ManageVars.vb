@@ -195,7 +195,7 @@ Module ManageVars
             Exit Sub
         Catch ex As Exception
             MsgBox("Cannot load dictionary variables:" & vbCrLf & ex.Message)
-            recordset.Dispose() : recordset = Nothing
+            If recordset IsNot Nothing Then recordset.Dispose() : recordset = Nothing
         End Try
     End Sub
     ''' <summary>
@@ -281,7 +281,7 @@ Module ManageVars
 
         Catch ex As Exception
             MsgBox("Cannot load screenset variables:" & "Key: " & vbCrLf & ex.Message)
-            recordset.Dispose() : recordset = Nothing
+            If recordset IsNot Nothing Then recordset.Dispose() : recordset = Nothing
         End Try
     End Sub
     ''' <summary>
@@ -376,7 +376,7 @@ Module ManageVars
             Exit Sub
         Catch ex As Exception
             MsgBox("Cannot load screenset variables:" & vbCrLf & ex.Message)
-            recordset.Dispose() : recordset = Nothing
+            If recordset IsNot Nothing Then recordset.Dispose() : recordset = Nothing
         End Try
     End Sub
 
@@ -435,7 +435,7 @@ Module ManageVars
             Exit Sub
         Catch ex As Exception
             MsgBox("Cannot load screenset variables:" & vbCrLf & ex.Message)
-            recordset.Dispose() : recordset = Nothing
+            If recordset IsNot Nothing Then recordset.Dispose() : recordset = Nothing
         End Try
     End Sub
 
@@ -762,7 +762,7 @@ Cleanup:
         Catch ex As Exception
             MsgBox("Cannot load dictionary rules:" & vbCrLf & ex.Message)
 
-            recordset.Dispose() : recordset = Nothing
+            If recordset IsNot Nothing Then recordset.Dispose() : recordset = Nothing
             Exit Sub
         End Try
     End Sub
@@ -873,7 +873,7 @@ Cleanup:
             Exit Sub
         Catch ex As Exception
             MsgBox("Cannot load dictionary variables:" & vbCrLf & ex.Message)
-            recordset.Dispose() : recordset = Nothing
+            If recordset IsNot Nothing Then recordset.Dispose() : recordset = Nothing
         End Try
     End Sub
     ''' <summary>
@@ -1620,8 +1620,7 @@ Cleanup:
             item_name <> eVar(v.PBP_B19A_SSBCI_YN)) OrElse
              item_name = eVar(v.PBP_B19A_SSBCI_BENDESC) Then
             ' This branch runs only for PBP_B19A_VBD_YN, PBP_B19A_UF_YN, PBP_B19A_SSBCI_YN or
-            ' PBP_B19A_SSBCI_BENDESC. Any error in the Try falls through to Return True, so the
-            ' change goes ahead without a prompt.
+            ' PBP_B19A_SSBCI_BENDESC. Any error in the Try is shown and cancels the change.
             Try
                 Dim invarsa As Boolean, invarsb As Boolean, invarsc As Boolean, invarsd As Boolean
                 ' The flags start as SetB19TypeBools sets them. The flag this change clears is
@@ -1880,7 +1879,9 @@ Cleanup:
                         End If
                     End If
                 End If
-            Catch
+            Catch ex As Exception
+                MsgBox("Cannot check the existing B19 packages:" & vbCrLf & ex.Message)
+                Return False
             End Try
             Return True
         ElseIf Not (item_name <> eVar(v.PBP_B19B_ADD_PACKAGE_NUM) AndAlso

@@ -327,4 +327,27 @@ Public Class DataEntryTests
         Assert.False(PublicDeclares.startDataEntryflag)
     End Sub
 
+    ' Turning the VBID answer off while the packages cannot be read: the change is cancelled with
+    ' a message, so no package goes without the question.
+    <Fact>
+    Public Sub AB19ChangeIsCancelledWhenThePackagesCannotBeChecked()
+        TheVbidPackageCountCreatesThePackages()
+        Transaction.TransactionExecute(basPBPShare.VBIDDataConn, "DROP TABLE PBPB19_4_VBID")
+        Dim confirmed As Boolean = True
+        Dim dialogs As List(Of String) = ImportExportTests.Answered(Sub() confirmed = ManageVars.ConfirmItem("", "2", "PBP_B19A_VBD_YN", PublicDeclares.ScreenVars, New PublicDeclares.ControlCollection, ""))
+        Assert.False(confirmed)
+        Assert.StartsWith("Cannot check the existing B19 packages", dialogs.Last())
+    End Sub
+
+    ' A screen whose dictionary query fails gives the loader's message and an empty screen.
+    <Fact>
+    Public Sub AScreenWhoseDictionaryCannotBeReadGivesTheMessage()
+        OpenScreenSet("WKSHTA", "a1")
+        PublicDeclares.publicData = New clsDataCache
+        Transaction.TransactionExecute(basPBPShare.PBPDictConn, "DROP TABLE views")
+        Dim dialogs As List(Of String) = ImportExportTests.Answered(Sub() ManageVars.Load_Dictionary_Variables(PublicDeclares.ScreenVars, "a1"))
+        Assert.StartsWith("Cannot load dictionary variables", dialogs.Last())
+        Assert.Equal(0, PublicDeclares.ScreenVars.Count)
+    End Sub
+
 End Class
