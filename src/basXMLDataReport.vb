@@ -1909,16 +1909,14 @@ ErrHandler:
                     locNewDelim = ";"
 
                     locvalstr = Nothing
-                    For i = 1 To Len(Trim(rsd_opt.Tables("BASE").Rows(j).Item("PBP_D_OPT_OTHER_BENEFITS") & Nothing)) Step 1
+                    For i = 0 To UBound(STEPUP_position_array) Step 1
                         'Step Through data
-                        If CDbl(Mid(rsd_opt.Tables("BASE").Rows(j).Item("PBP_D_OPT_OTHER_BENEFITS") & Nothing, i, 1)) = 1 _
-                          And InStr(1, ";7b;7f;10b;16a;16b;17a;17b;18a;18b;", ";" & i & ";") > 0 Then
+                        If InStr(1, ";" & rsd_opt.Tables("BASE").Rows(j).Item("PBP_D_OPT_OTHER_BENEFITS") & Nothing, ";" & STEPUP_position_array(i) & ";") > 0 Then
 
-                            tempKey = CStr(i)
+                            tempKey = STEPUP_position_array(i)
                             stepupfld = Nothing
 
                             locNewDelim = GetStepUp_TableName(tempKey, stepupfld)
-                            i = CInt(tempKey)
 
                             locvalstr = locvalstr & "'" & locNewDelim & "', "
 
@@ -2164,7 +2162,7 @@ Hell:
         'screenname, screentitle of the step-up screens
         Dim datasql_stepup As String = "select a.fieldname,a.preventprint,a.pcfile,a.edittype,a.fieldtitle,a.fielddata," _
                                              & "a.fieldformat,a.fieldvalue,a.tag, b.screenname," _
-                                             & "c.screensetname,c.order,c.screenlevel,c.title as screentitle,d.screensetname,d.order " _
+                                             & "c.screensetname,c.order,c.screenlevel,c.title as screentitle,c.fieldtitle as screen_fieldtitle,d.screensetname,d.order " _
                                              & "from master a, views b, screenlevel_xwalktest c, screensets d " _
                                              & "where a.fieldname = b.fieldname " _
                                              & "and b.screenname = c.screenname " _

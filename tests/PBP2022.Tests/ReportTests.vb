@@ -137,6 +137,31 @@ Public Class ReportTests
         Assert.Empty(Dialogs)
     End Sub
 
+    ''' <summary>
+    ''' A package's step-up categories are stored as codes ("16a;"): its step-up answers are
+    ''' reported, and so is the next package. The shipped dictionary puts neither PBP_D_NOTES2,
+    ''' which brings in the packages, nor a step-up screen set in the report, so both are added.
+    ''' </summary>
+    <Fact>
+    Public Sub XmlReportHoldsAPackagesStepUpsAndTheNextPackage()
+        Dim folder As String = NewPlan()
+        Transaction.TransactionExecute(basPBPShare.PBPDictConn, "INSERT INTO screensets(screensetname,listtitle,""order"") VALUES('STEP16A','Step-Up: Preventive Dental',90)")
+        Transaction.TransactionExecute(basPBPShare.PBPDictConn, "INSERT INTO views(screenname,fieldname,""order"") VALUES('d1','PBP_D_NOTES2',9)")
+        For Each sql As String In {
+            "INSERT INTO PBPD_OPT(QID,PBP_D_OPT_IDENTIFIER,PBP_D_OPT_OTHER_BENEFITS,PBP_D_AMT_OPT_PREMIUM) VALUES('H1234001000','001','16a;','10')",
+            "INSERT INTO PBPD_OPT(QID,PBP_D_OPT_IDENTIFIER,PBP_D_AMT_OPT_PREMIUM) VALUES('H1234001000','002','20')",
+            "INSERT INTO STEP16A(QID,PBP_D_OPT_IDENTIFIER,SQUISHID,PBP_B16A_BENDESC_YN) VALUES('H1234001000','001','H1234001000001','1')"}
+            Transaction.TransactionExecute(basPBPShare.PBPDataConn, sql)
+        Next
+        Global.PBP2022.My.Settings.ReportPath = folder & "\"
+        basXMLDataReport.GenerateXMLDataReport(New clsXMLReportArgs With {.SelectedQID = QID}, Worker, New DoWorkEventArgs(Nothing))
+        Dim doc As New XmlDocument With {.XmlResolver = Nothing}
+        doc.Load(Path.Combine(folder, "PBPXMLData_" & QID & ".xml"))
+        Assert.NotNull(doc.SelectSingleNode("//PBPReptRow[FieldName='PBP_B16A_BENDESC_YN']"))
+        Assert.Equal(2, doc.SelectNodes("//PBPReptRow[FieldName='PBP_D_AMT_OPT_PREMIUM']").Count)
+        Assert.Empty(Dialogs)
+    End Sub
+
     <Fact>
     Public Sub ExcelExportsHoldTheReports()
         Dim folder As String = NewPlan()
