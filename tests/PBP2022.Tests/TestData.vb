@@ -26,6 +26,8 @@ Public Module TestData
         PBP2022.My.Settings.DataPath = folder & "\"
         PBP2022.basPBPShare.PBPDictConn = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & folder & "\pbpdict2022.mdb"
         PBP2022.basMain.SetDataConnVars()
+        ' A new cache, as Main starts with: a cached query or table list belongs to one data folder.
+        PBP2022.PublicDeclares.publicData = New PBP2022.clsDataCache
         Return folder
     End Function
 
