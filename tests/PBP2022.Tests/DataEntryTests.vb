@@ -18,7 +18,6 @@ Public Class DataEntryTests
             Transaction.TransactionExecute(basPBPShare.PBPDataConn, "INSERT INTO " & t & "(QID) VALUES('" & QID & "')")
         Next
         ManageVars.LoadMasterPCFile()
-        PublicDeclares.publicData = New clsDataCache
         PublicDeclares.de_public = New clsPublicDeclares
         With PublicDeclares.de_public
             .public_de_screensetname = screenset

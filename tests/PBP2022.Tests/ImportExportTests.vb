@@ -87,7 +87,6 @@ Public Class ImportExportTests
         Dim folder As String = TestData.NewDataFolder()
         Directory.CreateDirectory(folder & "/ie")
         Global.PBP2022.My.Settings.ImpExpPath = folder & "/ie\"
-        PublicDeclares.publicData = New clsDataCache
         basPBPShare.CurrentUser = "TESTER"
         basMain.ShowErrors = False
         For Each qid As String In qids

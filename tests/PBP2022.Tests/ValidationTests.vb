@@ -23,7 +23,6 @@ Public Class ValidationTests
     Private Sub NewPlan()
         Closer.Start()
         basMain.ShowErrors = True
-        publicData = New clsDataCache
         TestData.NewDataFolder()
         LoadMasterPCFile()
         TestData.LoadPlanOptions()
